@@ -1,0 +1,6 @@
+''' <summary>
+''' Empty form body; size, icon and title come from the designer partial.
+''' </summary>
+Public Class MaintenanceXRD
+
+End Class

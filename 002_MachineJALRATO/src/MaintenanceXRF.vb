@@ -1,0 +1,5 @@
+''' <summary>
+''' Has no behaviour beyond its designer layout.
+''' </summary>
+Public Class MaintenanceXRF
+End Class

@@ -1,0 +1,14 @@
+Option Strict On
+Option Explicit On
+
+Imports System.Windows.Forms
+
+Public Module basEngine
+
+    ''' <summary>
+    ''' Module-level fields: the whole process shares one pair of these strings.
+    ''' </summary>
+    Public EnergyCh1 As String
+    Public EnergyCh2 As String
+
+End Module

@@ -1,0 +1,7 @@
+''' <summary>
+''' XRF装置
+''' </summary>
+Public Class cMachineXRF
+    Inherits cMachine
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' The class declares no members at all.
+''' </summary>
+Public Class cProfileXRD
+
+End Class
