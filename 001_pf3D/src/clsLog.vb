@@ -15,7 +15,7 @@ Public Class clsLog
         On Error Resume Next
 
         mstrPath = System.Reflection.Assembly.GetExecutingAssembly.Location
-        mstrPath = Left(mstrPath, InStrRev(mstrPath, "\"))
+        mstrPath = Left(mstrPath, InStrRev(mstrPath, IO.Path.DirectorySeparatorChar))
 
         If Right(mstrPath, 1) <> "\"c And Right(mstrPath, 1) <> "/"c Then
             mstrPath = mstrPath & "\"

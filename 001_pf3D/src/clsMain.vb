@@ -141,8 +141,8 @@ errHandel:
         On Error GoTo errHandel
 
         sBuf = Assembly.GetExecutingAssembly.Location
-        ' The trailing backslash is kept. For example, "C:\app\pf3D.exe" becomes "C:\app\".
-        sBuf = Mid(sBuf, 1, InStrRev(sBuf, "\"))
+        ' The trailing separator is kept. For example, "C:\app\pf3D.exe" becomes "C:\app\".
+        sBuf = Mid(sBuf, 1, InStrRev(sBuf, IO.Path.DirectorySeparatorChar))
         gsSettingDir = sBuf + "Setting\"
         If Not Directory.Exists(gsSettingDir) Then
             Directory.CreateDirectory(gsSettingDir)

@@ -267,9 +267,8 @@ ErrorHandler:
             'OKが選択されたとき
             'ファイル名を表示する
             msCorfile = ofd.FileName
-            ' The text before the last backslash is stored as the start folder for the next
-            ' dialog.
-            spath = msCorfile.Substring(0, msCorfile.LastIndexOf("\"))
+            ' The file's folder is stored as the start folder for the next dialog.
+            spath = Path.GetDirectoryName(msCorfile)
             WriteProfileStr("SYSTEM", "COR_FOLDER", spath, gsINISetting)
 
             mfData3D = mo3DDraw.ReadCorFile(msCorfile)
