@@ -126,6 +126,9 @@ Public Module Basic
         Return RangeCheck(Data1, Data, Data2) = 0
     End Function
 
+    'RangeCheck の結果
+    Public Const DwMin As Integer = -1
+    Public Const DwMax As Integer = 1
     <DebuggerStepThrough()>
     Public Function RangeCheck(ByVal Data1 As Double, ByVal Data As Double, ByVal Data2 As Double) As Integer
         ' Bounds may come in either order and both are inclusive, and the result stays 0 when Data
@@ -206,7 +209,7 @@ Public Module Basic
     End Function
 
     'リストボックスの先頭を削除して要素を追加
-    Public Sub ListTerminal(ByVal ListBox As ListBox, ByVal Text As String, ByVal Count As Integer)
+    Public Sub ListTerminal(ByVal ListBox As ListBox, ByVal Text As String, Optional ByVal Count As Integer = 1000)
         With ListBox
             With .Items
                 ' Only one item is removed per call, so the box holds at most Count + 1 lines.
@@ -301,7 +304,7 @@ Public Module Basic
     Public Sub DeleteDirectory(ByVal Path As String)
         If Directory.Exists(Path) Then
             Dim SubDirectory As String() = Directory.GetDirectories(Path)
-            For Each Dir In SubDirectory
+            For Each Dir As String In SubDirectory
                 DeleteDirectory(Dir)
             Next
             Directory.Delete(Path, True)

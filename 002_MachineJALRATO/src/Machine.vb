@@ -26,7 +26,7 @@ Public Class cMachine
         BasePath = Path.GetDirectoryName(Application.ExecutablePath)
         ' The machine folder sits beside the executable's folder, so an executable in C:\App\Bin
         ' gives C:\App\RalvinorJALRATO\Machine.
-        MachinePath = Path.Combine(Path.GetDirectoryName(BasePath), "RalvinorJALRATO\Machine")
+        MachinePath = Path.Combine(Path.GetDirectoryName(BasePath), "RalvinorJALRATO", "Machine")
 
         CommandPath = Path.Combine(MachinePath, "Command.xml")
         ResultPath = Path.Combine(MachinePath, "Result.xml")
@@ -101,7 +101,13 @@ Public Class cMachine
     Public Sub Tick()
         '接続チェック
         If CheckInterfaceFile(CommandPath) Then
-            Dim Command As iCommand = LoadXML(CommandPath, GetType(iCommand))
+            Dim Command As iCommand
+            Try
+                Command = LoadXML(CommandPath, GetType(iCommand))
+            Catch ex As Exception
+                ' 書き込み途中のファイルは次の Tick で読み直す
+                Exit Sub
+            End Try
             ' The command file is deleted as soon as it is read, so the next Tick cannot run the
             ' same command twice.
             FileDelete(CommandPath)
@@ -124,7 +130,7 @@ Public Class cMachine
         ' This first pass creates the sequence that the second pass uses. The base NewSequence
         ' returns Nothing, so an instrument must override it for measuring to work.
         Select Case Command.Command
-            Case iCommand.enmCommand.CheckMeasure, iCommand.enmCommand.Measure
+            Case iCommandEnum.Check, iCommandEnum.Execute
                 If isNothing(Sequence) Then
                     RaiseActiveMonitor(False)
 
@@ -133,7 +139,7 @@ Public Class cMachine
         End Select
 
         Select Case Command.Command
-            Case iCommand.enmCommand.CheckMeasure
+            Case iCommandEnum.Check
                 If isObject(Command.MeasureXRF) Then
                     Sequence.CheckXRF(Command.MeasureXRF)
                 End If
@@ -141,7 +147,7 @@ Public Class cMachine
                     Sequence.CheckXRD(Command.MeasureXRD)
                 End If
 
-            Case iCommand.enmCommand.Measure
+            Case iCommandEnum.Execute
                 Sequence.Cancel = False
                 Sequence.Result.Result = iResult.enmResult.Working
 
@@ -152,25 +158,25 @@ Public Class cMachine
                 Timer.Interval = 1
                 Timer.Start()
 
-            Case iCommand.enmCommand.RequestResult
+            Case iCommandEnum.Busy
                 If isObject(Sequence) Then
                     Return Sequence.Result
                 End If
 
-            Case iCommand.enmCommand.Abort
+            Case iCommandEnum.Abort
                 If isObject(Sequence) Then
                     Sequence.Abort = True
                 End If
 
-            Case iCommand.enmCommand.Cancel
+            Case iCommandEnum.Cancel
                 If isObject(Sequence) Then
                     Sequence.Cancel = True
                 End If
 
-            Case iCommand.enmCommand.ShowMonitor
+            Case iCommandEnum.ShowMonitor
                 RaiseEvent ShowMonitor()
 
-            Case iCommand.enmCommand.CloseMonitor
+            Case iCommandEnum.CloseMonitor
                 RaiseEvent CloseMonitor()
         End Select
 

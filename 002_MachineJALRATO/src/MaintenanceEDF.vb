@@ -209,7 +209,7 @@ Public Class MaintenanceEDF
         ' The status counts are read from the object held before the MCARead call.
         xME = MCA
         Select Case Machine.MCARead(MCA, True)
-            Case enumMCARead.Finish
+            Case Boolean3.False
                 ' Unchecking Update disables the timer through the CheckedChanged handler.
                 UpdateCheck.Checked = False
 

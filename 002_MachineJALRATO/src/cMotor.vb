@@ -83,15 +83,15 @@ Public Class cMotor
         Offset = -Val(IniTEMP2(2))
         Pulse0 = Val(IniTEMP2(3))
 
-        Machine.PortHID.Command({"INM", [Module], Port,
-                                       CSV({500, 500, 1000, Trim(IniTEMP2(0)), Trim(IniTEMP2(1)), 0})})
+        Machine.PortHID.Command("INM", [Module], Port,
+                                       CSV(500, 500, 1000, Trim(IniTEMP2(0)), Trim(IniTEMP2(1)), 0))
 
         Inistr3 = ""
         For ntemp = 4 To IniTEMP2.Length - 1
-            Inistr3 = CSV({Inistr3, IniTEMP2(ntemp)})
+            Inistr3 = CSV(Inistr3, IniTEMP2(ntemp))
         Next
 
-        Machine.PortHID.Command({"IPM", [Module], Inistr3})
+        Machine.PortHID.Command("IPM", [Module], Inistr3)
 
     End Sub
 
@@ -307,7 +307,7 @@ Public Class cMotor
 
     End Sub
     Private Sub LineStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LineStop.Click
-        Machine.PortHID.Command({"STP", [Module]})
+        Machine.PortHID.Command("STP", [Module])
     End Sub
 
     Private Sub LineAuto_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LineAuto.Click
@@ -338,7 +338,7 @@ Public Class cMotor
             LineEnable(False)
             ' Start and Stop are in position units and become pulses by dividing by Pulse0. Repeat
             ' is sent unchanged.
-            Machine.PortHID.Command({"EPM", [Module], Val(Start) / Pulse0, Val(Stops) / Pulse0, Val(Repeat)})
+            Machine.PortHID.Command("EPM", [Module], Val(Start) / Pulse0, Val(Stops) / Pulse0, Val(Repeat))
             BusyWait()
             LineEnable(True)
         End If
@@ -347,7 +347,7 @@ Public Class cMotor
 
 
     Sub [Stop]()
-        Machine.PortHID.Command({"STP", [Module]})
+        Machine.PortHID.Command("STP", [Module])
     End Sub
 
     Function CalcPos(ByVal Pulse As Integer) As Double
@@ -365,7 +365,7 @@ Public Class cMotor
             ' Speed is taken per minute. For 600 with Pulse0 0.01: 600/60 = 10 per second, 10/0.01
             ' = 1000 pulses per second, giving a period of 1/1000*1e6 = 1000 µs per pulse.
             T = CInt(1 / T * 1000 * 1000)
-            Machine.PortHID.Command({"IPM", [Module], T, "1"})
+            Machine.PortHID.Command("IPM", [Module], T, "1")
         End If
 
     End Sub
@@ -384,20 +384,20 @@ Public Class cMotor
     End Property
     Sub MovePulse(ByVal Pulse As Integer)
         Dim Msg As String
-        Msg = Machine.PortHID.Command({"RPM", [Module], Pulse})
+        Msg = Machine.PortHID.Command("RPM", [Module], Pulse)
     End Sub
     Sub AbsMovePulse(ByVal Pulse As Integer)
         Dim Msg As String
-        Msg = Machine.PortHID.Command({"APM", [Module], Pulse})
+        Msg = Machine.PortHID.Command("APM", [Module], Pulse)
     End Sub
 
     Sub MoveOrigion(Optional ByVal Mode As Integer = 1)
-        Machine.PortHID.Command({"OPM", [Module], Mode})
+        Machine.PortHID.Command("OPM", [Module], Mode)
     End Sub
 
     Function Busy() As Boolean
         ' A BSY reply of 1 means the axis is still moving.
-        Return Val(Machine.PortHID.Command({"BSY", [Module]})) = 1
+        Return Val(Machine.PortHID.Command("BSY", [Module])) = 1
     End Function
 
     Sub BusyWait()

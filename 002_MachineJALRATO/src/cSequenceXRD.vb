@@ -71,7 +71,7 @@ Public Class cSequenceXRD
 
         Dim SpeedSet As Boolean
         With Measure
-            Result.Result = Prog.Result.Complet
+            Result.Result = iResult.enmResult.Working
             Result.ResultXRD = New iResultXRD
             Machine.SetOffset(.OffsetTS, .OffsetTD, .OffsetPA, .OffsetPB)
 
@@ -117,7 +117,7 @@ Public Class cSequenceXRD
             If isObject(.ScanPB) Then SpeedSet = SpeedSet Or isObject(.ScanPB.Speed)
 
             ' With Count 0 the instrument is positioned and set up, but no data is taken and the
-            ' result stays Complet.
+            ' result stays Working.
             If .Count = 0 Then Exit Sub
 
             Machine.SetSimulation(.Count)

@@ -61,13 +61,13 @@ Public Class cSimuration
 
     End Sub
 
-    Sub Check(ByVal Measure As iMeasureJALRATO)
+    Sub Check(ByVal Measure As iMeasureSPC)
 
         Action(New iCommand(iCommandEnum.Check, Measure))
 
     End Sub
 
-    Sub Execute(ByVal Measure As iMeasureJALRATO)
+    Sub Execute(Optional ByVal Measure As iMeasureSPC = Nothing)
 
         Action(New iCommand(iCommandEnum.Execute, Measure))
 
@@ -159,7 +159,7 @@ Public Class cSimuration
 
     End Sub
 
-    Function SimExecute(ByVal Measure As iMeasureJALRATO) As iResultJALRATO
+    Function SimExecute(ByVal Measure As iMeasureSPC) As iResultSPC
 
         Dim Command As New iCommand(iCommandEnum.Execute, Measure)
         MeasureTimer.Tag = Command

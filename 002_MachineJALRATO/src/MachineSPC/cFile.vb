@@ -157,7 +157,7 @@ Public Class cFile
     'Return    :  なし
     '-----------------------------------------------------------------------------------------------
 <DebuggerStepThrough>
-    Public Sub Write(ByVal Text As String)
+    Public Sub Write(Optional ByVal Text As String = "")
         Try
             ' In input mode Writer is Nothing, so the resulting exception ends up in Code.
             Writer.WriteLine(Text)

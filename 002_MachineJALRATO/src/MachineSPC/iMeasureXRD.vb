@@ -54,9 +54,9 @@ Public Class iMeasureXRD
     'Remarks  ：
     '-----------------------------------------------------------------------------------------------
     Public Sub SetPHA(
-        ByVal HV As String,
-        ByVal Lower As String,
-        ByVal Window As String)
+        Optional ByVal HV As String = Nothing,
+        Optional ByVal Lower As String = Nothing,
+        Optional ByVal Window As String = Nothing)
         Me.HighVoltage = HV
         Me.PHALower = Lower
         Me.PHAWindow = Window

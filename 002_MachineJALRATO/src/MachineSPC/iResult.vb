@@ -8,6 +8,12 @@ Public Class iResult
     Public ResultXRF As iResultXRF
 #Enable Warning SA0006 ' Field names must begin with upper-case letter
     Public ResultXRD As iResultXRD
+    '結果コード
+    Public Enum enmResult
+        Failed = -1
+        Succeed = 0
+        Working = 1
+    End Enum
     '===============================================================================================
     'Title：生成
     '-----------------------------------------------------------------------------------------------

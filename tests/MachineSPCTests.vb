@@ -1,0 +1,56 @@
+Imports MachineJALRATO
+Imports MachineSPC
+
+'MachineSPC (002): Command.xml / Result.xml を XRD シミュレーションで処理する
+Public Class MachineSPCTests
+    Private Shared Function NewMachine() As cMachineUserXRD
+        Dim Machine As New cMachineUserXRD
+        Machine.MachinePath = Path.Combine(Path.GetTempPath(), "machine_" & Guid.NewGuid.ToString("N"))
+        Machine.CommandPath = Path.Combine(Machine.MachinePath, "Command.xml")
+        Machine.ResultPath = Path.Combine(Machine.MachinePath, "Result.xml")
+        Directory.CreateDirectory(Machine.MachinePath)
+        Return Machine
+    End Function
+
+    Private Shared Function Send(Machine As cMachine, Command As iCommand) As iResult
+        Basic.SaveXML(Machine.CommandPath, Command)
+        Machine.Tick()
+        Assert.False(File.Exists(Machine.CommandPath))
+        Return Basic.LoadXML(Machine.ResultPath, GetType(iResult))
+    End Function
+
+    Private Shared Function Scan(Voltage As String) As iMeasureXRD
+        Dim Measure As New iMeasureXRD("1")
+        Measure.SetXG(Voltage, "5")
+        Measure.SetPHA("700", "1", "3")
+        Measure.ScanTS = New iScanXRD("14", "16", "0.5", "120")
+        Measure.SetTime(Measure.ScanTS)
+        Return Measure
+    End Function
+
+    <Fact>
+    Public Sub Check_RefusedVoltageReturnsMinusOneAndMessage()
+        Dim Machine = NewMachine()
+        Dim Result = Send(Machine, New iCommand(iCommandEnum.Check, Scan("5")))
+        Assert.Equal(-1, Result.Result)
+        Assert.False(String.IsNullOrEmpty(Result.Message))
+        Assert.Null(Machine.Sequence)
+        Assert.Equal(0, Send(Machine, New iCommand(iCommandEnum.Check, Scan("25"))).Result)
+    End Sub
+
+    <Fact>
+    Public Sub Execute_ScanRunsToCompletionWithOnePointPerStep()
+        Dim Machine = NewMachine()
+        Assert.Equal(0, Send(Machine, New iCommand(iCommandEnum.Check, Scan("25"))).Result)
+        Assert.Equal(0, Send(Machine, New iCommand(iCommandEnum.Execute, Scan("25"))).Result)
+        Dim Result As iResult = Nothing
+        Dim Limit = Now.AddSeconds(60)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+            Result = Send(Machine, New iCommand(iCommandEnum.Busy))
+        Loop While Result.Result = iResult.enmResult.Working AndAlso Now < Limit
+        Assert.Equal(0, Result.Result)
+        Assert.Equal(5, Result.ResultXRD.Data.Count)
+    End Sub
+End Class
