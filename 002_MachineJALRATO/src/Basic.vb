@@ -436,7 +436,7 @@ Public Module Basic
         ' Name is the key and Key is the section. Values longer than 999 characters come back cut
         ' off.
         Dim Buffer As New StringBuilder(1000)
-        GetPrivateProfileString(Key, Name, Data, Buffer, Buffer.Capacity, Path)
+        GetPrivateProfileString(Key, Name, If(Data, ""), Buffer, Buffer.Capacity, Path)
         Return Buffer.ToString
     End Function
 

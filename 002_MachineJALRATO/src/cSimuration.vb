@@ -241,7 +241,8 @@ Public Class cSimuration
             ' Resumes from Index so only new rows are listed; Index ends at Data.Count.
             For Me.Index = Me.Index To Data.Count - 1
 
-                ListTerminal(Me.ListBox, CSV(Me.Index, Data(Me.Index)), 1000)
+                'SimurationXRF には一覧がない
+                If isObject(Me.ListBox) Then ListTerminal(Me.ListBox, CSV(Me.Index, Data(Me.Index)), 1000)
 
             Next
 
