@@ -3,8 +3,8 @@ Imports MachineSPC
 
 'MachineSPC (002): Command.xml / Result.xml を XRD シミュレーションで処理する
 Public Class MachineSPCTests
-    Private Shared Function NewMachine() As cMachineUserXRD
-        Dim Machine As New cMachineUserXRD
+    Private Shared Function NewMachine(Optional Machine As cMachine = Nothing) As cMachine
+        If Machine Is Nothing Then Machine = New cMachineUserXRD
         Machine.MachinePath = Path.Combine(Path.GetTempPath(), "machine_" & Guid.NewGuid.ToString("N"))
         Machine.CommandPath = Path.Combine(Machine.MachinePath, "Command.xml")
         Machine.ResultPath = Path.Combine(Machine.MachinePath, "Result.xml")
@@ -17,6 +17,19 @@ Public Class MachineSPCTests
         Machine.Tick()
         Assert.False(File.Exists(Machine.CommandPath))
         Return Basic.LoadXML(Machine.ResultPath, GetType(iResult))
+    End Function
+
+    Private Shared Function RunToEnd(Machine As cMachine, Measure As iMeasureXRD) As iResult
+        Assert.Equal(0, Send(Machine, New iCommand(iCommandEnum.Execute, Measure)).Result)
+        Dim Result As iResult = Nothing
+        Dim Limit = Now.AddSeconds(60)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+            Machine.Request()
+            Result = Send(Machine, New iCommand(iCommandEnum.Busy))
+        Loop While Result.Result = iResult.enmResult.Working AndAlso Now < Limit
+        Return Result
     End Function
 
     Private Shared Function Scan(Voltage As String) As iMeasureXRD
@@ -42,15 +55,26 @@ Public Class MachineSPCTests
     Public Sub Execute_ScanRunsToCompletionWithOnePointPerStep()
         Dim Machine = NewMachine()
         Assert.Equal(0, Send(Machine, New iCommand(iCommandEnum.Check, Scan("25"))).Result)
-        Assert.Equal(0, Send(Machine, New iCommand(iCommandEnum.Execute, Scan("25"))).Result)
-        Dim Result As iResult = Nothing
-        Dim Limit = Now.AddSeconds(60)
-        Do
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-            Result = Send(Machine, New iCommand(iCommandEnum.Busy))
-        Loop While Result.Result = iResult.enmResult.Working AndAlso Now < Limit
+        Dim Result = RunToEnd(Machine, Scan("25"))
         Assert.Equal(0, Result.Result)
         Assert.Equal(5, Result.ResultXRD.Data.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Machine3RD_BoardsMoveMotorsAndScan()
+        Dim Machine As cMachine3RD = NewMachine(New cMachine3RD)
+        Assert.True(Machine.Active3RD)
+        Assert.True(Machine.ActivePHA)
+        Machine.ThetaSMotor.Position = 2
+        Machine.ThetaSMotor.BusyWait()
+        Assert.Equal(2.0, Machine.ThetaSMotor.Position, 3)
+        Machine.Request()
+        Dim Measure = Scan("0")
+        Measure.SetXG("0", "0")
+        Measure.ScanTD = New iScanXRD("14", "16", "0.5", "120")
+        Dim Result = RunToEnd(Machine, Measure)
+        Assert.Equal(0, Result.Result)
+        Assert.Equal(5, Result.ResultXRD.Data.Count)
+        Assert.Equal(16.0, Machine.ThetaDMotor.Position, 3)
     End Sub
 End Class

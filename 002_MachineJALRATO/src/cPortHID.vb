@@ -257,7 +257,7 @@ Error1:
       SetupDiGetDeviceInterfaceDetail(DeviceDataH, SPdidd, DeviceDetailDataBuffer, Length, Length, Nothing)
 
       ' The device path string follows the 4-byte cbSize field.
-      PVDevicePath = New IntPtr(DeviceDetailDataBuffer.ToInt32() + 4)
+      PVDevicePath = New IntPtr(DeviceDetailDataBuffer.ToInt64() + 4)
       DevicePath = Marshal.PtrToStringAuto(PVDevicePath)
 
       HidHandle = CreateFile(DevicePath, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, Nothing, OPEN_EXISTING, &H40000080, 0)
@@ -434,7 +434,7 @@ Error1:
       Marshal.WriteInt32(DeviceDetailDataBuffer, 4 + Marshal.SystemDefaultCharSize)
       SetupDiGetDeviceInterfaceDetail(DeviceDataH, SPdidd, DeviceDetailDataBuffer, Length, Length, Nothing)
 
-      PVDevicePath = New IntPtr(DeviceDetailDataBuffer.ToInt32() + 4)
+      PVDevicePath = New IntPtr(DeviceDetailDataBuffer.ToInt64() + 4)
       DevicePath = Marshal.PtrToStringAuto(PVDevicePath)
 
       HidHandle = CreateFile(DevicePath, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, Nothing, OPEN_EXISTING, &H40000080, 0)
