@@ -50,6 +50,7 @@ Public Module mTool
         Return ToolStripItem
 
     End Function
+#If Not EDITION004 Then
     Public Function MakeElementList(ByVal Data() As Boolean) As String
         Dim S As String = ""
 
@@ -62,6 +63,8 @@ Public Module mTool
 
         Return S
     End Function
+#End If
+#If Not EDITION004 Then
     Public Function SplitElementList(ByVal Text As String) As Boolean()
         Dim Data(AtomMax - 1) As Boolean
         Dim Dim1() As String
@@ -78,6 +81,7 @@ Public Module mTool
 
         Return Data
     End Function
+#End If
     Public Function CalcDeadRate2(ByVal Live As Double, ByVal Real As Double) As Double
         ' Example: Live 90, Real 100 gives 10. A Real of 0 yields an infinite or NaN result.
         Return (1 - Live / Real) * 100
@@ -85,12 +89,14 @@ Public Module mTool
     Public Function MakeDeadRate(ByVal Live As Double, ByVal Real As Double) As String
         Return CalcDeadRate2(Live, Real)
     End Function
+#If Not EDITION004 Then
     <DebuggerStepThrough()> _
     Public Function DataPath(Optional ByVal Name As String = "") As String
         ' Falls back to C:\Data when no DataPath setting is stored.
         Dim Path As String = GetSystemValue("DataPath", "C:\Data")
         Return System.IO.Path.Combine(Path, Name)
     End Function
+#End If
     Public Sub ClearDataGridView(ByVal Grid As DataGridView)
         With Grid
             .Columns.Clear()
@@ -134,12 +140,12 @@ Public Module mTool
                             If isObject(Font) Then
                                 .Cells(x).Style.Font = Font
                             End If
-                            If List.Align(x, y) = enumAlign.Right Then
+                            If List.Align(x, y) = eAlign.Right Then
 
                                 ' 数値
                                 .Cells(x).Style.Alignment = DataGridViewContentAlignment.MiddleRight
 
-                            ElseIf List.Align(x, y) = enumAlign.Center Then
+                            ElseIf List.Align(x, y) = eAlign.Center Then
 
                                 ' 文字列
                                 .Cells(x).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
@@ -170,12 +176,12 @@ Public Module mTool
                         End If
                         ' Left alignment and empty color strings leave the cell's earlier style in
                         ' place. A reused cell keeps alignment and colors from the previous fill.
-                        If List.Align(x, y) = enumAlign.Right Then
+                        If List.Align(x, y) = eAlign.Right Then
 
                             ' 数値
                             .Cells(x).Style.Alignment = DataGridViewContentAlignment.MiddleRight
 
-                        ElseIf List.Align(x, y) = enumAlign.Center Then
+                        ElseIf List.Align(x, y) = eAlign.Center Then
 
                             ' 文字列
                             .Cells(x).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
@@ -193,6 +199,7 @@ Public Module mTool
         End With
     End Sub
     ' テキストファイル書き込み
+#If Not EDITION004 Then
     Public Sub SaveText(ByVal Path As String, ByVal Text As String)
 
         Using File As New cFile(Path, OpenMode.Output, False)
@@ -200,6 +207,7 @@ Public Module mTool
         End Using
 
     End Sub
+#End If
     ' ディム宣言の両端のスペース削除
     Public Function TrimDimText(ByVal Text() As String) As String()
         Dim Dim1(Text.Length - 1) As String
@@ -762,6 +770,8 @@ Public Module mTool
     End Sub
 End Module
 
+'ValraBex 本版（004）は cLog, cStore を自前で持つ
+#If Not EDITION004 Then
 Public Class cLog
     Public Name As String
 
@@ -837,3 +847,4 @@ Public Class cStore
     End Property
 
 End Class
+#End If

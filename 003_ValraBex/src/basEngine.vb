@@ -11,4 +11,7 @@ Public Module basEngine
     Public EnergyCh1 As String
     Public EnergyCh2 As String
 
+    '元素の表（ValraBex 全体で共有）
+    Public Element As New cXRFElement(ProgramPath(""), "")
+
 End Module

@@ -23,7 +23,7 @@ Public Module basXRDMain
 ' result is False.
 ErrLabel:
 
-            Basic.MsgBox(Resource.msg.ErrorFileLock, MsgBoxStyle.OkOnly, "Message")
+            Common.MsgBox(Resource.msg.ErrorFileLock, MsgBoxStyle.OkOnly, "Message")
         End If
     End Function
 #End Region
@@ -40,7 +40,7 @@ ErrLabel:
     Public Lamda_ As Double = Double.NaN
     Public Function Lamda() As Double
         If Double.IsNaN(Lamda_) Then
-            Lamda_ = Basic.GetSystemValue("Machine.XRD.WaveLength", "1")
+            Lamda_ = Common.GetSystemValue("Machine.XRD.WaveLength", "1")
         End If
         Return Lamda_
     End Function
@@ -102,7 +102,7 @@ ErrLabel:
 #Region "相関係数"
     Public Function MakeCorrelationCoefficient(ByVal Data1 As List(Of Double), ByVal Data2 As List(Of Double), ByVal Flag As Boolean) As String
         ''除外領域
-        Dim Ratio_ As Double = Common2.GetSpecialValue("CorrelationCoefficientRatio", 0)
+        Dim Ratio_ As Double = Common.GetSpecialValue("CorrelationCoefficientRatio", 0)
         ' When Flag is True, no points are excluded.
         If Flag Then Ratio_ = 0
 

@@ -254,7 +254,7 @@ Public Class cExcel : Inherits cPaper
 
     Public Overrides Sub DrawList(ByVal PosX As Integer, ByVal PosY As Integer, ByVal List As cList, _
         ByVal CellX As System.Collections.Generic.List(Of Integer), ByVal CellY As System.Collections.Generic.List(Of Integer), _
-        ByVal px As Integer, ByVal py As Integer)
+        ByVal px As Integer, ByVal py As Integer, Optional ByVal WorkX As Integer = 0)
         PosX = CalcScaleX(PosX)
         PosY = CalcScaleY(PosY)
 

@@ -19,7 +19,7 @@ Public Class cList
 		Columns.Add(nCol)
 	End Sub
 
-	Public Sub AddY(ByVal Name As String, ByVal Title As String, Optional ByVal Visible As Boolean = True)
+	Public Sub AddY(Optional ByVal Name As String = Nothing, Optional ByVal Title As String = Nothing, Optional ByVal Visible As Boolean = True)
 		Dim nRow As New cRow
 		nRow.Name = Name
 		nRow.Title = Title
@@ -55,7 +55,7 @@ Public Class cList
 		Return Rows(py).Cell(px)
 	End Function
 
-	<DebuggerStepThrough()> Public Function TitleX(ByVal px As Integer, ByVal py As Integer) As String
+	<DebuggerStepThrough()> Public Function TitleX(ByVal px As Integer, Optional ByVal py As Integer = 0) As String
 		If py = 0 Then
 			Return Columns(px).Title
 		Else

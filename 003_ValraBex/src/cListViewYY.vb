@@ -91,7 +91,7 @@ Public Class cListViewYY
         Next
     End Sub
     ''' <summary>設定する</summary>
-    Sub Setup(ByVal px As Integer, ByVal py As Integer, ByVal Text As String, Optional ByVal Align As Integer = enumAlign.Left)
+    Sub Setup(ByVal px As Integer, ByVal py As Integer, ByVal Text As String, Optional ByVal Align As Integer = eAlign.Left)
         Me.Text(px, py) = Text
         Me.Align(px, py) = Align
     End Sub
@@ -755,7 +755,7 @@ Public Class cListViewYY
                     For x As Integer = 0 To .LengthX - 1
                         dgvr.Cells(x).Value = .Text(x, y)
                         If isObject(Font) Then dgvr.Cells(x).Style.Font = Font
-                        If .Align(x, y) = enumAlign.Right Then
+                        If .Align(x, y) = eAlign.Right Then
                             dgvr.Cells(x).Style.Alignment = DataGridViewContentAlignment.MiddleRight
                         End If
                         dgvr.Cells(x).Style.ForeColor = .Color(x, y)
@@ -773,7 +773,7 @@ Public Class cListViewYY
                 For x As Integer = 0 To List.LengthX - 1
                     dgvr.Cells(x).Value = List.Text(x, y)
                     If isObject(Font) Then dgvr.Cells(x).Style.Font = Font
-                    If List.Align(x, y) = enumAlign.Right Then
+                    If List.Align(x, y) = eAlign.Right Then
                         dgvr.Cells(x).Style.Alignment = DataGridViewContentAlignment.MiddleRight
                     End If
                     dgvr.Cells(x).Style.ForeColor = List.Color(x, y)

@@ -176,7 +176,7 @@ Public Class cWord
 
     ''-------------------------------------------------------------------------------------------------------
     ''一覧印字
-    Public Overrides Sub DrawList(ByVal PosX As Integer, ByVal PosY As Integer, ByVal List As cList, ByVal CellX As List(Of Integer), ByVal CellY As List(Of Integer), ByVal px As Integer, ByVal py As Integer)
+    Public Overrides Sub DrawList(ByVal PosX As Integer, ByVal PosY As Integer, ByVal List As cList, ByVal CellX As List(Of Integer), ByVal CellY As List(Of Integer), ByVal px As Integer, ByVal py As Integer, Optional ByVal WorkX As Integer = 0)
         ''-------------------------------------------------------------------------------------------------------
         ''一覧印字
         With Document

@@ -561,7 +561,7 @@ RemoveCheck:
                         ' The transmission product covers the detector absorption and every filter
                         ' in FilterList2.
                         .Filter2 *= Detector.Absorption(.Energy)
-                        For Each Filter1 In FilterList2
+                        For Each Filter1 As cFilter In FilterList2
                             .Filter2 *= Filter1.Transmissivity(.Energy)
                         Next
 

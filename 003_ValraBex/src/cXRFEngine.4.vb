@@ -330,7 +330,7 @@ Partial Public Class cXRFEngine
                     FF *= f1.Transmissivity(En)
                 Next
                 Intensity0(i1) *= FF
-                Dim Element2 As cFPAtom = FilterList1(FilterList1.Count - 1).Atom(0)
+                Dim Element2 As cElement = FilterList1(FilterList1.Count - 1).Atom(0)
                 Intensity0(i1) += T * B * SingleGauss(EnergyToChannel(En), _
                                         EnergyToChannel(Element2.Line(0).Energy), EnergyToResolutionCh(Element2.Line(0).Energy))
                 Intensity0(i1) += T * B * SingleGauss(EnergyToChannel(En), _

@@ -26,7 +26,7 @@ Public Module Basic
       (ByVal lpAppName As String, _
        ByVal lpKeyName As String, _
        ByVal lpDefault As String, _
-       ByVal lpReturnedString As Text.StringBuilder, _
+       ByVal lpReturnedString As System.Text.StringBuilder, _
        ByVal nSize As Integer, _
        ByVal lpFileName As String) As Integer
     End Function
@@ -483,7 +483,7 @@ Public Module Basic
     ''' dropped per call, before the add, so the box holds up to Count + 1 lines: Count 100 keeps
     ''' 101.
     ''' </summary>
-    Public Sub ListTerminal(ByVal ListBox As ListBox, ByVal Text As String, ByVal Count As Integer)
+    Public Sub ListTerminal(ByVal ListBox As ListBox, ByVal Text As String, Optional ByVal Count As Integer = 1000)
         With ListBox
             With .Items
                 If .Count > Count Then .RemoveAt(0)

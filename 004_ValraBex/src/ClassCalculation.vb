@@ -230,9 +230,9 @@ Partial Class cXRFElement
         Return Nothing
     End Function
 
-    Public Sub Execute(ByVal Engine() As cEngineXRF, ByVal Balance As String)
+    Public Sub Execute(ByVal Engine() As cXRFEngine, ByVal Balance As String)
         Me.Engine = Engine
-        For Each x As cEngineXRF In Me.Engine
+        For Each x As cXRFEngine In Me.Engine
             x.Balance = Balance
         Next
         ' Balance is assigned before the thread starts, so the worker always sees it.
@@ -245,14 +245,14 @@ Partial Class cXRFElement
     ''' receive the whole Engine array.
     ''' </summary>
     Sub Calculate()
-        For Each y As cEngineXRF In Engine
+        For Each y As cXRFEngine In Engine
             y.Calculate1(Me)
         Next
-        For Each y As cEngineXRF In Engine
+        For Each y As cXRFEngine In Engine
             y.PeakFittingMain(0, Engine)
             y.PeakFittingMain(1, Engine)
         Next
-        For Each y As cEngineXRF In Engine
+        For Each y As cXRFEngine In Engine
             y.CalcFP(1, Engine)
             y.Calculate2()
             y.Calculate3()

@@ -8,7 +8,7 @@ Public Class iCommand
 
     End Sub
 
-    Public Sub New(ByVal Command As iCommandEnum, Optional ByVal MeasureJALRATO As iMeasureJALRATO = Nothing)
+    Public Sub New(ByVal Command As iCommandEnum, Optional ByVal MeasureJALRATO As iMeasureSPC = Nothing)
 
         Me.Command = Command
         ' A field stays Nothing when the measurement is not of its type.

@@ -441,6 +441,11 @@ notOpen:
         Return Microsoft.VisualBasic.Interaction.MsgBox(Text, MsgBoxStyle.OkOnly, Title)
     End Function
 
+    Public Function MsgBox(ByVal Text As String, ByVal Mode As MsgBoxStyle, ByVal Title As String) As MsgBoxResult
+        Title = IIf(isObject(Title), Title, Resource.msg.Information)
+        Return Microsoft.VisualBasic.Interaction.MsgBox(Text, Mode, Title)
+    End Function
+
     Public Function YesNoBox(ByVal Text As String, Optional ByVal Title As String = Nothing) As Boolean
         Title = IIf(isObject(Title), Title, Resource.msg.Select)
         Return Microsoft.VisualBasic.Interaction.MsgBox(Text, MsgBoxStyle.YesNo, Title) = MsgBoxResult.Yes

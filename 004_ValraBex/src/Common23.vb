@@ -159,7 +159,7 @@ Public Module Common23
             End If
             Directory.CreateDirectory(outputDir)
 
-            Using zip As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(Path1, System.Text.Encoding.GetEncoding("shift_jis"))
+            Using zip As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(Path1, New Ionic.Zip.ReadOptions With {.Encoding = System.Text.Encoding.GetEncoding("shift_jis")})
                 zip.ExtractExistingFile = Ionic.Zip.ExtractExistingFileAction.OverwriteSilently 'ファイルが既に存在する場合は上書きする
                 Dim baseDir As String = IO.Path.GetFullPath(outputDir).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
                 Dim e2 As Ionic.Zip.ZipEntry

@@ -20,9 +20,13 @@ Public Class cAccess
     Public EnumType As Type
     Public EnumTable As New List(Of cEnum)
     Public Work As Boolean
+    Public [Step] As Object
 #End Region
 
 #Region "New"
+    Public Sub New()
+    End Sub
+
     Public Sub New(ByVal Title As String,
                    Optional ByVal Image As cImage = Nothing,
                    Optional ByVal Unit As String = Nothing,
@@ -90,7 +94,10 @@ Public Class cAccess
                    Optional ByVal Name As String = Nothing,
                    Optional ByVal Input As InputAction = Nothing,
                    Optional ByVal Expand As cExpand = Nothing,
-                   Optional ByVal Work As Object = Nothing)
+                   Optional ByVal Work As Object = Nothing,
+                   Optional ByVal [Step] As Object = Nothing,
+                   Optional ByVal Code As String = Nothing,
+                   Optional ByVal [Default] As Object = Nothing)
 
         ' Only a Style passed in this call triggers formatting; the source's Style does not
         ' re-format the source's Value.
@@ -120,6 +127,10 @@ Public Class cAccess
                 Me.EnumTable.Add(_EnumTable.Clone)
             Next
             Me.Work = CType(iif(IsObject(Work), Work, .Work), Boolean)
+            ' Code は結び付けるメンバー名、Default は既定値になる
+            Me.Name = iif(IsObject(Code), Code, Me.Name)
+            Me.Value = iif(IsObject([Default]), [Default], Me.Value)
+            Me.Step = iif(IsObject([Step]), [Step], .Step)
         End With
     End Sub
     ''' <summary>

@@ -17,7 +17,7 @@ Public Module Ralvinor
                     TestCode()
                 End If
                 Dim Menu As New cMainMenuDialog()
-                Menu.ShowDialog(Nothing)
+                Menu.ShowDialog(CType(Nothing, Form))
             Else
                 Dim path As String = ""
                 ' With no path, path stays empty and the analysis step shows a blank sample.

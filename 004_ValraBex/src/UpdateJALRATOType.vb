@@ -12,6 +12,7 @@ Public Enum ScaleStyle
     Scale
     Scale12
     Line
+    Scale1
 End Enum
 
 '''SPCの制御命令
@@ -47,6 +48,8 @@ Public Enum MarkerMode
     Normal
     MoveX
     MoveY
+    X
+    Y
 End Enum
 
 Public Enum MainLine
@@ -61,6 +64,13 @@ Public Enum MainLine
     Le
     Lg
     Ma
+    I02
+    I03
+    Kb13
+    Km3
+    Km5
+    Lb12
+    None
 End Enum
 
 Public Enum ActionBoxStyle
@@ -75,6 +85,11 @@ Public Enum AccessType
     [Boolean]
     [Date]
     [Enum]
+    Time
+    Table
+    Text
+    Password
+    Combo
 End Enum
 
 Public Enum GroupCorrectionMode
@@ -96,12 +111,16 @@ Public Enum GroupCurveMode
     Lb
     Net
     FP
+    Balance
+    Weight
 End Enum
 
 Public Enum GroupScatterMode
     None
     BG
     NetBG
+    Area
+    Net
 End Enum
 
 Public Enum GroupBGMode
@@ -112,6 +131,12 @@ Public Enum GroupBGMode
     Line7
     Line9
     None
+    BG10mm
+    BG30mm
+    BG50mm
+    BG70mm
+    BG90mm
+    BGAuto
 End Enum
 
 Public Enum MoveModeXRDEnum
@@ -131,8 +156,10 @@ Public Enum Edge
     L1
     L2
     L3
+    L
+    M3
     ''' <summary>
-    ''' Max comes last, so its value equals the member count, 4.
+    ''' Max comes last, so its value equals the member count.
     ''' </summary>
     Max
 End Enum
@@ -159,8 +186,47 @@ Public Enum Line
     Lb5
     Lb6
     Ll
+    a1
+    a2
+    a11
+    a12
+    b1
+    b2
+    b3
+    b4
+    b5
+    b5a
+    b6
+    b7
+    b9
+    b15
+    ee
+    g1
+    g2
+    g3
+    g4
+    g5
+    l
+    Ka3
+    Ka4
+    Kb
+    Kb4
+    Kb5
+    Lb17
+    Ln
+    Lr
+    M_N
+    M_O
+    Ma1
+    Mb
+    Mz3
+    KL2
+    KL3
+    KM2
+    KM3
+    KM4
     ''' <summary>
-    ''' Max equals the member count, 21, so new lines go before it.
+    ''' Max equals the member count, so new lines go before it.
     ''' </summary>
     Max
 End Enum
@@ -178,6 +244,8 @@ Public Enum GraphMark
     Cross
     Circle
     Box
+    Plot
+    Round
 End Enum
 
 Public Delegate Sub DialogAction(ByVal Result As System.Windows.Forms.DialogResult)
@@ -188,3 +256,15 @@ Public Delegate Function FormulaVariable(ByVal Text As String) As Double
 Public Delegate Sub InputBoxAction3(ByVal Text As String)
 Public Delegate Function InputAction(ByVal Text As String) As String
 Public Delegate Function ActionResult() As Boolean
+
+''' 文字の寄せ（cCanvas.BoxText と同じ -1 左, 0 中央, 1 右）
+Public Enum eAlign
+    Left = -1
+    Center = 0
+    Right = 1
+End Enum
+
+''' 枠の描き方（cCanvas.FrameBox の Step）
+Public Enum Style
+    [String]
+End Enum

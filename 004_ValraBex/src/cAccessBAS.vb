@@ -25,7 +25,7 @@ Public Class cAccessBAS
     ''' member of cAccessBAS, and nothing here links an entry to the one it is indented under.
     ''' </summary>
     Public FileMenu As New cAccess(MsgX("ファイル", "File"), Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)
-        Public FileNew As New cAccess(MsgX("新規", "New"), img.New, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)
+        Public FileNew As New cAccess(MsgX("新規", "New"), img.[New], Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)
         Public FileOpen As New cAccess(MsgX("開く", "Open"), img.Open, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)
         Public FileSave As New cAccess(MsgX("保存", "Save"), img.Save, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)
         Public FileSaveAs As New cAccess(MsgX("名前をつけて保存", "SaveAs"), img.SaveAs, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)

@@ -148,7 +148,7 @@ Public Class cCalibrationXRDFrame
 
             ' Only the rough scan passes RoughSpeed. The fine scan uses the default speed.
             SetupGonio(Item, Start, [Stop], Data.Step, Data.RoughSpeed)
-            .Action(Item, , Data.DataX, Data.DataY, AddressOf CalcCenter)
+            .Action(Item, Nothing, Data.DataX, Data.DataY, AddressOf CalcCenter)
         End With
     End Sub
 #End Region
@@ -178,7 +178,7 @@ Public Class cCalibrationXRDFrame
 
             SetupGonio(Item, Start, [Stop], Data.Step)
             Data.Center = CStr(0)
-            .Action(Item, , Data.DataX, Data.DataY, AddressOf CalcCenter)
+            .Action(Item, Nothing, Data.DataX, Data.DataY, AddressOf CalcCenter)
             ' Saving is offered only after a fine scan. θS alone never reaches this point.
             SaveButton.Active = Axis <> CalibrationAxisXRD.ThetaS
         End With

@@ -43,7 +43,7 @@ Public Class cCurveData
                 ' Entries without exactly one ';' add a sample name but no elements.
                 If Value.Length = 2 Then
                     Dim Message As String = Nothing
-                    Dim Range As Dictionary(Of String, String) = mEXM.AnalysisCertify(Message, Value(1))
+                    Dim Range As Dictionary(Of String, String) = ToolXRF.AnalysisCertify(Message, Value(1))
                     For Each Key2 As String In Range.Keys
                         boolElement(AtomData(Key2).Index) = True
                     Next

@@ -923,7 +923,7 @@ Public Class cDataSPC
 		'バランスシフト
 		With Me.Spectrum
 			Dim ie As cXRFElement = Me.NewElement
-			Dim ieg As cEngineXRF() = Me.NewEngine
+			Dim ieg As cXRFEngine() = Me.NewEngine
 
 			'演算実行
 			ie.Execute(ieg, .Balance)
@@ -947,7 +947,7 @@ Public Class cDataSPC
 		Return ic
 	End Function
 	'-------------------------------------------------------------------------------
-	Public Function NewEngine() As cEngineXRF()
+	Public Function NewEngine() As cXRFEngine()
 		'処理データ数設定
 		Dim ic As Integer
 		For ij As Integer = 0 To Me.XRF.Count - 1
@@ -960,7 +960,7 @@ Public Class cDataSPC
 		' Only the first ic entries get engines, counted by how many XRF have data. This
 		' assumes every XRF with data comes before every empty one. Example: Raw counts 100,
 		' 0, 100 give ic = 2, and the engines of XRF1 and XRF2 are used.
-		Dim ieg(ic - 1) As cEngineXRF
+		Dim ieg(ic - 1) As cXRFEngine
 
 		For ij As Integer = 0 To ic - 1
 			ieg(ij) = Me.XRF(ij).Engine											'メソッドで自動生成
@@ -968,7 +968,7 @@ Public Class cDataSPC
 		Return ieg
 	End Function
 	'-------------------------------------------------------------------------------
-	Public Sub ResultExecute(ByVal Element As cXRFElement, ByVal Engine() As cEngineXRF)
+	Public Sub ResultExecute(ByVal Element As cXRFElement, ByVal Engine() As cXRFEngine)
 		' Engine(j1) is written back to XRF(j1), so this relies on NewEngine having filled the
 		' array in the same index order.
 		For j1 As Integer = 0 To Engine.Count - 1

@@ -530,7 +530,7 @@ Public Class cEngineXRD
         XRD.Graph.Update()
     End Sub
 
-    Public Sub SetMarker(ByVal DataX As String, ByVal DataY As String, ByVal Title As String, ByVal Value As String, ByVal Memo As String)
+    Public Sub SetMarker(ByVal DataX As String, ByVal DataY As String, ByVal Title As String, ByVal Value As String, Optional ByVal Memo As String = Nothing)
         Dim p As New cPeakXRD
         With p
             .DataX = DataX

@@ -408,7 +408,7 @@ Public Class cFrameSPC
             Dim fi() As Boolean
             ReDim fi(mAtom.AtomMax - 1)
             For i As Integer = 0 To mAtom.AtomMax - 1
-                For Each Item In Items
+                For Each Item As cElementItem In Items
                     If Not Item.ElementA(i) = "" Then fi(i) = True
                 Next
             Next
@@ -421,7 +421,7 @@ Public Class cFrameSPC
                 End If
             Next
             File.Write(txt)
-            For Each Item In Items
+            For Each Item As cElementItem In Items
                 If Basic.isNothing(Item.Comment) Then Item.Comment = ""
                 ' Commas in the comment become spaces so the text stays in one cell.
                 txt = CSV(Item.maValue, Item.mrValue, Item.Name, Item.Comment.Replace(",", " "), Item.ScorePer, Item.DeadTime, Item.ICR, Item.OCR, Item.Voltage, Item.Current, Item.Filter1, Item.Filter2, Item.Time, Item.Sum)
@@ -446,7 +446,7 @@ Public Class cFrameSPC
                 Dim Files() As String = IO.Directory.GetFiles(Path, "*" + cSpectrum.Extension)
                 Using File As cFile = New cFile(WorkPath("EneCalib.csv"), OpenMode.Output)
                     File.Write("Name,DeadRate,ICR,OCR,Ch1,Ch2,EA,EB,RA,RB,DateTime,FWHM(Fe)")
-                    For Each dir In Files
+                    For Each dir As String In Files
                         '条件チェック
                         Path = dir
                         If Wait.Status(IO.Path.GetFileName(Path)) Then Exit For
@@ -465,7 +465,7 @@ Public Class cFrameSPC
                             Dim XRF As cXRF = Sample.XRF(0)                 'EngineにはCalibrate()用の値がある
                             Dim Element As cXRFElement = DataSPC.NewElement
                             '結果の出力
-                            Dim Engine As cEngineXRF = Sample.XRF(0).Engine
+                            Dim Engine As cXRFEngine = Sample.XRF(0).Engine
                             ' If no marker is named Fe, Line stays Nothing. The row is then
                             ' dropped by the catch below.
                             Dim Line As cElementMarker = Nothing : For Each L As cElementMarker In Element.Marker
@@ -490,7 +490,7 @@ Public Class cFrameSPC
                 ' folder. Each folder must hold a file named after the folder, for example
                 ' "<root>\A\A.spc".
                 paths = Directory.GetDirectories(IO.Path.GetDirectoryName(IO.Path.GetDirectoryName(Path)))
-                For Each dir In paths
+                For Each dir As String In paths
                     If Wait.Status(IO.Path.GetFileName(dir)) Then Exit For
                     Dim p As String = IO.Path.Combine(dir, IO.Path.GetFileName(dir) + cSpectrum.Extension)
                     Dim Sample As cSpectrum = cDataSPC.Load3(p)
@@ -535,7 +535,7 @@ Public Class cFrameSPC
             Using Wait As New cWait("Auto EDF Conv")
                 Dim paths() As String
                 paths = Directory.GetDirectories(IO.Path.GetDirectoryName(IO.Path.GetDirectoryName(Path)))
-                For Each dir In paths
+                For Each dir As String In paths
                     If Wait.Status(IO.Path.GetFileName(dir)) Then Exit For
                     ' The same folder layout is used here, with one CSV per folder named after
                     ' that folder.
@@ -556,8 +556,8 @@ Public Class cFrameSPC
         Dim str As String = Common.InputBox("例: Ag71,Cu29", "Fe71.33,Cr17.34,Ni9.52,Mn1.81")
         If Not str = "" Then
             Dim Element As cXRFElement = DataSPC.NewElement
-            Dim n1 As cEngineXRF = Spectrum.XRF(0).Engine
-            Dim n2 As cEngineXRF = Spectrum.XRF(0).Engine
+            Dim n1 As cXRFEngine = Spectrum.XRF(0).Engine
+            Dim n2 As cXRFEngine = Spectrum.XRF(0).Engine
             n1.Make4()
             n1.StartFP(Element)
             n1.Start()
@@ -569,14 +569,14 @@ Public Class cFrameSPC
                 Dim name As String = ""
                 Dim value As String = ""
                 SplitElementValue(name, value, sampname)
-                n1.AddPeak(Element.AtomData2(name), CDbl(value) / 100, cEngineXRF.LineMode.Element, False)
+                n1.AddPeak(Element.AtomData2(name), CDbl(value) / 100, cXRFEngine.LineMode.Element, False)
                 n1.Atom(n1.Atom.Count - 1).WeightFP = CDbl(value) / 100
-                n2.AddPeak(Element.AtomData2(name), CDbl(value) / 100, cEngineXRF.LineMode.Element, False)
+                n2.AddPeak(Element.AtomData2(name), CDbl(value) / 100, cXRFEngine.LineMode.Element, False)
                 n2.Atom(n2.Atom.Count - 1).WeightFP = CDbl(value) / 100
             Next
             n1.AtomFlush(Element)
             n2.AtomFlush(Element)
-            Dim Engines() As cEngineXRF = New cEngineXRF() {n1, n2}
+            Dim Engines() As cXRFEngine = New cXRFEngine() {n1, n2}
             n1.CalcFP(True, Engines)
             n2.CalcFP(False, Engines)
             Dim Path As String = WorkPath("Matrix.csv")
@@ -613,18 +613,18 @@ Noline:
         Dim Element As cXRFElement = DataSPC.NewElement
         ' A separate engine computes the fluorescence intensities. Its atoms are added in the same
         ' order as the source engine's, and the rows below pair the two engines by index.
-        Dim n1 As cEngineXRF = Spectrum.XRF(0).Engine.NewEngine2(Spectrum)
+        Dim n1 As cXRFEngine = Spectrum.XRF(0).Engine.NewEngine2(Spectrum)
         n1.Make4()
         n1.StartFP(Element)
         n1.Start()
 
         For Each ato In Spectrum.XRF(0).Engine.Atom
-            n1.AddPeak(Element.Element(ato.AtomIndex), ato.Weight, cEngineXRF.LineMode.Element, False)
+            n1.AddPeak(Element.Element(ato.AtomIndex), ato.Weight, cXRFEngine.LineMode.Element, False)
             n1.Atom(n1.Atom.Count - 1).WeightFP = ato.Weight
         Next
 
         n1.AtomFlush(Element)
-        n1.CalcFP(True, New cEngineXRF() {n1})
+        n1.CalcFP(True, New cXRFEngine() {n1})
         Dim Path As String = WorkPath("Matrix2.csv")
         Using File As cFile = New cFile(Path, OpenMode.Output)
             Dim str As String = "Name"
@@ -723,7 +723,7 @@ Noline2:
             Using Wait As New cWait("Auto MakeRecipe")
 
                 ReDim isElement(mAtom.AtomMax - 1)
-                For Each dir In Directory.GetFiles(IO.Path.GetDirectoryName(Path), "*" + cSpectrum.Extension)
+                For Each dir As String In Directory.GetFiles(IO.Path.GetDirectoryName(Path), "*" + cSpectrum.Extension)
                     Wait.Status(IO.Path.GetFileName(dir))
                     Dim Sample As cSpectrum = cDataSPC.Load3(dir)
                     SampleList.Add(Sample)
@@ -759,7 +759,7 @@ Noline2:
                             Sample.Correct = vrr
                             Sample.Curve = "" 'カーブは保存しない
                             DataSPC.Execute8()
-                            Dim d As String() = mEXM.SeparateDimAtomValue(vrr)
+                            Dim d As String() = mElement2.SeparateDimAtomValue(vrr)
                             For Each peak In Sample.Peak
                                 Dim e As Integer = mAtom.AtomData(peak.Name).Index
                                 ' Only peaks above the "CorrectLevel" threshold (default 0.1) that
@@ -780,7 +780,7 @@ Noline2:
                             Next
                             ' The coefficients are packed back into the correction string. Each
                             ' later sample, and each later pass, starts from this string.
-                            vrr = mEXM.MakeDimAtomValue(d)
+                            vrr = mElement2.MakeDimAtomValue(d)
                         Next
                     Next
                 Next
@@ -828,7 +828,7 @@ Noline2:
     End Function
     Private Sub AutoAnalysisButton7_Action() Handles AutoAnalysisButton7.Action '拡張子をtecからspcへ変更
         Dim List As List(Of String) = GetSubDir(DataPath("*.zaldefen"))
-        For Each item In List
+        For Each item As String In List
             ' A "*.zaldefen" search pattern also returns ".tecx" files, because three-letter extension
             ' patterns match longer extensions. Those files are skipped here, in any letter case.
             ' File.Move throws if the target name already exists.
@@ -909,7 +909,7 @@ Noline2:
         With Paper.GetCanvas(1, 0.0, True)
             Dim Frame As New List(Of cValueItem)
             Frame.Add(New cValueItem("", DataSPC.Path))
-            .FrameBox(, Me.Style.String)
+            .FrameBox(, Style.String)
             .DrawItem(Frame)
         End With
 
@@ -919,14 +919,14 @@ Noline2:
                 Dim Frame As New List(Of cValueItem)
                 Frame.Add(New cValueItem(DataSPC.Sample.Sample, spc.Sample))
                 Frame.Add(New cValueItem(DataSPC.Sample.Comment, spc.Comment))
-                .FrameBox(, Me.Style.String)
+                .FrameBox(, Style.String)
                 .DrawItem(Frame)
             End With
             With .NewCanvas2(0.6, 1.0)
                 Dim Frame As New List(Of cValueItem)
                 Frame.Add(New cValueItem(DataSPC.Sample.Recipe, spc.Recipe))
                 Frame.Add(New cValueItem(DataSPC.Sample.DateTime, spc.DateTime))
-                .FrameBox(, Me.Style.String)
+                .FrameBox(, Style.String)
                 .DrawItem(Frame)
             End With
         End With
@@ -942,14 +942,14 @@ Noline2:
                 Frame.Add(New cValueItem(Measure.Start, spc.StartThetaXRD))
                 Frame.Add(New cValueItem(Measure.Stop, spc.StopThetaXRD))
                 Frame.Add(New cValueItem(Measure.Step, spc.StepThetaXRD))
-                .FrameBox(, Me.Style.String)
+                .FrameBox(, Style.String)
                 .DrawItem(Frame)
             End With
             With .NewCanvas2(0.2, 0.4)
                 Frame = New List(Of cValueItem)
                 Frame.Add(New cValueItem(Measure.Voltage, spc.VoltageXRD))
                 Frame.Add(New cValueItem(Measure.Current, spc.CurrentXRD))
-                .FrameBox(, Me.Style.String)
+                .FrameBox(, Style.String)
                 .DrawItem(Frame)
             End With
             With .NewCanvas2(0.4, 0.6)
@@ -964,7 +964,7 @@ Noline2:
                     Frame.Add(New cValueItem(Measure.FixTime, spc.FixTimeXRD))
                     Frame.Add(New cValueItem(Measure.FixCount, spc.FixCountXRD))
                 End If
-                .FrameBox(, Me.Style.String)
+                .FrameBox(, Style.String)
                 .DrawItem(Frame)
             End With
             With .NewCanvas2(0.6, 0.8)
@@ -972,7 +972,7 @@ Noline2:
                 Frame.Add(New cValueItem(Measure.DSlit, spc.DSlitXRD))
                 Frame.Add(New cValueItem(Measure.SSlit, spc.RSlitXRD))
                 Frame.Add(New cValueItem(Measure.RSlit, spc.SSlitXRD))
-                .FrameBox(, Me.Style.String)
+                .FrameBox(, Style.String)
                 .DrawItem(Frame)
             End With
             With .NewCanvas2(0.8, 1.0)
@@ -980,7 +980,7 @@ Noline2:
                 Frame.Add(New cValueItem(Measure.HighVoltage, spc.HighVoltage))
                 Frame.Add(New cValueItem(Measure.PHALower, spc.PHALower))
                 Frame.Add(New cValueItem(Measure.PHAWindow, spc.PHAWindow))
-                .FrameBox(, Me.Style.String)
+                .FrameBox(, Style.String)
                 .DrawItem(Frame)
             End With
         End With

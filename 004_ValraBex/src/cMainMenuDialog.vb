@@ -77,7 +77,7 @@ Public Class cMainMenuDialog : Inherits cDialog
 		prg.ShowDialog(GetType(cPoleFigureMEA), True, True)
 	End Sub
 	Private Sub NormalAnalysis_Action() Handles NormalAnalysis.Action
-		prg.ShowDialog(GetType(cDataJALRATO), True, True)
+		prg.ShowDialog(GetType(cDataSPC), True, True)
 	End Sub
 	Private Sub PileAnalysis_Action(ByVal Tag As Object) Handles PileAnalysis.Action
 		' Unlike the other items, this skips prg.ShowDialog and shows the pile dialog directly,
@@ -88,7 +88,7 @@ Public Class cMainMenuDialog : Inherits cDialog
 		cProgress.ShowMonitor()
 	End Sub
 	Private Sub XGAging_Action() Handles XGAging.Action
-		prg.ShowDialog(GetType(cXGAgingJALRATO), True, True)
+		prg.ShowDialog(GetType(cXGAgingSPC), True, True)
 	End Sub
 	Private Sub CalibrationXRD_Action() Handles CalibrationXRD.Action
 		prg.ShowDialog(GetType(cCalibrationXRD), True, True)

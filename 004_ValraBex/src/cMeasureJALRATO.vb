@@ -12,6 +12,6 @@ Public Class cMeasureJALRATO : Inherits cData
 	End Sub
 
 	Public Overrides Function DataFrame() As cFrame
-		Return New cMeasureJALRATOFrame(Me)
+		Return New cMeasureSPCFrame(Me)
 	End Function
 End Class

@@ -129,7 +129,7 @@ Public Class cMeasurePHAFrame
             .SetXG(Command, Data.Voltage, Data.Current)
             .SetTheta2(Command, Data.Theta2)
 
-            .SetPHA(Command, Data.HighVoltage, , Data.Window)
+            .SetPHA(Command, Data.HighVoltage, Nothing, Data.Window)
             With Command
                 .ScanPHA = New iScanXRD(Data.LLStart, Data.LLStop, Data.LLStep)
                 .SetTime(.ScanPHA, Data.FixTime)
@@ -211,8 +211,8 @@ Public Class cMeasurePHAFrame
             .SetData("PHA", Data, Data.DataX, Data.DataY, spc.PHA, spc.IntensityXRD)
 
             ' Marker order here fixes Marker2(0) as LL and Marker2(1) as LL + WW.
-            .AddMarker(New cMarker(Val(Data.PHALower), , MarkerMode.MoveX, , True))
-            .AddMarker(New cMarker(Val(Data.PHALower) + Val(Data.PHAWindow), , MarkerMode.MoveX, , True))
+            .AddMarker(New cMarker(Val(Data.PHALower), Nothing, MarkerMode.MoveX, , True))
+            .AddMarker(New cMarker(Val(Data.PHALower) + Val(Data.PHAWindow), Nothing, MarkerMode.MoveX, , True))
         End With
 
         Return Profile

@@ -108,7 +108,7 @@ Public Class cMeasureSCFrame : Inherits cFrame
     End Sub
     Function MakeParam(progress As cProgress) As iMeasureXRD
         With progress
-            Dim Param = .NewMeasure(, .LoadRecipePHA(Data.Recipe))
+            Dim Param = .NewMeasure(Nothing, .LoadRecipePHA(Data.Recipe))
 
             ' If either value is zero, the tube is switched off with both set to 0, as the "0->XG
             ' Off" hint says.

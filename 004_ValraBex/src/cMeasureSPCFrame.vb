@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class cMeasureSPCFrame
     Inherits cFrame
-    Public Data As New cMeasureSPC
+    Public Data As New cMeasureJALRATO
 
     Public WithEvents DataSPC As cDataSPC
     Public Graph As New cGraph
@@ -19,7 +19,7 @@ Public Class cMeasureSPCFrame
         New cAction(Basic.MsgX("解析", "Analysis"), Resource.img.Analysis)
     Public WithEvents Ghost As cAction
 
-    Public Sub New(ByVal Data As cMeasureSPC)
+    Public Sub New(ByVal Data As cMeasureJALRATO)
         'Frame初期化
         MyBase.New(Data, "MeasureSPC", "測定処理", 500, 500, False)
         '変数初期化

@@ -4,7 +4,7 @@ Public Class cPileDialog
 
     Public WithEvents Graph As New cGraph
     Public WithEvents SubGraph As New cGraph     'サブグラフ
-    Public WithEvents Profile As cProfileJALRATO
+    Public WithEvents Profile As cProfileSPC
     Public WithEvents Pile As New List(Of cPile)
     Public SubDataX As New List(Of Double)
     Public SubDataY As New List(Of Double)
@@ -14,7 +14,7 @@ Public Class cPileDialog
     '下随先スライド位置
     Public WithEvents SlideGraph As New cGraph(0, 0, 1, 1)
 
-    Public WithEvents RefProfile As New cProfileJALRATO(New cGraph)         '基準プロファイル
+    Public WithEvents RefProfile As New cProfileSPC(New cGraph)         '基準プロファイル
     Public WithEvents LoadButton As New cAction("読み込み")
     Public WithEvents SaveButton As New cAction("保存")
     Public WithEvents CSVLoadButton As New cAction("CSV読み込み")
@@ -40,7 +40,7 @@ Public Class cPileDialog
         End With
 
         '新しいプロファイルの構築
-        Me.Profile = New cProfileJALRATO(Me.Graph)
+        Me.Profile = New cProfileSPC(Me.Graph)
 
         ' The new profile starts with the reference profile's axis scales. A CSV load can replace
         ' them.
@@ -79,7 +79,7 @@ Public Class cPileDialog
 
     End Sub
 
-    Public Sub Add(ByVal Pile As cPile, ByVal RefGraph As cProfileJALRATO)
+    Public Sub Add(ByVal Pile As cPile, ByVal RefGraph As cProfileSPC)
 
         If isNothing(RefProfile) Then RefProfile = RefGraph
 

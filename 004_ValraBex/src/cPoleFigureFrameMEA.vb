@@ -253,7 +253,7 @@ Public Class cPoleFigureFrameMEA
             GraphData = Data 'グラフ表示用
             'ピークシータセット
             .SetTheta2(XRD, Peak)
-            For Each Item In Data.Data
+            For Each Item As cPoleFigureData In Data.Data
                 ' Stopping leaves before SavePole, so this plane's files are not written.
                 If StopButton.Active = False Then Exit Sub
 
@@ -491,7 +491,7 @@ Public Class cPoleFigureFrameMEA
                 ' rows leave their column off the line.
                 For I As Integer = 0 To Data.Data(0).Value.Count - 1
                     Dim Line As String = Data.Data(0).PoleB(I)
-                    For Each Item In Data.Data
+                    For Each Item As cPoleFigureData In Data.Data
                         If Peak = True Then
                             If I < Item.Value.Count Then
                                 Line = CSV(Line, Item.Value(I))

@@ -209,7 +209,7 @@ Public Class cProfileSPC
     Private Sub Profile_DrawBuild(ByVal Canvas As cCanvas, ByVal Graph As cGraph) Handles MyBase.Draw
         If DataDraw Then
             With Me
-                .DrawFrame(Canvas, Me.ScaleStyle.Scale, Me.ScaleStyle.Scale)
+                .DrawFrame(Canvas, ScaleStyle.Scale, ScaleStyle.Scale)
                 .Graph.DrawLine(Canvas, DataX, DataY)
             End With
         End If

@@ -76,7 +76,7 @@ Public Class cProgram
     End Sub
 
     '------------------------------------------------------------------------------------------------------------------------------------------------------
-    Sub ShowPile(ByVal Graph As cProfileJALRATO, ByVal Name As String)
+    Sub ShowPile(ByVal Graph As cProfileSPC, ByVal Name As String)
 
         Dim Pile As New cPile
         Pile.Name = Name
@@ -238,7 +238,7 @@ Public Class cProgram
             ' Each pass adds the whole list once, so the table holds three shades: as listed, then
             ' lighter (255 stays, anything else becomes 128), then darker (255 becomes 128,
             ' anything else 0). For "0,0,255": 0,0,255 / 128,128,255 / 0,0,128.
-            For Each Text In List
+            For Each Text As String In List
                 Dim Temp = Split(Text, ",")
                 Select Case i
                     Case 1

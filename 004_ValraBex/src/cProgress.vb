@@ -178,7 +178,7 @@ Public Class cProgress
     ''' Before Start, or when Execute is False, this only sends Check and returns Nothing
     ''' without waiting.
     ''' </summary>
-    Public Function Action(ByVal Item As iMeasureXRD, Optional ByVal Execute As Boolean = False) As String
+    Public Function Action(ByVal Item As iMeasureSPC, Optional ByVal Execute As Boolean = False) As String
         If ActiveStart Or Execute Then
             Command(New iCommand(iCommandEnum.Execute, Item))
             Return WaitLoop()

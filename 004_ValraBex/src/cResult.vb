@@ -191,14 +191,14 @@ Public Class cResult : Inherits cData
     ''' Execute1 must run first: it prepares the spectrum and calls Execute8, and Execute2 then
     ''' reads the spectrum's peaks and XRF engines.
     ''' </summary>
-    Sub Execute(ByVal DataJALRATO As cDataJALRATO, ByVal Sample As cSample)
+    Sub Execute(ByVal DataJALRATO As cDataSPC, ByVal Sample As cSample)
 
         Execute1(DataJALRATO, Sample)
         Execute2(DataJALRATO.Spectrum, Sample)
 
     End Sub
 
-    Sub Execute1(ByVal DataJALRATO As cDataJALRATO, ByVal Sample As cSample)
+    Sub Execute1(ByVal DataJALRATO As cDataSPC, ByVal Sample As cSample)
 
         With DataJALRATO.Spectrum
 
@@ -263,7 +263,7 @@ Public Class cResult : Inherits cData
             Target.Main = False
 
             '  検量線を用意
-            Dim E As cEngineXRF = Nothing
+            Dim E As cXRFEngine = Nothing
             Dim XRFItem As cXRF = Nothing
             ' Items with no raw data are skipped. If several items match the name, the last
             ' one wins.

@@ -10,7 +10,7 @@ Public Class cResultValue
         For Each c In Lorbevio.XRF
             If Not (Result.Profile = c.Name) Then Continue For
             Profile = c.Name
-            Dim engine As cEngineXRF = c.Engine
+            Dim engine As cXRFEngine = c.Engine
             Dim energy1 As Double
             Dim energy2 As Double
             ' The element's energy window is converted to channels. For example, channels 100 to
@@ -72,4 +72,12 @@ Public Class cResultValue
     Public Sigma As String
     Public Judge As Integer = cResultCompare.Judge.Invalid
     Public JudgeStandard As String
+End Class
+
+'判定（cResultValue.Judge の値）
+Public Class cResultCompare
+    Public Enum Judge
+        OK = 0
+        Invalid = 3
+    End Enum
 End Class

@@ -34,7 +34,7 @@ Imports System.Xml.Serialization
         Next
         MyBase.Build()
     End Sub
-    <XmlIgnore()> Default Public ReadOnly Property Y(ByVal dx As Double) As Double
+    <XmlIgnore()> Default Public ReadOnly Property Item(ByVal dx As Double) As Double
         Get
             Dim p1, p2, p3, p4 As Double
             If DataY.Count = 0 Then Return 0

@@ -25,7 +25,7 @@ Public Class cSpline3D
         MyBase.Build()
     End Sub
     <Xml.Serialization.XmlIgnore()>
-    Public ReadOnly Property Item(dx As Double, dz As Double) As Double
+    Default Public ReadOnly Property Item(dx As Double, dz As Double) As Double
         Get
             ' Data must not be empty. Below the lowest curve, last and cur both stay Data(0).
             Dim last As cSpline = Data(0)

@@ -42,7 +42,7 @@ Public Class cStore
   ''' Sub-keys take this store's name as prefix: Name "Motor" with Item("Speed") uses key
   ''' "Motor.Speed".
   ''' </summary>
-  Public Property Item(ByVal Name As String, Optional ByVal Data As String = "", Optional ByVal Work As Boolean = False) As String
+  Default Public Property Item(ByVal Name As String, Optional ByVal Data As String = "", Optional ByVal Work As Boolean = False) As String
     Get
       Return GetSystemValue(Me.Name & "." & Name, Data)
     End Get

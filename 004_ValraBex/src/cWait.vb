@@ -33,7 +33,7 @@ Public Class cWait : Implements IDisposable
         StatusBar.Items.Insert(0, Label)
       End If
       If Abort Then
-        Me.Abort = New ToolStripButton([Stop])
+        Me.Abort = New ToolStripButton(Resource.msg.Stop)
         StatusBar.Items.Add(Me.Abort)
       End If
       Form.Show()
@@ -70,7 +70,7 @@ Public Class cWait : Implements IDisposable
   End Function
 
   Private Sub Abort_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Abort.Click
-    If MsgBox(AskStop, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+    If MsgBox(Resource.msg.AskStop, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
       ' The disabled button is the abort flag that Status and Cancel read, and it also blocks a
       ' second click.
       Abort.Enabled = False

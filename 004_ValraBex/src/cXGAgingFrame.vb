@@ -44,7 +44,7 @@ Public Class cXGAgingFrame
     Public Shared Sub CheckXGAging(ByVal Form As Form)
         ' Aging is overdue once more days than XGAgingDay have passed, e.g. 8.5 against 7.
         If Now.Subtract(CDate(mSpectrum.str.XGAgingDate)).TotalDays > mSpectrum.prm.XGAgingDay Then
-            If MsgBox(Resource.msg.askXGAging, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If Common.MsgBox(Resource.msg.askXGAging, MsgBoxStyle.YesNo, Nothing) = MsgBoxResult.Yes Then
                 Execute(Form)
             End If
         End If

@@ -9,9 +9,9 @@ Public Class cXRF : Inherits cData
     ''' Created on first call and cached. Engine_ is excluded from XML, so after loading it is
     ''' created anew on demand.
     ''' </summary>
-    Function Engine() As cEngineXRF
+    Function Engine() As cXRFEngine
         If isNothing(Engine_) Then
-            Engine_ = cEngineXRF.NewEngine(Me)
+            Engine_ = cXRFEngine.NewEngine(Me)
         End If
         Return Engine_
     End Function
@@ -33,7 +33,7 @@ Public Class cXRF : Inherits cData
     End Function
 
     <XmlIgnore>
-    Public Engine_ As cEngineXRF
+    Public Engine_ As cXRFEngine
 
     Public Name As String
     Public Energy As New List(Of Double)
