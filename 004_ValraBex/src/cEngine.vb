@@ -13,8 +13,8 @@ Public Class cEngine
         Dim RegData As String = SystemPath("License.ini")
         MyCode = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\HARDWARE\DESCRIPTION\System\CentralProcessor\0", "ProcessorNameString", "")
         MyCode &= "_" & Environment.MachineName
-        MyCode &= "_" & IO.Directory.GetCreationTime(Environment.GetFolderPath(Environment.SpecialFolder.System))
-        MyCode &= "_" & IO.Directory.GetCreationTime(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles))
+        MyCode &= "_" & IO.Directory.GetCreationTime(Environment.GetFolderPath(Environment.SpecialFolder.System) & IO.Path.DirectorySeparatorChar)
+        MyCode &= "_" & IO.Directory.GetCreationTime(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & IO.Path.DirectorySeparatorChar)
         Code_Md5 = MakeHash(MyCode)
 check_start:
         If (Registry = "") Then Registry = GetIniFileValue("Code", "License", RegData, "")

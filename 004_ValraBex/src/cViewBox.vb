@@ -128,7 +128,18 @@ Public Class cViewBox
     ''' BuildFlag levels: 2 rebuilds the scroll range and the view bitmap, 1 redraws the view bitmap
     ''' through SetupEvent, 0 only redraws the panel layer over it.
     ''' </summary>
+    Private Painting As Boolean
     Private Sub Frame_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
+        ' mono はスクロールバーの変更で描画を同期して呼ぶので、描画中の再入は描かない
+        If Painting Then Exit Sub
+        Painting = True
+        Try
+            Frame_Paint2(e)
+        Finally
+            Painting = False
+        End Try
+    End Sub
+    Private Sub Frame_Paint2(ByVal e As PaintEventArgs)
         Dim gra As cGraphic
         ' Net result is Width - 3 by Height - 3; a 200 x 150 control gives 197 x 147, the same
         ' size CopyBitmap produces.
