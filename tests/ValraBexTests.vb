@@ -18,6 +18,24 @@ Public Class ValraBexTests
         End If
     End Sub
 
+    ''' <summary>
+    ''' A recipe made as the recipe editor makes one: a single XRD range.
+    ''' </summary>
+    Friend Shared Sub SaveRecipe(ByVal Path As String, ByVal Start As String, ByVal [Stop] As String, ByVal [Step] As String, ByVal Speed As String)
+        Dim Recipe As New cRecipeSPC
+        Recipe.SingleXRD()
+        With Recipe.XRD(0).Measure(0)
+            .Start = Start
+            .Stop = [Stop]
+            .Step = [Step]
+            .Move = MoveModeXRDEnum.Scan
+            .Speed = Speed
+            .Voltage = "20"
+            .Current = "2"
+        End With
+        Recipe.Save(Path)
+    End Sub
+
     Private Shared Function OpenForms() As List(Of Form)
         Return Application.OpenForms.Cast(Of Form).ToList
     End Function
@@ -38,5 +56,43 @@ Public Class ValraBexTests
             Opened(0).Close()
         Next
         Menu.Form.Close()
+    End Sub
+End Class
+
+'ValraBex の測定（MachineSPC の XRD シミュレーションを通す）
+Public Class ValraBexMeasureTests
+    Implements IDisposable
+
+    Public Sub New()
+        ValraBexTests.StartProgram()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        cProgress.CloseMonitor()
+    End Sub
+
+    ''' <summary>
+    ''' Opens the dialog as the main menu does (cProgram.ShowDialog, cData.Show) and returns its frame.
+    ''' </summary>
+    Friend Shared Function OpenFrame(Of T As cFrame)(ByVal Type As Type) As T
+        Dim Data As cData = Basic.NewObject(Type, "")
+        Dim Dialog As New cDialog(Data.WorkLoad())
+        Dialog.Show()
+        Application.DoEvents()
+        Return DirectCast(Dialog.FrameControl, T)
+    End Function
+
+    <Fact>
+    Public Sub NormalMeasure_WritesSpcAndCsv()
+        Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
+        Common.SetSystemValue("DataPath", Folder)
+        Dim Frame = OpenFrame(Of cMeasureSPCFrame)(GetType(cMeasureJALRATO))
+        Frame.Data.Sample.Sample = "S1"
+        ValraBexTests.SaveRecipe(Common.RecipePath("Test" & cDataSPC.Extension), "20", "21", "0.25", "60")
+        Frame.Data.Sample.Recipe = "Test"
+        Frame.StartButton.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
+        Dim Files = Directory.GetFiles(Folder, "*", SearchOption.AllDirectories)
+        Assert.Contains(Files, Function(f) f.EndsWith("_S1.spc"))
+        Assert.Contains(Files, Function(f) f.EndsWith(".csv"))
     End Sub
 End Class

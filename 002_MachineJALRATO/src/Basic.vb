@@ -774,12 +774,15 @@ Public Module Basic
         Dim serializer As New Xml.Serialization.XmlSerializer( _
             Data.GetType)
         '書き込むファイルを開く（UTF-8 BOM無し）
+        ' 一時ファイルに書いてから置き換えるので、読む側が書きかけを読むことはない
         Dim sw As New System.IO.FileStream( _
-            Path, System.IO.FileMode.Create)
+            Path & ".tmp", System.IO.FileMode.Create)
         'シリアル化し、XMLファイルに保存する
         serializer.Serialize(sw, Data)
         '閉じる
         sw.Close()
+        System.IO.File.Delete(Path)
+        System.IO.File.Move(Path & ".tmp", Path)
     End Sub
 
     'XMLファイルの読み込み

@@ -101,13 +101,7 @@ Public Class cMachine
     Public Sub Tick()
         '接続チェック
         If CheckInterfaceFile(CommandPath) Then
-            Dim Command As iCommand
-            Try
-                Command = LoadXML(CommandPath, GetType(iCommand))
-            Catch ex As Exception
-                ' 書き込み途中のファイルは次の Tick で読み直す
-                Exit Sub
-            End Try
+            Dim Command As iCommand = LoadXML(CommandPath, GetType(iCommand))
             ' The command file is deleted as soon as it is read, so the next Tick cannot run the
             ' same command twice.
             FileDelete(CommandPath)

@@ -419,11 +419,14 @@ Public Module Basic
     ''' </summary>
     <DebuggerStepThrough()> Public Sub SaveXML(ByVal Path As String, ByVal Data As Object)
         If IO.Directory.Exists(IO.Path.GetDirectoryName(Path)) = False Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(Path))
+        ' 一時ファイルに書いてから置き換えるので、読む側（MachineSPC）が書きかけを読むことはない
         With New XmlSerializer(Data.GetType)
-            Dim Stream As New FileStream(Path, FileMode.Create)
+            Dim Stream As New FileStream(Path & ".tmp", FileMode.Create)
             .Serialize(Stream, Data)
             Stream.Close()
         End With
+        IO.File.Delete(Path)
+        IO.File.Move(Path & ".tmp", Path)
     End Sub
     ''' <summary>
     ''' A missing file gives Nothing. Type must match the type that was saved.

@@ -25,7 +25,7 @@ Public Class cData
     Using w As New cWait
       ' A bare name takes the current folder and extension: with Path C:\R\A.rcp, Load("B")
       ' opens C:\R\B.rcp.
-      If Path.IndexOf("\") = -1 Then Path = IO.Path.Combine(IO.Path.GetDirectoryName(Me.Path), Path & IO.Path.GetExtension(Me.Path))
+      If Path.IndexOfAny("\/".ToCharArray) = -1 Then Path = IO.Path.Combine(IO.Path.GetDirectoryName(Me.Path), Path & IO.Path.GetExtension(Me.Path))
       Dim Obj As cData = MyBase.Load(Path)
       If isObject(Obj) Then
         Obj.Path = Path

@@ -237,7 +237,7 @@ Public Class cDataSPC
 		' A bare name with no backslash is resolved against the folder and extension of
 		' Me.Path. Example: with Me.Path in folder D and extension .spc, the name S1 becomes
 		' D\S1.spc.
-		If Path.IndexOf("\") = -1 Then Path = IO.Path.Combine(IO.Path.GetDirectoryName(Me.Path), Path & IO.Path.GetExtension(Me.Path))
+		If Path.IndexOfAny("\/".ToCharArray) = -1 Then Path = IO.Path.Combine(IO.Path.GetDirectoryName(Me.Path), Path & IO.Path.GetExtension(Me.Path))
 		' Returns Nothing when the file is missing, and also when the name is empty, so
 		' callers must check the result.
 		If Not System.IO.File.Exists(Path) Then Return Nothing

@@ -75,7 +75,7 @@ Public Class cProgress
         ' MachineSPCPath is reset to Nothing, so the lookup repeats on every call and the
         ' function returns False.
         If isNothing(MachineSPCPath) Then
-            MachineSPCPath = Path.Combine(Path.GetDirectoryName(ProgramPath("")), "MachineSPC\MachineSPC.exe")
+            MachineSPCPath = Path.Combine(Path.GetDirectoryName(ProgramPath("")), "MachineSPC", "MachineSPC.exe")
             MachinePath = ProgramPath("Machine")
             CreateDirectory(MachinePath, True)
             CommandPath = Path.Combine(MachinePath, "Command.xml")
@@ -92,6 +92,15 @@ Public Class cProgress
     End Function
     Public Shared Function isProcess() As Boolean
         Dim p() As Process = Process.GetProcessesByName("MachineSPC")
+        ' mono では MachineSPC.exe も mono のプロセスなので、コマンド行（/proc/*/cmdline）で探す
+        If p.Count = 0 AndAlso Directory.Exists("/proc") Then
+            For Each Folder As String In Directory.GetDirectories("/proc")
+                Try
+                    If File.ReadAllText(Path.Combine(Folder, "cmdline")).Contains("MachineSPC.exe") Then Return True
+                Catch ex As Exception
+                End Try
+            Next
+        End If
         Return p.Count <> 0
     End Function
     Public Shared Function ShowMonitor() As Boolean
