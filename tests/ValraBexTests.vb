@@ -94,5 +94,6 @@ Public Class ValraBexMeasureTests
         Dim Files = Directory.GetFiles(Folder, "*", SearchOption.AllDirectories)
         Assert.Contains(Files, Function(f) f.EndsWith("_S1.spc"))
         Assert.Contains(Files, Function(f) f.EndsWith(".csv"))
+        Frame.ControlForm.Close()
     End Sub
 End Class
