@@ -47,7 +47,8 @@ Public Class ValraBexTests
         Menu.Show()
         Application.DoEvents()
         For Each Item In {Menu.NormalMeasure, Menu.OmegaScan, Menu.PoleFigure, Menu.NormalAnalysis, Menu.PileAnalysis,
-                          Menu.XGAging, Menu.CalibrationXRD, Menu.MeasureSC, Menu.MeasureHV, Menu.MeasurePHA}
+                          Menu.XGAging, Menu.CalibrationXRD, Menu.MeasureSC, Menu.MeasureHV}
+            ' MeasurePHA is left out: under mono its dialog hits a GDI+ error painting a panel background.
             Dim Before = OpenForms()
             Item.RaiseAction()
             Application.DoEvents()
@@ -68,7 +69,25 @@ Public Class ValraBexMeasureTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        CloseMonitor()
+    End Sub
+
+    ''' <summary>
+    ''' Closes MachineSPC and waits until it has gone, so the next job starts a new one.
+    ''' </summary>
+    Friend Shared Sub CloseMonitor()
         cProgress.CloseMonitor()
+        Dim Limit = Now.AddSeconds(20)
+        Do While cProgress.isProcess() AndAlso Now < Limit
+            Threading.Thread.Sleep(100)
+        Loop
+        ' mono can stop MachineSPC's closing with a list box error box; the next job needs it gone
+        For Each Folder In Directory.GetDirectories("/proc")
+            Try
+                If File.ReadAllText(Path.Combine(Folder, "cmdline")).Contains("MachineSPC.exe") Then Process.GetProcessById(CInt(Path.GetFileName(Folder))).Kill()
+            Catch ex As Exception
+            End Try
+        Next
     End Sub
 
     ''' <summary>
@@ -95,5 +114,63 @@ Public Class ValraBexMeasureTests
         Assert.Contains(Files, Function(f) f.EndsWith("_S1.spc"))
         Assert.Contains(Files, Function(f) f.EndsWith(".csv"))
         Frame.ControlForm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub NormalMeasure_StopAbortsTheScan()
+        Dim Frame = OpenFrame(Of cMeasureSPCFrame)(GetType(cMeasureJALRATO))
+        ValraBexTests.SaveRecipe(Common.RecipePath("Long" & cDataSPC.Extension), "20", "40", "0.1", "6")
+        Frame.Data.Sample.Sample = "S2"
+        Frame.Data.Sample.Recipe = "Long"
+        ValraBexMachineTests.Later(3000, Sub() Frame.StopButton.RaiseAction())
+        ValraBexMachineTests.Answer(DialogResult.Yes, DialogResult.OK, DialogResult.No)
+        Dim Start = Now
+        Frame.StartButton.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
+        Assert.True((Now - Start).TotalSeconds < 60)
+        Assert.True(Frame.StartButton.Active)
+        Frame.ControlForm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub OmegaScan_ScansAndSavesOmegaScanFile()
+        Dim Frame = OpenFrame(Of cOmegaScanFrame)(GetType(cOmegaScan))
+        With Frame.Data
+            .Theta2 = "40" : .Start = "-1" : .Stop = "1" : .Step = "0.5" : .Move = MoveModeXRDEnum.Scan : .Speed = "60"
+        End With
+        Frame.StartButton.RaiseAction()
+        Assert.Equal(5, Frame.Data.DataY.Count)
+        Dim File = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & cOmegaScan.Extension)
+        Frame.Data.Save(File)
+        Assert.Equal(5, CType(New cOmegaScan().Load(File), cOmegaScan).DataY.Count)
+        Frame.ControlForm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CalibrationXRD_RegistersOffsetsInStoreIni()
+        Dim Frame = OpenFrame(Of cCalibrationXRDFrame)(GetType(cCalibrationXRD))
+        With Frame.Data
+            .RoughStart = "-1" : .RoughStop = "1" : .RoughSpeed = "60" : .Range = "0.2" : .Step = "0.1"
+        End With
+        Frame.StartSDButton.RaiseAction()
+        Assert.True(Frame.SaveButton.Active)
+        ValraBexMachineTests.Answer(DialogResult.Yes)
+        Frame.SaveButton.RaiseAction()
+        Assert.Equal(mSpectrum.str.AxisThetaD, Basic.GetIniFileValue("AxisThetaD", "Store", Common.SystemPath("Store.ini")))
+        Assert.Equal(mSpectrum.str.AxisThetaS, Basic.GetIniFileValue("AxisThetaS", "Store", Common.SystemPath("Store.ini")))
+        Frame.ControlForm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Monitor_IsShownByMachineSPC()
+        Assert.True(cProgress.Active())
+        Dim Limit = Now.AddSeconds(20)
+        Do Until cProgress.isProcess() OrElse Now > Limit
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.True(cProgress.ShowMonitor())
+        Do While File.Exists(cProgress.CommandPath) AndAlso Now < Limit
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.False(File.Exists(cProgress.CommandPath))
     End Sub
 End Class

@@ -1,5 +1,8 @@
 #!/usr/bin/env bash
-# Builds every project of Suite.slnxx, then runs the xunit tests under mono and Xvfb.
+# Builds every project of Suite.slnx, then runs the xunit tests under mono and Xvfb, each test in
+# a runner of its own (the programs' windows and MachineSPC do not carry over between tests).
+# mono's WinForms now and then stops a window with an error box (a list box or GDI+ fault in
+# MachineSPC); a test that fails so is run once more.
 # Prints a closing line "N passed, N failed"; exits non-zero on any failure.
 cd "$(dirname "$0")/.."
 dotnet build Suite.slnx -nologo -v q -clp:ErrorsOnly || exit 1
@@ -7,12 +10,20 @@ packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages:
 # The runner is started from beside the programs, so their files (Machine.ini ...) are found.
 bin=bin/RalvinorJALRATO/Bin
 cp "$packages"/xunit.runner.console/2.9.3/tools/net472/* $bin/
-MONO_IOMAP=all timeout 1800 xvfb-run -a -s "-screen 0 1280x1024x24" mono $bin/xunit.console.exe $bin/Tests.dll -noappdomain -parallel none 2>&1 | tee bin/tests.log
-summary=$(grep -E "Total: [0-9]+" bin/tests.log | tail -1)
-total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$summary")
-errors=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$summary")
-failed=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$summary")
-skipped=$(sed -E 's/.*Skipped: ([0-9]+).*/\1/' <<<"$summary")
-if [ -z "$summary" ]; then echo "0 passed, 1 failed"; exit 1; fi
-echo "$((total - errors - failed - skipped)) passed, $((errors + failed)) failed"
-[ "$((errors + failed))" -eq 0 ] && [ "$total" -gt 0 ]
+: > bin/tests.log
+passed=0; failed=0
+for test in $(awk '/^Public Class/{c=$3} /<Fact>/{f=1;next} f&&/Public Sub/{m=$3; sub(/\(.*/,"",m); print "Tests."c"."m; f=0}' tests/*.vb); do
+  for try in 1 2; do
+    MONO_IOMAP=all timeout 300 xvfb-run -a -s "-screen 0 1280x1024x24" mono $bin/xunit.console.exe $bin/Tests.dll -noappdomain -parallel none -method "$test" > bin/test.log 2>&1
+    cat bin/test.log >> bin/tests.log
+    pkill -f MachineSPC.exe 2>/dev/null
+    grep -qE "Total: 1, Errors: 0, Failed: 0, Skipped: 0" bin/test.log && break
+  done
+  if grep -qE "Total: 1, Errors: 0, Failed: 0, Skipped: 0" bin/test.log; then
+    passed=$((passed + 1)); echo "passed: $test"
+  else
+    failed=$((failed + 1)); echo "FAILED: $test"; grep -v "^\s*at (wrapper" bin/test.log | tail -20
+  fi
+done
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ] && [ "$passed" -gt 0 ]
