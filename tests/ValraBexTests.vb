@@ -47,8 +47,7 @@ Public Class ValraBexTests
         Menu.Show()
         Application.DoEvents()
         For Each Item In {Menu.NormalMeasure, Menu.OmegaScan, Menu.PoleFigure, Menu.NormalAnalysis, Menu.PileAnalysis,
-                          Menu.XGAging, Menu.CalibrationXRD, Menu.MeasureSC, Menu.MeasureHV}
-            ' MeasurePHA is left out: under mono its dialog hits a GDI+ error painting a panel background.
+                          Menu.XGAging, Menu.CalibrationXRD, Menu.MeasureSC, Menu.MeasureHV, Menu.MeasurePHA}
             Dim Before = OpenForms()
             Item.RaiseAction()
             Application.DoEvents()

@@ -461,9 +461,10 @@ Public Class cDialog
 
         Select Case Form.FormBorderStyle
             ' Client width and height are stored. NewMaster reads them back into KeepX and KeepY.
+            ' mono gives a negative client size for a form closed before its layout; 0 is stored then.
             Case FormBorderStyle.Sizable, FormBorderStyle.SizableToolWindow
-                T("FormWidth", "", True) = Form.ClientSize.Width
-                T("FormHeight", "", True) = Form.ClientSize.Height
+                T("FormWidth", "", True) = Math.Max(0, Form.ClientSize.Width)
+                T("FormHeight", "", True) = Math.Max(0, Form.ClientSize.Height)
         End Select
 
         T = Nothing
