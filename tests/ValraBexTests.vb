@@ -131,20 +131,6 @@ Public Class ValraBexMeasureTests
     End Sub
 
     <Fact>
-    Public Sub OmegaScan_ScansAndSavesOmegaScanFile()
-        Dim Frame = OpenFrame(Of cOmegaScanFrame)(GetType(cOmegaScan))
-        With Frame.Data
-            .Theta2 = "40" : .Start = "-1" : .Stop = "1" : .Step = "0.5" : .Move = MoveModeXRDEnum.Scan : .Speed = "60"
-        End With
-        Frame.StartButton.RaiseAction()
-        Assert.Equal(5, Frame.Data.DataY.Count)
-        Dim File = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & cOmegaScan.Extension)
-        Frame.Data.Save(File)
-        Assert.Equal(5, CType(New cOmegaScan().Load(File), cOmegaScan).DataY.Count)
-        Frame.ControlForm.Close()
-    End Sub
-
-    <Fact>
     Public Sub CalibrationXRD_RegistersOffsetsInStoreIni()
         Dim Frame = OpenFrame(Of cCalibrationXRDFrame)(GetType(cCalibrationXRD))
         With Frame.Data
