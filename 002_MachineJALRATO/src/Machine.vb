@@ -144,6 +144,9 @@ Public Class cMachine
             Case iCommandEnum.Execute
                 Sequence.Cancel = False
                 Sequence.Result.Result = iResult.enmResult.Working
+                ' A Busy poll before the timer starts the measurement must not see the last data.
+                Sequence.Result.ResultXRD = Nothing
+                Sequence.Result.ResultXRF = Nothing
 
                 ' The measurement is started from the timer so that Action can return and write a
                 ' Succeed result at once. Until the measurement ends, RequestResult reports
