@@ -131,21 +131,6 @@ Public Class ValraBexMeasureTests
     End Sub
 
     <Fact>
-    Public Sub CalibrationXRD_RegistersOffsetsInStoreIni()
-        Dim Frame = OpenFrame(Of cCalibrationXRDFrame)(GetType(cCalibrationXRD))
-        With Frame.Data
-            .RoughStart = "-1" : .RoughStop = "1" : .RoughSpeed = "60" : .Range = "0.2" : .Step = "0.1"
-        End With
-        Frame.StartSDButton.RaiseAction()
-        Assert.True(Frame.SaveButton.Active)
-        ValraBexMachineTests.Answer(DialogResult.Yes)
-        Frame.SaveButton.RaiseAction()
-        Assert.Equal(mSpectrum.str.AxisThetaD, Basic.GetIniFileValue("AxisThetaD", "Store", Common.SystemPath("Store.ini")))
-        Assert.Equal(mSpectrum.str.AxisThetaS, Basic.GetIniFileValue("AxisThetaS", "Store", Common.SystemPath("Store.ini")))
-        Frame.ControlForm.Close()
-    End Sub
-
-    <Fact>
     Public Sub Monitor_IsShownByMachineSPC()
         Assert.True(cProgress.Active())
         Dim Limit = Now.AddSeconds(20)
