@@ -77,4 +77,25 @@ Public Class MachineSPCTests
         Assert.Equal(5, Result.ResultXRD.Data.Count)
         Assert.Equal(16.0, Machine.ThetaDMotor.Position, 3)
     End Sub
+
+    <Fact>
+    Public Sub MaintenanceEDF_MCAUpdateWritesSpectrum()
+        Dim Form As New MaintenanceEDF With {.Machine = New cMachineEDF With {.DebugMode = True}}
+        Form.Machine.Start()
+        Form.Show()
+        File.Delete(Basic.WorkPath("MCA.csv"))
+        Form.MeasureTime.Text = "1"
+        Form.MCAStartButton.PerformClick()
+        Assert.True(Form.UpdateCheck.Checked)
+        Dim Limit = Now.AddSeconds(20)
+        While Form.UpdateCheck.Checked AndAlso Now < Limit
+            Application.DoEvents()
+        End While
+        Assert.False(Form.UpdateCheck.Checked)
+        Dim Counts = File.ReadAllLines(Basic.WorkPath("MCA.csv")).Select(Function(x) CInt(x)).ToArray()
+        Assert.Equal(1024, Counts.Length)
+        Assert.Equal(Counts.Max(), Counts(512))
+        Assert.True(Counts(512) > Counts(0))
+        Form.Close()
+    End Sub
 End Class

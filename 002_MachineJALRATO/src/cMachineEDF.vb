@@ -396,7 +396,14 @@ Exit_Loop:
         Return CalcDeadRate2(Live, Real)
     End Function
     Function MCARead(ByVal MCA As cMCA, ByVal Flag As Boolean) As Boolean3
-        If DebugMode Then Return Boolean3.False
+        If DebugMode Then
+            ' デバッグモードでは装置の代わりに cMachineXRF と同じ模擬スペクトルを返す
+            Dim d = Now().Subtract(MCA.DateTime).TotalSeconds
+            MCA.LiveTime = d : MCA.RealTime = d + 2
+            MCA.Data = New Int32(1023) {}
+            For c As Integer = 0 To 1023 : MCA.Data(c) = SingleGauss(c, 512, 512) * 10000 * d : Next
+            Return IIf(d < MCA.MeasureTime, Boolean3.True, Boolean3.False)
+        End If
         Dim Voltage As Double, Current As Double
         GetXG(Voltage, Current)
         With MCA
