@@ -131,6 +131,35 @@ Public Class ValraBexMeasureTests
     End Sub
 
     <Fact>
+    Public Sub OmegaScan_ScansAndSavesOmegaScanFile()
+        Dim Frame = OpenFrame(Of cOmegaScanFrame)(GetType(cOmegaScan))
+        With Frame.Data
+            .Theta2 = "40" : .Start = "-1" : .Stop = "1" : .Step = "0.5" : .Move = MoveModeXRDEnum.Scan : .Speed = "60"
+        End With
+        Frame.StartButton.RaiseAction()
+        Assert.Equal(5, Frame.Data.DataY.Count)
+        Dim File = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & cOmegaScan.Extension)
+        Frame.Data.Save(File)
+        Assert.Equal(5, CType(New cOmegaScan().Load(File), cOmegaScan).DataY.Count)
+        Frame.ControlForm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CalibrationXRD_RegistersOffsetsInStoreIni()
+        Dim Frame = OpenFrame(Of cCalibrationXRDFrame)(GetType(cCalibrationXRD))
+        With Frame.Data
+            .RoughStart = "-1" : .RoughStop = "1" : .RoughSpeed = "60" : .Range = "0.2" : .Step = "0.1"
+        End With
+        Frame.StartSDButton.RaiseAction()
+        Assert.True(Frame.SaveButton.Active)
+        ValraBexMachineTests.Answer(DialogResult.Yes)
+        Frame.SaveButton.RaiseAction()
+        Assert.Equal(mSpectrum.str.AxisThetaD, Basic.GetIniFileValue("AxisThetaD", "Store", Common.SystemPath("Store.ini")))
+        Assert.Equal(mSpectrum.str.AxisThetaS, Basic.GetIniFileValue("AxisThetaS", "Store", Common.SystemPath("Store.ini")))
+        Frame.ControlForm.Close()
+    End Sub
+
+    <Fact>
     Public Sub Monitor_IsShownByMachineSPC()
         Assert.True(cProgress.Active())
         Dim Limit = Now.AddSeconds(20)

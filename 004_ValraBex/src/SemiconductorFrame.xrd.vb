@@ -165,6 +165,9 @@ Public Class cOmegaScanFrame
             ' Timing is derived from the TS scan only. TD has the same step count because its
             ' range and step are the same size.
             .SetTime(MeasureXRD, MeasureXRD.ScanTS, Data.Move, Data.FixTime, Data.FixCount)
+            ' ReadyData widened the range by half a step at each end, so the point count is
+            ' taken from DataX, as cProgress.MeasureXRD does for a scan.
+            MeasureXRD.Count = Data.DataX.Count
             .Action(MeasureXRD, "", Data.DataX, Data.DataY)
         End With
     End Sub

@@ -209,6 +209,9 @@ Public Class cCalibrationXRDFrame
                     .ScanTD = New iScanXRD(-Start, -[Stop], [Step], Speed)
                     .SetTime(.ScanTS, Data.FixTime)
             End Select
+            ' The rough scan's range is widened by half a step at each end (ReadyData), so the
+            ' point count is taken from DataX.
+            .Count = Data.DataX.Count
         End With
     End Sub
 #End Region
