@@ -160,6 +160,28 @@ Public Class ValraBexMeasureTests
     End Sub
 
     <Fact>
+    Public Sub PoleFigure_ScansAndWritesSpkAndCsv()
+        Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
+        Common.SetSystemValue("DataPath", Folder)
+        Dim Frame = OpenFrame(Of cPoleFigureFrameMEA)(GetType(cPoleFigureMEA))
+        With Frame.Data
+            .Sample = "P1" : .StartA = "0" : .StopA = "15" : .StepA = "15" : .StartB = "0" : .StopB = "20" : .StepB = "5" : .SpeedB = "360"
+            .List.Clear()
+            .List.Add(New cPoleFigure With {.HKL = "111", .Peak = "38", .BG = "30"})
+        End With
+        ' mono opens no .png by file association: the error box after Contour.png is answered
+        ValraBexMachineTests.Answer(DialogResult.OK)
+        Frame.StartSampleButton.RaiseAction()
+        Dim Files = Directory.GetFiles(Folder, "*", SearchOption.AllDirectories)
+        Assert.Contains(Files, Function(f) f.EndsWith("111.spk"))
+        Assert.Contains(Files, Function(f) f.EndsWith("111.sbg"))
+        Assert.Contains(Files, Function(f) f.EndsWith("Contour.png"))
+        Dim Csv = File.ReadAllLines(Files.Single(Function(f) f.EndsWith("111_spk.csv")))
+        Assert.Equal(4 + 4, Csv.Length)
+        Frame.ControlForm.Close()
+    End Sub
+
+    <Fact>
     Public Sub Monitor_IsShownByMachineSPC()
         Assert.True(cProgress.Active())
         Dim Limit = Now.AddSeconds(20)
