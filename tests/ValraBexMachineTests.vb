@@ -59,7 +59,7 @@ Public Class ValraBexMachineTests
     End Sub
 
     <Fact>
-    Public Sub MeasurePHA_ScansLowerLevel()
+    Public Sub MeasurePHA_ScansLowerLevelAndRegistersMasterPha()
         Dim Frame = ValraBexMeasureTests.OpenFrame(Of cMeasurePHAFrame)(GetType(cMeasurePHA))
         With Frame.Data
             .LLStart = "0.5" : .LLStop = "1.0" : .LLStep = "0.1" : .FixTime = "0.1"
@@ -67,6 +67,12 @@ Public Class ValraBexMachineTests
         Frame.StartButton.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
         Assert.Equal(6, Frame.Data.DataY.Count)
         Assert.True(Frame.Data.DataY.All(Function(y) y > 0))
+        Assert.True(Frame.RegistryButton.Active)
+        Answer(DialogResult.Yes)
+        Frame.RegistryButton.RaiseAction()
+        Assert.Equal(Frame.Data.PHALower, cRecipePHA.LoadMasterRecipePHA().PHALower)
+        Assert.Equal(Frame.Data.PHAWindow, cRecipePHA.LoadMasterRecipePHA().PHAWindow)
+        Assert.NotEmpty(Directory.GetFiles(Common.RecipePath("PHA\History"), "*_PHA.pha"))
     End Sub
 
     <Fact>
@@ -81,5 +87,17 @@ Public Class ValraBexMachineTests
         Frame.StartButton.RaiseAction()
         Assert.True((Now - Start).TotalSeconds >= 120)
         Assert.True(Frame.StartButton.Active)
+    End Sub
+
+    <Fact>
+    Public Sub MeasureSC_CountsUntilStopAndLogsCounterCsv()
+        Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
+        Common.SetSystemValue("DataPath", Folder)
+        Dim Frame = ValraBexMeasureTests.OpenFrame(Of cMeasureSCFrame)(GetType(cMeasureSC))
+        Frame.LogButton.Value = True
+        Later(3000, Sub() Frame.StopButton.RaiseAction())
+        Frame.StartButton.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
+        Assert.True(Frame.ValueData.Count >= 2)
+        Assert.Equal(Frame.ValueData.Count, File.ReadAllLines(Path.Combine(Folder, "Counter.csv")).Length)
     End Sub
 End Class

@@ -16,6 +16,8 @@ cp bin/MachineSPC/USBCamera.exe* $bin/
 passed=0; failed=0
 for test in $(awk '/^Public Class/{c=$3} /<Fact>/{f=1;next} f&&/Public Sub/{m=$3; sub(/\(.*/,"",m); print "Tests."c"."m; f=0}' tests/*.vb); do
   for try in 1 2; do
+    # Window places that a dialog closed before its first paint stored would shrink the next one
+    rm -f bin/RalvinorJALRATO/Work/Form.ini
     PATH="$PWD/$bin:$PATH" MONO_IOMAP=all timeout 300 xvfb-run -a -s "-screen 0 1280x1024x24" mono $bin/xunit.console.exe $bin/Tests.dll -noappdomain -parallel none -method "$test" > bin/test.log 2>&1
     cat bin/test.log >> bin/tests.log
     pkill -f 'MachineSPC.exe|USBCamera.exe|Explorer.exe' 2>/dev/null
