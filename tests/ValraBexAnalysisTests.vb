@@ -1,0 +1,80 @@
+Imports ValraBex
+
+'ValraBex の解析（XRD / XRF / 重ね合わせ / コマンド行）
+Public Class ValraBexAnalysisTests
+    Public Sub New()
+        ValraBexTests.StartProgram()
+    End Sub
+
+    ''' <summary>
+    ''' An XRD CSV as cDataSPC.LoadXRD reads it: two Gaussian peaks on a flat background.
+    ''' </summary>
+    Friend Shared Function SaveProfileCSV(ByVal Recipe As String) As String
+        Dim Path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".csv")
+        Dim Lines As New List(Of String) From {"Sample,A1", "Recipe," & Recipe, "DateTime,2026/12/15 10:20:30", "Start,20", "Stop,60", "Step,0.02"}
+        For i = 0 To 2000
+            Dim x = 20 + i * 0.02
+            Lines.Add("," & x.ToString("0.00") & "," & CInt(100 + 5000 * Math.Exp(-((x - 28.44) / 0.1) ^ 2) + 2000 * Math.Exp(-((x - 47.3) / 0.1) ^ 2)))
+        Next
+        IO.File.WriteAllLines(Path, Lines)
+        Return Path
+    End Function
+
+    ''' <summary>
+    ''' A recipe with the analysis and identification conditions the recipe editor sets.
+    ''' </summary>
+    Friend Shared Sub SaveAnalysisRecipe(ByVal Name As String)
+        Dim Recipe As New cRecipeSPC
+        Recipe.SingleXRD()
+        Recipe.XRD(0).Analysis = New cAnalysisXRD With {.SMPoint = "5", .SMNumber = "1", .BGPoint = "21", .BGNumber = "20", .Ka2Width = "0", .Ka2Ratio = "0", .AutoMarkerLevel = "20", .CurveA = "0", .CurveB = "0", .CurveC = "0"}
+        Recipe.XRD(0).Identify = New cIdentifyXRD
+        Recipe.XRD(0).Identify.List.Add(New cIdentifyItemXRD With {.HKL = "111", .Theta2 = "28.44"})
+        Recipe.XRD(0).Identify.List.Add(New cIdentifyItemXRD With {.HKL = "220", .Theta2 = "47.30"})
+        Recipe.Save(Common.RecipePath(Name & cDataSPC.Extension))
+    End Sub
+
+    <Fact>
+    Public Sub ShowAnalysisAutoSave_FindsIdentifiesAndSavesPeaks()
+        Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
+        Common.SetSystemValue("DataPath", Folder)
+        SaveAnalysisRecipe("Si")
+        ' Ralvinor.Main の /ShowAnalysis <file> /AutoSave /AutoClose と同じ手順
+        Dim dat = cDataSPC.LoadXRD(SaveProfileCSV("Si"))
+        Dim rec As cDataSPC = dat.Load(Common.RecipePath(dat.Sample.Recipe & cDataSPC.Extension))
+        dat.XRD(0).Analysis = rec.XRD(0).Analysis
+        dat.XRD(0).Identify = rec.XRD(0).Identify
+        dat.Execute()
+        Dim Peaks = dat.XRD(0).Peak
+        Assert.Equal({"111", "220"}, Peaks.Select(Function(p) p.Memo).ToArray())
+        Assert.Equal(28.44, Val(Peaks(0).DataX), 2)
+        Assert.Equal(47.3, Val(Peaks(1).DataX), 2)
+        dat.AutoSave(-1)
+        Dim Files = Directory.GetFiles(Folder, "*", SearchOption.AllDirectories)
+        Assert.Contains(Files, Function(f) f.EndsWith("20261215_102030_A1.spc"))
+        Assert.Contains(Files, Function(f) f.EndsWith(".csv"))
+    End Sub
+
+    <Fact>
+    Public Sub Pile_NormalisedDifferenceOfTwoCsvProfiles()
+        Dim Csv = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".csv")
+        File.WriteAllLines(Csv, {"ListX,2θ,deg", "ListY,Int,cps", "List,A,B", "10,100,50", "11,400,200", "12,200,100"})
+        Dim Dialog As New cPileDialog
+        Dialog.Show(Nothing)
+        Dialog.LoadCSVFile(Csv)
+        Dialog.Build3()
+        Dialog.SetList()
+        Assert.Equal({"A", "B"}, Dialog.Pile.Select(Function(p) p.Name).ToArray())
+        Dialog.Normal(10, 12)
+        Assert.Equal(2.0, Dialog.Pile(1).Standard)
+        Dialog.ShowStandard.Value = True
+        Dialog.Build3(False)
+        Dialog.ShowSub.Value = True
+        Assert.Equal({0.0, 0.0, 0.0}, Dialog.SubDataY.ToArray())
+        Dialog.ShowStandard.Value = False
+        Dialog.Build3(False)
+        Dialog.ShowSub.Value = False
+        Dialog.ShowSub.Value = True
+        Assert.Equal({50.0, 200.0, 100.0}, Dialog.SubDataY.ToArray())
+        Dialog.Form.Close()
+    End Sub
+End Class
