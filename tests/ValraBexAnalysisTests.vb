@@ -11,7 +11,7 @@ Public Class ValraBexAnalysisTests
     ''' </summary>
     Friend Shared Function SaveProfileCSV(ByVal Recipe As String) As String
         Dim Path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".csv")
-        Dim Lines As New List(Of String) From {"Sample,A1", "Recipe," & Recipe, "DateTime,2026/12/15 10:20:30", "Start,20", "Stop,60", "Step,0.02"}
+        Dim Lines As New List(Of String) From {"Sample,A1", "Recipe," & Recipe, "DateTime," & Now.ToString("yyyy/MM/dd HH:mm:ss"), "Start,20", "Stop,60", "Step,0.02"}
         For i = 0 To 2000
             Dim x = 20 + i * 0.02
             Lines.Add("," & x.ToString("0.00") & "," & CInt(100 + 5000 * Math.Exp(-((x - 28.44) / 0.1) ^ 2) + 2000 * Math.Exp(-((x - 47.3) / 0.1) ^ 2)))
@@ -50,8 +50,13 @@ Public Class ValraBexAnalysisTests
         Assert.Equal(47.3, Val(Peaks(1).DataX), 2)
         dat.AutoSave(-1)
         Dim Files = Directory.GetFiles(Folder, "*", SearchOption.AllDirectories)
-        Assert.Contains(Files, Function(f) f.EndsWith("20261215_102030_A1.spc"))
+        Assert.Contains(Files, Function(f) f.EndsWith("_A1.spc"))
         Assert.Contains(Files, Function(f) f.EndsWith(".csv"))
+        ' 登録した結果は今日のデータベース一覧に出る
+        Dim Menu As New cMainMenuDialog
+        Menu.DatabaseToday.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
+        Assert.Contains(dat.Path, Ralvinor.prg.DataBaseForm.ListPath)
+        Ralvinor.prg.DataBaseForm.Form.Close()
     End Sub
 
     <Fact>

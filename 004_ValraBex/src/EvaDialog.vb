@@ -51,6 +51,8 @@ Public Class cDataBaseDialog
             .Item(PrintButton)
             .Item(SqueezeButton)
         End With
+        ' LoadData shows the OK/NG count in the status bar
+        StatusBar()
 
         LoadData(DateTime1, DateTime2)
         If SqueezeFlag Then ShowSqueeze(Resource.msg.Squeeze)

@@ -389,7 +389,7 @@ Public Class cDataSPC
 		Me.Save(Path)										'ファイルセーブ
 
 		' Saving comes first so that Me.Path holds the new file when the database record is
-		' written. SaveDataBase is empty here, and derived classes supply the record.
+		' written.
 		Me.SaveDataBase()
 		Ralvinor.prg.UpdateDatabase()							'データ総数計算のため、更新
 	End Sub
@@ -757,7 +757,8 @@ Public Class cDataSPC
 	'登録
 	'*******************************************************************************
 	Public Overridable Sub SaveDataBase(Optional ByVal Replace As Boolean = False)
-
+		' XRD データは XRD の項目で、それ以外は XRF の項目で登録する
+		If Me.Spectrum.XRD.Count <> 0 Then SaveDataBaseXRD(Replace) Else SaveDataBaseXRF(Replace)
 	End Sub
 
 	'========================================================

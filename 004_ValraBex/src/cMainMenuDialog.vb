@@ -34,6 +34,17 @@ Public Class cMainMenuDialog : Inherits cDialog
 	Public Sub New()
 		MyBase.New("MainJALRATODialog", "メインメニュー", 0, 0)
 
+		' データベース（登録した結果の一覧）
+		With MenuBar().Menu(DatabaseMenu)
+			.Item(DatabaseToday)
+			.Item(DatabaseYesterday)
+			.Item(DatabaseThisWeek)
+			.Item(DatabaseLastWeek)
+			.Item(DatabaseThisMonth)
+			.Item(DatabaseLastMonth)
+			.Item(DatabaseAllDay)
+		End With
+
 		Dim d = Frame() : With d
 			With .Group(MeasureGroup)
 				.Item(NormalMeasure, 0, 1)

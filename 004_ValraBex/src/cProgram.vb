@@ -189,6 +189,8 @@ Public Class cProgram
         DataBaseForm.SqueezeFlag = Flag
         DataBaseForm.DateTime1 = Date1
         DataBaseForm.DateTime2 = Date2
+        ' The constructor loaded the list before the dates were set; it is read again for them.
+        DataBaseForm.Reload()
         DataBaseForm.Show(Form)
 
     End Sub
