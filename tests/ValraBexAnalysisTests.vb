@@ -82,4 +82,29 @@ Public Class ValraBexAnalysisTests
         Assert.Equal({50.0, 200.0, 100.0}, Dialog.SubDataY.ToArray())
         Dialog.Form.Close()
     End Sub
+
+    <Fact>
+    Public Sub XRF_SyntheticSpectrumGivesElementResults()
+        Dim Data As New cDataSPC
+        Data.Spectrum.XRF.Add(New cXRF)
+        Dim XRF = Data.XRF(0)
+        With XRF
+            .Voltage = "40" : .Current = "0.1" : .LiveTime = "100" : .RealTime = "100" : .DeadRate = "0" : .Filter1 = "0" : .Filter2 = ""
+            .CalibrateEA = "10" : .CalibrateEB = "0" : .CalibrateRA = "0.000125" : .CalibrateRB = "3607"
+            .Analysis = New cAnalysisXRF With {.Element = "Fe,Cu", .Fitting = ""}
+            ' 10 eV/ch: Fe Kα 6.40 keV, Fe Kβ 7.06 keV, Cu Kα 8.05 keV, Cu Kβ 8.90 keV
+            For ch = 0 To 2047
+                Dim e = ch * 10.0
+                ' 分解能は FWHM² = 4 ln2 (E² RA + RB) eV²
+                Dim Peak = Function(Center As Double) Math.Exp(-(e - Center) ^ 2 / (e * e * 0.000125 + 3607))
+                .Raw.Add(CInt(20 + 20000 * Peak(6404) + 2800 * Peak(7058) + 10000 * Peak(8048) + 1400 * Peak(8905)))
+            Next
+        End With
+        Data.Execute()
+        ' 元素表と FP.ini による定量: Fe の Kα が Cu の 2 倍のスペクトル
+        Dim Peaks = Data.Spectrum.Peak
+        Assert.Equal({"Fe", "Cu"}, Peaks.Select(Function(p) p.Name).ToArray())
+        Assert.True(Val(Peaks(1).Value) > 0)
+        Assert.Equal(100.0, Peaks.Sum(Function(p) Val(p.Value)), 2)
+    End Sub
 End Class

@@ -289,6 +289,8 @@ Partial Public Class cXRFEngine
         t1 = Split(GetParameter(Filter1 & "_" & Format(Math.Floor(Val(Voltage)), "0"), "Filter"), ";")
         t1 = Split(t1(0), ",")
         Dim c1 As cElement = Element.AtomData2(GetParameter("IncidenceTarget", "FP"))
+        ' 連続 X 線の式は X 線管のターゲット元素の原子番号を使う
+        Target = c1
         Dim T As Double = 50000
         Dim cc3 As New cCorrectCurve(GetParameter(Filter1 & "_Q", "Filter"))
         Dim cc4 As New cCorrectCurve(GetParameter(Filter1 & "_T", "Filter"))

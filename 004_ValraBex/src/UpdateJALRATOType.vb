@@ -156,10 +156,13 @@ Public Enum Edge
     L1
     L2
     L3
-    L
-    M3
     ''' <summary>
-    ''' Max comes last, so its value equals the member count.
+    ''' The engine's edge loops (cXRFEngine.3) run from K to M3 over four slots, so M3 is the last of them.
+    ''' </summary>
+    M3 = L3
+    L
+    ''' <summary>
+    ''' Max comes last.
     ''' </summary>
     Max
 End Enum
