@@ -60,6 +60,26 @@ Public Class ValraBexAnalysisTests
     End Sub
 
     <Fact>
+    Public Sub NormalAnalysis_DialogExecutesLoadedCsv()
+        SaveAnalysisRecipe("Si")
+        Dim Frame = ValraBexMeasureTests.OpenFrame(Of cFrameSPC)(GetType(cDataSPC))
+        ' LoadXRDCSV の読み込み（ファイル選択の後）と同じ
+        With Frame.ControlDialog()
+            .BaseData = cDataSPC.LoadXRD(SaveProfileCSV(""))
+            .SetTouch(False)
+            .LoadFrame()
+            Frame = .FrameControl
+        End With
+        Dim rec As cDataSPC = Frame.DataSPC.Load(Common.RecipePath("Si" & cDataSPC.Extension))
+        Frame.DataSPC.XRD(0).Analysis = rec.XRD(0).Analysis
+        Frame.DataSPC.XRD(0).Identify = rec.XRD(0).Identify
+        Frame.StartButton.RaiseAction()
+        Assert.Equal({"111", "220"}, Frame.DataSPC.XRD(0).Peak.Select(Function(p) p.Memo).ToArray())
+        Assert.True(Frame.Registry.Active)
+        Frame.ControlForm.Close()
+    End Sub
+
+    <Fact>
     Public Sub Pile_NormalisedDifferenceOfTwoCsvProfiles()
         Dim Csv = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".csv")
         File.WriteAllLines(Csv, {"ListX,2θ,deg", "ListY,Int,cps", "List,A,B", "10,100,50", "11,400,200", "12,200,100"})
