@@ -76,6 +76,15 @@ Public Class ValraBexAnalysisTests
         Frame.StartButton.RaiseAction()
         Assert.Equal({"111", "220"}, Frame.DataSPC.XRD(0).Peak.Select(Function(p) p.Memo).ToArray())
         Assert.True(Frame.Registry.Active)
+        Dim Previewed As Boolean
+        ValraBexMachineTests.Later(2000, Sub()
+                                             For Each Form In Application.OpenForms.OfType(Of PrintPreviewDialog).ToList
+                                                 Previewed = True
+                                                 Form.Close()
+                                             Next
+                                         End Sub)
+        Frame.PreviewButton.RaiseAction()
+        Assert.True(Previewed)
         Frame.ControlForm.Close()
     End Sub
 
