@@ -1,8 +1,8 @@
 #!/usr/bin/env bash
 # Builds every project of Suite.slnx, then runs the xunit tests under mono and Xvfb, each test in
 # a runner of its own (the programs' windows and MachineSPC do not carry over between tests).
-# mono's WinForms now and then stops a window with an error box (a list box or GDI+ fault in
-# MachineSPC); a test that fails so is run once more.
+# mono's WinForms now and then stops a window with an error box under Xvfb; a test that fails so
+# is run once more.
 # Prints a closing line "N passed, N failed"; exits non-zero on any failure.
 cd "$(dirname "$0")/.."
 dotnet build Suite.slnx -nologo -v q -clp:ErrorsOnly || exit 1
