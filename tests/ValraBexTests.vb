@@ -46,6 +46,8 @@ Public Class ValraBexTests
         Dim Menu As New cMainMenuDialog
         Menu.Show()
         Application.DoEvents()
+        ' 最初の配置で Data メニューのストリップがフォームに入る
+        Assert.Contains(Menu.MenuStrip, Menu.Form.Controls.Cast(Of Control))
         For Each Item In {Menu.NormalMeasure, Menu.OmegaScan, Menu.PoleFigure, Menu.NormalAnalysis, Menu.PileAnalysis,
                           Menu.XGAging, Menu.CalibrationXRD, Menu.MeasureSC, Menu.MeasureHV, Menu.MeasurePHA}
             Dim Before = OpenForms()

@@ -485,6 +485,12 @@ Public Class cDialog
     Public KeepX, KeepY As Integer
     Public Startflag As Boolean = True
 
+    ' mono raises no Paint for a form whose client area the docked panel covers (the main menu),
+    ' so the first layout also runs when the form is shown.
+    Private Sub Form_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Form.Shown
+        Form_Paint(sender, Nothing)
+    End Sub
+
     Private Sub Form_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Form.Paint
         ' StartLoop and the first strip resize run only on the first paint.
         If Startflag Then
