@@ -170,6 +170,7 @@ Public Class ValraBexMeasureTests
             .Sample = "P1" : .StartA = "0" : .StopA = "15" : .StepA = "15" : .StartB = "0" : .StopB = "20" : .StepB = "5" : .SpeedB = "360"
             .List.Clear()
             .List.Add(New cPoleFigure With {.HKL = "111", .Peak = "38", .BG = "30"})
+            .Update()
         End With
         ' mono opens no .png by file association: the error box after Contour.png is answered
         ValraBexMachineTests.Answer(DialogResult.OK)
