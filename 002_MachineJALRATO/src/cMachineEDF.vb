@@ -401,7 +401,7 @@ Exit_Loop:
             Dim d = Now().Subtract(MCA.DateTime).TotalSeconds
             MCA.LiveTime = d : MCA.RealTime = d + 2
             MCA.Data = New Int32(1023) {}
-            For c As Integer = 0 To 1023 : MCA.Data(c) = SingleGauss(c, 512, 512) * 10000 * d : Next
+            For c As Integer = 0 To 1023 : MCA.Data(c) = SimulationCount(c, d) : Next
             Return IIf(d < MCA.MeasureTime, Boolean3.True, Boolean3.False)
         End If
         Dim Voltage As Double, Current As Double

@@ -59,7 +59,7 @@ Public Class cMachineXRF
             .Data.Clear()
             ' The 1024-channel spectrum is rebuilt from scratch on every poll.
             For i = 0 To 1023
-                .Data.Add(SingleGauss(i, 512, 512) * 10000 * d)
+                .Data.Add(SimulationCount(i, d))
             Next
             .Voltage = "10"
             .Current = "20"
@@ -79,6 +79,14 @@ Public Class cMachineXRF
     Public Overridable Sub StopMCA()
         Print("StopMCA")
     End Sub
+
+    ''' <summary>
+    ''' The simulated count of one of the 1024 channels d seconds after StartMCA: one broad peak at
+    ''' channel 512 that grows linearly with time.
+    ''' </summary>
+    Public Function SimulationCount(Channel As Integer, d As Double) As Double
+        Return SingleGauss(Channel, 512, 512) * 10000 * d
+    End Function
 
     ''' <summary>
     ''' Live and Real must be in the same unit; equal values give 0.
