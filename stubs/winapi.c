@@ -393,6 +393,7 @@ static void board_command(board_t *b, char *cmd, char *out, size_t size)
         m->bound = 1;
         m->port = (int)a[1];
     } else if (!strcasecmp(name, "IPM") && n > 1 && a[1] > 0) {
+        motor_move(m, m->to);      /* the move so far keeps its old speed */
         m->us_per_pulse = a[1];
     } else if (!strcasecmp(name, "APM") && n > 1) {
         motor_move(m, (int)a[1]);

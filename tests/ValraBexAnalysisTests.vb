@@ -56,6 +56,11 @@ Public Class ValraBexAnalysisTests
         Dim Menu As New cMainMenuDialog
         Menu.DatabaseToday.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
         Assert.Contains(dat.Path, Ralvinor.prg.DataBaseForm.ListPath)
+        ' Custom.ini の列で一覧に行が出る
+        With Ralvinor.prg.DataBaseForm.lstView
+            Assert.Contains(.Columns.Cast(Of ColumnHeader), Function(c) c.Text.Trim = "_FilePath")
+            Assert.Contains(.Items.Cast(Of ListViewItem), Function(i) i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Any(Function(s) s.Text = dat.Path))
+        End With
         Ralvinor.prg.DataBaseForm.Form.Close()
     End Sub
 

@@ -62,10 +62,11 @@ Public Class ValraBexMachineTests
     Public Sub MeasurePHA_ScansLowerLevelAndRegistersMasterPha()
         Dim Frame = ValraBexMeasureTests.OpenFrame(Of cMeasurePHAFrame)(GetType(cMeasurePHA))
         With Frame.Data
-            .LLStart = "0.5" : .LLStop = "1.0" : .LLStep = "0.1" : .FixTime = "0.1"
+            .LLStart = "0.6" : .LLStop = "2.0" : .LLStep = "0.2" : .FixTime = "0.1"
         End With
         Frame.StartButton.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
-        Assert.Equal(6, Frame.Data.DataY.Count)
+        ' 2.0 は刻みの上にあり、最後の点として残る（0.6, 0.8 … 2.0）
+        Assert.Equal(8, Frame.Data.DataY.Count)
         Assert.True(Frame.Data.DataY.All(Function(y) y > 0))
         Assert.True(Frame.RegistryButton.Active)
         Answer(DialogResult.Yes)

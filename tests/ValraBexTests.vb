@@ -36,6 +36,10 @@ Public Class ValraBexTests
         Recipe.Save(Path)
     End Sub
 
+    Private Shared Function Descendants(ByVal Control As Control) As IEnumerable(Of Control)
+        Return Control.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(Descendants(c)))
+    End Function
+
     Private Shared Function OpenForms() As List(Of Form)
         Return Application.OpenForms.Cast(Of Form).ToList
     End Function
@@ -48,6 +52,9 @@ Public Class ValraBexTests
         Application.DoEvents()
         ' 最初の配置で Data メニューのストリップがフォームに入る
         Assert.Contains(Menu.MenuStrip, Menu.Form.Controls.Cast(Of Control))
+        ' 下段（装置の行）のボタンもフォームの中に収まる
+        Dim Buttons = Descendants(Menu.Form).OfType(Of Button)()
+        Assert.True(Buttons.Max(Function(b) Menu.Form.RectangleToClient(b.RectangleToScreen(b.ClientRectangle)).Bottom) <= Menu.Form.ClientSize.Height)
         For Each Item In {Menu.NormalMeasure, Menu.OmegaScan, Menu.PoleFigure, Menu.NormalAnalysis, Menu.PileAnalysis,
                           Menu.XGAging, Menu.CalibrationXRD, Menu.MeasureSC, Menu.MeasureHV, Menu.MeasurePHA}
             Dim Before = OpenForms()
@@ -169,16 +176,20 @@ Public Class ValraBexMeasureTests
         With Frame.Data
             .Sample = "P1" : .StartA = "0" : .StopA = "15" : .StepA = "15" : .StartB = "0" : .StopB = "20" : .StepB = "5" : .SpeedB = "360"
             .List.Clear()
+            .List.Add(New cPoleFigure With {.HKL = "200", .Peak = "44", .BG = "46"})
             .List.Add(New cPoleFigure With {.HKL = "111", .Peak = "38", .BG = "30"})
             .Update()
         End With
-        ' mono opens no .png by file association: the error box after Contour.png is answered
-        ValraBexMachineTests.Answer(DialogResult.OK)
         Frame.StartSampleButton.RaiseAction()
+        ' 各格子面の後で Contour.png が開かれ、全面の測定の後に合成図と ZIP ができる
         Dim Files = Directory.GetFiles(Folder, "*", SearchOption.AllDirectories)
-        Assert.Contains(Files, Function(f) f.EndsWith("111.spk"))
-        Assert.Contains(Files, Function(f) f.EndsWith("111.sbg"))
-        Assert.Contains(Files, Function(f) f.EndsWith("Contour.png"))
+        For Each HKL In {"200", "111"}
+            Assert.Contains(Files, Function(f) f.EndsWith(HKL & ".spk"))
+            Assert.Contains(Files, Function(f) f.EndsWith(HKL & ".sbg"))
+            Assert.Contains(Files, Function(f) f.EndsWith(HKL & Path.DirectorySeparatorChar & "Contour.png"))
+        Next
+        Assert.Contains(Files, Function(f) f.EndsWith("Mix.png"))
+        Assert.Contains(Files, Function(f) f.EndsWith("_Contour.zip"))
         Dim Csv = File.ReadAllLines(Files.Single(Function(f) f.EndsWith("111_spk.csv")))
         Assert.Equal(4 + 4, Csv.Length)
         Frame.ControlForm.Close()

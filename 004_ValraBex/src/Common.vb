@@ -481,6 +481,8 @@ notOpen:
             Dim startinfo As New ProcessStartInfo
             startinfo.FileName = path
             startinfo.Verb = "open"
+            ' mono has no shell association: the desktop's opener opens the file
+            If Environment.OSVersion.Platform = PlatformID.Unix Then startinfo.FileName = "xdg-open" : startinfo.Arguments = """" & path & """"
             System.Diagnostics.Process.Start(startinfo)
         Catch ex As Exception
             Common.ErrorBox(ex.Message)

@@ -515,6 +515,8 @@ Public Class cDialog
             Y = PanelControl.ControlSetup(X, Y)
 
             If isObject(StatusStrip) Then Y += StatusStrip.Height
+            If isObject(MenuStrip) Then Y += MenuStrip.Height
+            If isObject(NameStrip) Then Y += NameStrip.Height
 
             ' SizeY 0 sizes the client area to its content and locks the border. Otherwise a saved
             ' or requested size is applied only on the first pass, so later passes keep the user's

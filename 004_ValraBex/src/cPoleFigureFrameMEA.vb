@@ -238,7 +238,7 @@ Public Class cPoleFigureFrameMEA
                         ' This is the same path SavePole writes for the peak file.
                         Dim Path1 As String = Path & "\" & MinData.HKL & "\" & MinData.HKL & ".spk"
                         Call Analysis1(Path1)
-                        Process.Start(ChangeFileName(Path1, "Contour.png"))
+                        ShowFile(ChangeFileName(Path1, "Contour.png"))
                     End If
                 Else
                     .Action(XRD, False)

@@ -316,8 +316,9 @@ Found:
     Public Function DataCount(ByRef Start As Double, ByRef [Stop] As Double, ByVal [Step] As Double) As Integer
         ' Rounds Stop down onto the step grid and returns the point count. Example: Start 10,
         ' Stop 10.95, Step 0.2 gives Floor(4.75)+1 = 5 points and Stop 10.8. Step must be
-        ' positive and Stop ≥ Start for a non-empty range.
-        Dim Res As Integer = Math.Floor(([Stop] - Start) / [Step]) + 1
+        ' positive and Stop ≥ Start for a non-empty range. A Stop on the grid stays (a floating-point
+        ' quotient such as 6.9999999 counts as 7).
+        Dim Res As Integer = Math.Floor(([Stop] - Start) / [Step] + 0.000001) + 1
         [Stop] = (Res - 1) * [Step] + Start
         If Res > 100001 Then
             Throw New Exception(MsgX("データ個数は100001以下にしてください。現在:" & Res, Nothing))

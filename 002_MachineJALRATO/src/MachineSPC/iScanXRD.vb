@@ -44,8 +44,8 @@ Public Class iScanXRD
     'Remarks  ： 距離をステップで分割しカウント数を取得
     '-----------------------------------------------------------------------------------------------
     Public Function CalcCount() As Integer
-        'スキャン数を返す
-        Return System.Math.Floor((CDbl([Stop]) - CDbl(Start)) / CDbl([Step])) + 1
+        'スキャン数を返す（刻みの上にある Stop は浮動小数の誤差で落とさない）
+        Return System.Math.Floor((CDbl([Stop]) - CDbl(Start)) / CDbl([Step]) + 0.000001) + 1
     End Function
     '===============================================================================================
     'Title    ：時間計算
