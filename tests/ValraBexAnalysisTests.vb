@@ -142,3 +142,104 @@ Public Class ValraBexAnalysisTests
         Assert.Equal(100.0, Peaks.Sum(Function(p) Val(p.Value)), 2)
     End Sub
 End Class
+
+'XRF の装置（License.ini [Option] の XRF、MachineSPC の XRF シミュレーション）での測定と解析
+Public Class ValraBexXRFTests
+    Implements IDisposable
+
+    Private ReadOnly MachineIni As String = Path.Combine(Path.GetDirectoryName(Common.ProgramPath("")), "MachineSPC", "Machine.ini")
+    Private ReadOnly KeepIni As String = File.ReadAllText(MachineIni)
+
+    Public Sub New()
+        File.WriteAllText(MachineIni, KeepIni.Replace("Monitor=XRD", "Monitor=XRF"))
+        ValraBexTests.StartProgram()
+        ' XRF の装置のサイトの設定（NewProgram が BaseXRF で読み替える管球の範囲も）
+        With mSpectrum.opt
+            .MainXRF = True : .BaseXRF = True : .MainXRD = False : .BaseXRD = False
+        End With
+        mSpectrum.spc.VoltageSPC = mSpectrum.spc.VoltageXRF
+        mSpectrum.spc.CurrentSPC = mSpectrum.spc.CurrentXRF
+        mSpectrum.spc.TargetSPC = mSpectrum.spc.TargetXRF
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ValraBexMeasureTests.CloseMonitor()
+        File.WriteAllText(MachineIni, KeepIni)
+    End Sub
+
+    ''' <summary>
+    ''' Measures an XRF recipe (Ni, Zn) in the normal measure dialog; the data keeps the saved file's path.
+    ''' </summary>
+    Private Shared Function MeasureXRF() As cDataSPC
+        Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
+        Common.SetSystemValue("DataPath", Folder)
+        Dim Recipe As New cRecipeSPC
+        With Recipe.AddXRF()
+            .Voltage = "40" : .Current = "0.1" : .MeasureTime = "2" : .Filter1 = "0" : .Filter2 = "0"
+            .CalibrateEA = "10" : .CalibrateEB = "0" : .CalibrateRA = "0.000125" : .CalibrateRB = "3607"
+            .Analysis = New cAnalysisXRF With {.Element = "Ni,Zn", .Fitting = ""}
+        End With
+        Recipe.Save(Common.RecipePath("NiZn" & cDataSPC.Extension))
+        Dim Frame = ValraBexMeasureTests.OpenFrame(Of cMeasureSPCFrame)(GetType(cMeasureJALRATO))
+        Frame.Data.Sample.Sample = "X1"
+        Frame.Data.Sample.Recipe = "NiZn"
+        Frame.StartButton.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
+        Frame.ControlForm.Close()
+        Assert.Single(Directory.GetFiles(Folder, "*_X1.spc", SearchOption.AllDirectories))
+        Return Frame.DataSPC
+    End Function
+
+    ''' <summary>
+    ''' Hands the data to the normal analysis dialog (as its file menu loads one) and runs Analysis.
+    ''' </summary>
+    Private Shared Function Analyse(ByVal Data As cDataSPC) As cFrameSPC
+        Dim Frame = ValraBexMeasureTests.OpenFrame(Of cFrameSPC)(GetType(cDataSPC))
+        With Frame.ControlDialog()
+            .BaseData = Data
+            .SetTouch(False)
+            .LoadFrame()
+            Frame = .FrameControl
+        End With
+        Application.DoEvents()
+        Frame.StartButton.RaiseAction()
+        Return Frame
+    End Function
+
+    <Fact>
+    Public Sub XRF_MeasuredSpectrumIsShownAndAnalysedInTheDialog()
+        Dim Measured = MeasureXRF()
+        Dim Frame = Analyse(Measured)
+        ' シミュレーションのスペクトル（1024 ch）とそのエネルギー軸で描画され、解析が通る
+        Dim XRF = Frame.DataSPC.XRF(0)
+        Assert.Equal(1024, XRF.Raw.Count)
+        Assert.Equal(1024, XRF.Energy.Count)
+        Assert.Equal(10.23, XRF.Energy.Last, 6)
+        Assert.Equal("2", XRF.LiveTime)
+        Assert.False(Frame.Registry.Active)
+        Frame.ControlForm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub XRF_SavedSpectrumReopensAndAnalysesAgain()
+        ' Ni + Zn の合成スペクトル（Kα / Kβ）を測定データとして保存し、開き直して解析する
+        Dim Data = New cDataSPC
+        Dim Path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N") & cDataSPC.Extension)
+        With Data.AddXRF()
+            .Voltage = "40" : .Current = "0.1" : .LiveTime = "100" : .RealTime = "100" : .DeadRate = "0" : .Filter1 = "0" : .Filter2 = ""
+            .CalibrateEA = "10" : .CalibrateEB = "0" : .CalibrateRA = "0.000125" : .CalibrateRB = "3607"
+            .Analysis = New cAnalysisXRF With {.Element = "Ni,Zn", .Fitting = ""}
+            For ch = 0 To 2047
+                Dim e = ch * 10.0
+                Dim Peak = Function(Center As Double) Math.Exp(-(e - Center) ^ 2 / (e * e * 0.000125 + 3607))
+                .Raw.Add(CInt(20 + 10000 * Peak(7478) + 1400 * Peak(8265) + 10000 * Peak(8639) + 1400 * Peak(9572)))
+            Next
+        End With
+        Data.Sample.Sample = "NiZn"
+        Data.Save(Path)
+        Dim Frame = Analyse(New cDataSPC().Load(Path))
+        Assert.Equal(Data.XRF(0).Raw.ToArray, Frame.DataSPC.XRF(0).Raw.ToArray)
+        Assert.Equal({"Ni", "Zn"}, Frame.DataSPC.Spectrum.Peak.Select(Function(p) p.Name).OrderBy(Function(n) n).ToArray())
+        Assert.Equal(100.0, Frame.DataSPC.Spectrum.Peak.Sum(Function(p) Val(p.Value)), 2)
+        Frame.ControlForm.Close()
+    End Sub
+End Class

@@ -705,6 +705,9 @@ Public Class cDataSPC
 	'処理実行
 	'*******************************************************************************
 	Public Sub Execute(ByVal progress As cProgress)
+		For Each XRF As cXRF In Me.Spectrum.XRF
+			progress.MeasureXRF("1", XRF)
+		Next
 		For Each XRD As cXRD In Me.Spectrum.XRD
 			progress.MeasureXRD("1", XRD)
 		Next

@@ -132,7 +132,7 @@ Public Class cFrameSPC
                 ControlProfile()
                 ' Registering is allowed only after an analysis has set a work line on the first
                 ' XRD engine, which Registry_Click reads.
-                Registry.Active = isObject(DataSPC.Spectrum.XRD(0).Engine.WorkLine)
+                Registry.Active = DataSPC.Spectrum.XRD.Count <> 0 AndAlso isObject(DataSPC.Spectrum.XRD(0).Engine.WorkLine)
             End Using
         End If
     End Sub

@@ -72,8 +72,10 @@ Public Class cMeasureSPCFrame
                         ' the data there.
                         Path = Common.DataPath(.MakeAutoPath(DataSPC.Sample.Sample) & cDataSPC.Extension)
                         'Profile用に値を更新する
-                        Profile.DataX = DataSPC.XRD()(0).Angle
-                        Profile.DataY = DataSPC.XRD()(0).Raw
+                        If DataSPC.XRD.Count <> 0 Then
+                            Profile.DataX = DataSPC.XRD()(0).Angle
+                            Profile.DataY = DataSPC.XRD()(0).Raw
+                        End If
                         .AskStart = True
                         .AskStop = True
                         DataSPC.Execute(Progress)

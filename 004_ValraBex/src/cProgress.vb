@@ -377,9 +377,11 @@ Found:
             ' The PHA settings of the "Master" recipe replace those stored in the loaded
             ' data's first measure.
             Dim Recipe As cRecipePHA = LoadRecipePHA("Master")
-            Data.Spectrum.XRD(0).Measure(0).HighVoltage = Recipe.HighVoltage
-            Data.Spectrum.XRD(0).Measure(0).PHALower = Recipe.PHALower
-            Data.Spectrum.XRD(0).Measure(0).PHAWindow = Recipe.PHAWindow
+            If Data.Spectrum.XRD.Count <> 0 Then
+                Data.Spectrum.XRD(0).Measure(0).HighVoltage = Recipe.HighVoltage
+                Data.Spectrum.XRD(0).Measure(0).PHALower = Recipe.PHALower
+                Data.Spectrum.XRD(0).Measure(0).PHAWindow = Recipe.PHAWindow
+            End If
             Return Data
         End If
     End Function
@@ -514,6 +516,32 @@ Found:
                 Next
             End With
         End With
+    End Sub
+    ''' <summary>
+    ''' One XRF spectrum from the monitor: the tab's tube, filters and time. The spectrum and the
+    ''' detector times are copied into the tab as each Busy reply brings them.
+    ''' </summary>
+    Public Sub MeasureXRF(ByVal Turret As String, ByVal XRF As cXRF)
+        Dim M As New iMeasureXRF(XRF.Voltage, XRF.Current, Nothing, XRF.Filter1, XRF.Filter2, XRF.MeasureTime, Turret)
+        If Not ActiveStart Then Command(New iCommand(iCommandEnum.Check, M)) : Exit Sub
+        Command(New iCommand(iCommandEnum.Execute, M))
+        Do
+            Dim Result As iResult = Command(New iCommand(iCommandEnum.Busy, Nothing))
+            Status(Result.Status)
+            If isObject(Result.ResultXRF) Then
+                With Result.ResultXRF
+                    XRF.Raw.Clear()
+                    For Each Count As String In .Data
+                        XRF.Raw.Add(CInt(Val(Count)))
+                    Next
+                    XRF.LiveTime = .LiveTime : XRF.RealTime = .RealTime : XRF.DeadRate = .DeadRate : XRF.ICR = .ICR : XRF.OCR = .OCR
+                End With
+            End If
+            If Result.Result = 0 Then Exit Do
+            If Abort() Then Command(New iCommand(iCommandEnum.Abort, Nothing))
+            DoSleep(0.1)
+        Loop
+        Status("")
     End Sub
     Public Function MakeMeasure(ByVal XRD As cXRD) As List(Of cMeasureXRD)
         Dim Res As New List(Of cMeasureXRD)

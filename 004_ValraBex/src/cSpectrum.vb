@@ -34,7 +34,7 @@ Public Class cSpectrum : Inherits cData
                 DataXRF.Build()
                 DataXRF.Engine.BuildEngine(Me)
                 If DataXRF.Energy.Count = 0 Then
-                    For i As Integer = 0 To DataXRF.Energy.Count - 1
+                    For i As Integer = 0 To DataXRF.Raw.Count - 1
                         DataXRF.Energy.Add(DataXRF.Engine.ChannelToEnergy(i))
                     Next
                 End If
@@ -66,10 +66,6 @@ Public Class cSpectrum : Inherits cData
     Public Curve As String
     Public Correct As String
     Public Certify As String
-    ''' <summary>
-    ''' XRF is excluded from XML serialization.
-    ''' </summary>
-    <XmlIgnore>
     Public XRF As New List(Of cXRF)
     Public XRD As New List(Of cXRD)
 
