@@ -164,6 +164,8 @@ Public Class cControl : Inherits cCore
 End Class
 
 Public Class cPage : Inherits cControl
+	Sub New
+	End Sub
 	Sub New( Action As cAction )
 		Me.Action = Action
 	End Sub
