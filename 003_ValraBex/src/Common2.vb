@@ -343,7 +343,7 @@ ErrHandl:
             Directory.CreateDirectory(Dir)
             ' Entry names are read as Shift-JIS, the same encoding used when writing below, so
             ' non-ASCII file names come back unchanged.
-            Using zip As ZipFile = ZipFile.Read(Path1, System.Text.Encoding.GetEncoding("shift_jis"))
+            Using zip As ZipFile = ZipFile.Read(Path1, New ReadOptions With {.Encoding = System.Text.Encoding.GetEncoding("shift_jis")})
                 zip.ExtractExistingFile = ExtractExistingFileAction.OverwriteSilently
                 For Each entry As ZipEntry In zip
                     entry.Extract(Dir)

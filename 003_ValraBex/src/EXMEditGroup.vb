@@ -424,12 +424,12 @@ Skip:
     Private Sub mnuToolRecalc_Click() Handles CalcStart.Action
         If Basic.MsgBox(Resource.msg.AskProcessStart, vbYesNo) = vbYes Then
             Using Wait As New cWait("Analysis")
-                Dim DataJALRATO As New cDataJALRATO
+                Dim DataJALRATO As New cDataSPC
                 For Index = 0 To CurveData.Number - 1
                     ' Reanalyses every stored spectrum with the current recipe. The file name
                     ' without extension is the sample name, and the folder number minus one is the
                     ' repetition.
-                    For Each Path As String In Directory.GetFiles(GroupPath, Index + 1 & "\*" & cDataJALRATO.Extension)
+                    For Each Path As String In Directory.GetFiles(GroupPath, Index + 1 & "\*" & cDataSPC.Extension)
                         Wait.Status(IO.Path.GetFileNameWithoutExtension(Path))
                         DataJALRATO.Load(Path)
                         DataJALRATO.Result = Group
@@ -477,7 +477,7 @@ Skip:
         If PosX = -1 Then Return ""
         ' PosX 0 with sample STD1 gives GroupPath\1\STD1 plus the spectrum extension. Returns ""
         ' when nothing is pending.
-        Return System.IO.Path.Combine(GroupPath, PosX + 1 & "\" & Sample(PosY) & cDataJALRATO.Extension)
+        Return System.IO.Path.Combine(GroupPath, PosX + 1 & "\" & Sample(PosY) & cDataSPC.Extension)
     End Function
     Private Sub rdbOrder1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Order1Check.Click
         If Basic.isObject(Page) Then
@@ -586,11 +586,11 @@ Exist:
                 For Item As Integer = 1 To 99
                     Dim TargetPath As String = DataPath("Group\" & GroupName & "\" & Item)
                     If Directory.Exists(TargetPath) Then
-                        Dim Files As String() = Directory.GetFiles(TargetPath, "*" & cDataJALRATO.Extension)
+                        Dim Files As String() = Directory.GetFiles(TargetPath, "*" & cDataSPC.Extension)
                         For FileIndex As Integer = 0 To Files.Length - 1
                             Path = Files(FileIndex)
                             Wait.Status(IO.Path.GetFileName(Path))
-                            Dim DataJALRATO As New cDataJALRATO
+                            Dim DataJALRATO As New cDataSPC
                             DataJALRATO.Load(Path)
                             DataJALRATO.Result = Group
                             ' Corrections are cleared before Execute so the fit compares

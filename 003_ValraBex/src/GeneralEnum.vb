@@ -266,3 +266,16 @@ Public Enum MachineStatus
     Off = -1
     [Error] = -2
 End Enum
+''' <summary>
+''' ボードの状態（STS）: 未接続なら 0（Command の既定の答え）、エラーの後の未初期化は -2。
+''' </summary>
+Public Enum HIDResult
+    NotOpen = 0
+    Reset = -2
+End Enum
+''' <summary>
+''' 判定（cResult.Judge）: 判定のないデータは Null。
+''' </summary>
+Public Enum eJudge
+    NoData = Boolean3.Null
+End Enum

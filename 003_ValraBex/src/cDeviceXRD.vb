@@ -54,18 +54,18 @@ Public Class cDeviceXRD : Inherits cDevice
             ' Each simulation sets Count and Time. The Value computed below is the count per unit
             ' Time.
             Select Case SC.Simulation
-                Case SimulationSC.SimulationVariable1
+                Case SimulationSC.MeasureHV
                     ' Count follows SingleGauss of the current HighVoltage setting, with
                     ' parameters 800 and 300, scaled by 10000.
                     .Count = SingleGauss(Ralvinor.DeviceXRD.HighVoltage, 800, 300) * 10000
                     .Time = 1
-                Case SimulationSC.SimulationVariable2
+                Case SimulationSC.MeasurePHA
                     .Count = SingleGauss(Ralvinor.DeviceXRD.PHALower, 3, 0.5) * 10000
                     .Time = 1
-                Case SimulationSC.SimulationGauss38
+                Case SimulationSC.MeasureXRD
                     .Count = SingleGauss(SC.SimAngle, 38, 5) * 10000
                     .Time = 1
-                Case SimulationSC.SimulationSin
+                Case SimulationSC.MeasureSC
                     .Count = .SimCount
                     .SimCount += 100
                     If .SimCount > 1000 Then .SimCount = 0
@@ -73,13 +73,13 @@ Public Class cDeviceXRD : Inherits cDevice
                     .Count = Rnd(1) * 10000
                     .Time = 1
                     DoSleep(0.1)
-                Case SimulationSC.SimulationGauss0_9
+                Case SimulationSC.MeasureOmega
                     .Count = SingleGauss(SC.SimAngle, 0.9, 1) * 10000
                     ' Time grows by one on each call while Count is replaced. Value is therefore
                     ' this reading divided by the number of reads since Time was last reset; the
                     ' second read gives Count/2.
                     .Time = .Time + 1
-                Case SimulationSC.SimulationGauss0_4
+                Case SimulationSC.MeasureCalib
                     .Count = SingleGauss(SC.SimAngle, 0.4, 1) * 10000
                     .Time = .Time + 1
             End Select

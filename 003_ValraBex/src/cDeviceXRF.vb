@@ -31,6 +31,29 @@ Public Class cDeviceXRF
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' カメラ像に照射位置の十字と円（装置設定 Target: 直径の並び）を描く。
+    ''' </summary>
+    Public Sub DrawTarget(ByVal Bitmap As Bitmap)
+        Dim Value As String = Store("Target")
+        If Value = "" Then Exit Sub
+        Using Graphics As Graphics = Graphics.FromImage(Bitmap), Pen As New Pen(Color.White, 7)
+            Dim X As Integer = Bitmap.Width \ 2, Y As Integer = Bitmap.Height \ 2
+            Graphics.DrawLine(Pen, 0, Y, Bitmap.Width, Y)
+            Graphics.DrawLine(Pen, X, 0, X, Bitmap.Height)
+            For Each D As String In Split(Value, ",")
+                Graphics.DrawEllipse(Pen, CSng(X - Val(D) / 2), CSng(Y - Val(D) / 2), CSng(Val(D)), CSng(Val(D)))
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' 計数率（cps）: 計数器のない装置では 0。
+    ''' </summary>
+    Public Overridable Function ReadSC(ByVal Time As String, ByVal Target As String) As Double
+        Return 0
+    End Function
+
     Public Overridable Sub Cover(ByVal Flag As Boolean)
     End Sub
 

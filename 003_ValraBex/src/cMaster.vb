@@ -237,7 +237,7 @@ Public Class cMaster
         NameStrip.Items.Add(NameText)
         NameTool = NameButton(Resource.msg.FileTool, Resource.img.Tool, isObject(Action))
         NameSave = NameButton(Resource.msg.FileSave, Resource.img.Save, FileTool)
-        NameLoad = NameButton(Resource.msg.FileLoad, Resource.img.Open, FileTool)
+        NameLoad = NameButton(Resource.msg.FileOpen, Resource.img.Open, FileTool)
         Me.Data = Data.WorkLoad()
         RaiseBuild()
     End Sub
@@ -267,7 +267,7 @@ Public Class cMaster
     End Sub
 
     Private Sub NameTool_Click(ByVal sender As Object, ByVal e As EventArgs) Handles NameTool.Click
-        If isObject(NameAction) Then NameAction(Nothing)
+        If isObject(NameAction) Then NameAction()
     End Sub
 
     Public Overridable Sub SetFilePath(ByVal Path As String)

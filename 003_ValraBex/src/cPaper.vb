@@ -301,7 +301,7 @@ Public Class cPaper : Inherits cCanvas
             CalcCellY += 1
         Next
     End Function
-    Public Overridable Sub DrawList(ByVal PosX As Integer, ByVal PosY As Integer, ByVal List As cList, ByVal CellX As List(Of Integer), ByVal CellY As List(Of Integer), ByVal px As Integer, ByVal py As Integer)
+    Public Overridable Sub DrawList(ByVal PosX As Integer, ByVal PosY As Integer, ByVal List As cList, ByVal CellX As List(Of Integer), ByVal CellY As List(Of Integer), ByVal px As Integer, ByVal py As Integer, Optional ByVal WorkX As Integer = 0)
         Dim ct As cCanvas = Canvas.NewCanvas(CalcScaleX(PosX), CalcScaleY(PosY), Canvas.AreaX2, Canvas.AreaY2)
         DrawMesh(ct, List, CellX, CellY)
 
