@@ -140,7 +140,7 @@ Public Class EXMEditGroup
     Public Sub Search()
         For PosX = 0 To CurveData.Number - 1
             For PosY = 0 To Sample.Count - 1
-                For Each Data In CurveData.Value
+                For Each Data As cCurveValue In CurveData.Value
                     If Data.Name = Sample(PosY) And Data.Index = PosX Then
                         GoTo Found
                     End If
@@ -284,7 +284,7 @@ Found:
                     Next
                 End If
                 Dim MinY As Double = -1, MaxY As Double
-                For Each Data In CurveData.Value
+                For Each Data As cCurveValue In CurveData.Value
                     If Data.Element = Element Then
                         For ID As Integer = 0 To CurveData.Number - 1
                             For I = 0 To Sample.Count - 1
@@ -458,12 +458,12 @@ Skip:
         StartButton.Enabled = False
         Base.RaiseLockMeasure(True)
         Master.Status = ""
-        If Base.Measure2(GroupName) Then
+        If Base.Measure2(GroupName, 1) Then
             ' MakePath and SetValue must run before Ready, whose Search moves PosX and PosY to the
             ' next empty cell.
             Dim FileName As String = MakePath()
-            Base.DataJALRATO.Save(FileName)
-            SetValue(Base.DataJALRATO.Result, System.IO.Path.GetFileNameWithoutExtension(FileName), PosX)
+            Base.DataSPC.Save(FileName)
+            SetValue(Base.DataSPC.Result, System.IO.Path.GetFileNameWithoutExtension(FileName), PosX)
         End If
         Ready()
         Search()
@@ -657,8 +657,8 @@ Exist:
     End Sub
     Private Sub cmdCalc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CalcButton.Click
         Using New cWait(Resource.msg.Processing)
-            Base.DataJALRATO.Result = Group
-            Base.DataJALRATO.Execute()
+            Base.DataSPC.Result = Group
+            Base.DataSPC.Execute()
             Base.Build()
         End Using
     End Sub

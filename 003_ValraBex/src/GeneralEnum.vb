@@ -55,6 +55,7 @@ Public Enum AccessType
     [Boolean]
     [Date]
     [Enum]
+    Numerical
 End Enum
 
 ''' <summary>
@@ -65,6 +66,10 @@ Public Enum Edge
     L1 = 1
     L2 = 2
     L3 = 3
+    ''' <summary>
+    ''' The engine's edge loops (cXRFEngine.3) run from K to M3 over four slots, so M3 is the last of them.
+    ''' </summary>
+    M3 = L3
     Max = 4
 End Enum
 
@@ -95,6 +100,29 @@ Public Enum Line
     Lb6
     Ll
     Max
+    KL2
+    KL3
+    KM2
+    KM3
+    KM4
+    Ka3
+    Ka4
+    Kb
+    Kb4
+    Kb5
+    Lb9
+    Lb10
+    Lb15
+    Lb17
+    Le1
+    Lg8
+    Ln
+    Lr
+    M_N
+    M_O
+    Ma1
+    Mb
+    Mz3
 End Enum
 
 Public Enum MainLine
@@ -109,6 +137,13 @@ Public Enum MainLine
     Le = 8
     Lg = 9
     Ma = 10
+    I02
+    I03
+    Kb13
+    Km3
+    Km5
+    Lb12
+    None
 End Enum
 
 Public Enum ScanXRDEnum
@@ -158,6 +193,8 @@ Public Enum GraphMark
     Cross
     Circle
     Box
+    Null
+    Square
 End Enum
 
 ''' <summary>
@@ -176,6 +213,9 @@ Public Enum CellMode
     TableBox
     ColorBox
     ActionBox
+    Action
+    OnOff
+    Table
 End Enum
 
 Public Enum GraphDragMode
@@ -206,6 +246,12 @@ Public Enum GroupBGMode
     Line7
     Line9
     None
+    Exponential
+    Square
+    Ten
+    MicroXRF_Fit_Background
+    MicroXRF_Software_Background
+    FP
 End Enum
 
 Public Enum GroupCorrectionMode
@@ -229,12 +275,15 @@ Public Enum GroupCurveMode
     Lb
     Net
     FP
+    Weight
 End Enum
 
 Public Enum GroupScatterMode
     None
     BG
     NetBG
+    Total
+    Background
 End Enum
 
 Public Enum SimulationMCA
@@ -278,4 +327,12 @@ End Enum
 ''' </summary>
 Public Enum eJudge
     NoData = Boolean3.Null
+End Enum
+''' <summary>
+''' 表の文字の寄せ（cListViewYY の列）。
+''' </summary>
+Public Enum eAlign
+    Left
+    Center
+    Right
 End Enum

@@ -64,6 +64,8 @@ Public Class cAccess
     Public Value As Object
     ''' <summary> 文字列展開処理 </summary>
     Public Expand As cExpand
+    ''' <summary> メニューのチェック </summary>
+    Public Checked As Boolean
 
 
     ''' <summary>

@@ -46,6 +46,7 @@ Public Class cBarMenu
             CheckOnClick = True
             Checked = Action.Value(False)
         End If
+        If Action.Access.Checked Then Checked = True
         Enabled = Action.Active
     End Sub
 

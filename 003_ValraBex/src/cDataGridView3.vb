@@ -113,6 +113,19 @@ Public Class cDataGridView3
       UpdateFlag = True
     End Set
   End Property
+  ''' <summary>
+  ''' The cell's value as it is held (Text reads it as a string).
+  ''' </summary>
+  Public Property Value(ByVal px As Integer, ByVal py As Integer) As Object
+    Get
+      Return Control.Rows(py).Cells(px).Value
+    End Get
+    Set(ByVal Value As Object)
+      UpdateFlag = False
+      Control.Rows(py).Cells(px).Value = Value
+      UpdateFlag = True
+    End Set
+  End Property
   Public Property Check(ByVal px As Integer, ByVal py As Integer) As Boolean
     Get
       ' An unset check cell holds Nothing, which converts to False.

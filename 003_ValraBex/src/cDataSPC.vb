@@ -141,7 +141,7 @@ Public Class cDataSPC
     ''' Within each block the panel widths add up to about 1.0, for example 0.6 + 0.4, or 0.33 three
     ''' times.
     ''' </summary>
-    Public Sub SampleFrame(Frame As cFrame, Active As Boolean)
+    Public Sub SampleFrame(Frame As cFrame, Optional Active As Boolean = False)
         'サンプル
         Dim Page = Frame.Page("Sample", MsgX("サンプル", "Sample"))
         Dim B = Page.Block(0)

@@ -655,7 +655,7 @@ Public Class cFrameSPC
             Using File As cFile = New cFile(Text, OpenMode.Output)
 
                 FileName = "Name"
-                For a = 0 To 20
+                For a As Integer = 0 To 20
                     FileName = CSV(FileName, LineName(a) & "-1", LineName(a) & "-2", LineName(a))
                 Next
                 File.Write(FileName)

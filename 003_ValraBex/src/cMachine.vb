@@ -638,7 +638,7 @@ Exit_Loop2:
         Ralvinor.DeviceXRF.MoveFilter2(n2)
         Ralvinor.DeviceXRF.SetXG(CDbl(x.Voltage), CDbl(x.Current))
         Ralvinor.DeviceXRF.WaitFilter()
-        Return Ralvinor.DeviceXRF.MCAStart(CDbl(x.MeasureTime))
+        Return Ralvinor.DeviceXRF.MCAStart(CDbl(x.MeasureTime), True)
     End Function
 
     Function ReadXRF(ByVal MCA As cMCA, ByVal XRF As cXRF, ByVal Flag As Boolean) As Boolean3

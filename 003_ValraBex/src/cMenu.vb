@@ -29,6 +29,10 @@ Public Class cMenu
         ContextMenu.Items.Add(Menu)
     End Function
     '-------------------------------------------------------------------------------
+    Public Function Self() As cMenu
+        Return Me
+    End Function
+    '-------------------------------------------------------------------------------
     Public Sub Show(ByVal Control As System.Windows.Forms.Control)
         ' The screen cursor position is turned into Control's client coordinates, which is what
         ' Show with a control expects.

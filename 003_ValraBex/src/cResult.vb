@@ -23,6 +23,8 @@ Public Class cResult : Inherits cData
     ''' one.
     ''' </summary>
     Public Judge As Boolean3 = Boolean3.Null
+    ''' <summary> 不合格（NG）の判定 </summary>
+    Public Const JudgeNG As Boolean3 = Boolean3.False
 
     Public Identify2 As String
     Public IdentifyList As New List(Of cResultIdentify)

@@ -278,8 +278,8 @@ Public Class cSetupView
             If Cell.Mode <> CellMode.ColorBox Then
                 ' Only a real change is stored and checked and raises Update, which refreshes
                 ' every view.
-                If Text <> Cell.Item(Data) Then
-                    Cell.Item(Data) = Text
+                If Text <> Cell.Text(Data) Then
+                    Cell.Text(Data) = Text
                     Cell.Check(Data)
                     Setup.RaiseUpdate()
                 End If

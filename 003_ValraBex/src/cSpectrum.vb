@@ -296,13 +296,13 @@ Public Class cSpectrum
     Public Shared RecipeExtension As String = ".jalratoRecipe"
 
     Sub CheckMeasure(Progress As cProgressXRD)
-        For Each Data In XRD
+        For Each Data As cXRD In XRD
             Data.CheckMeasure(Progress)
         Next
     End Sub
 
     Public Function ActionMeasure(progress As cProgressXRD) As Boolean
-        For Each Data In XRD
+        For Each Data As cXRD In XRD
             ' Stops at the first XRD for which MeasureXRD returns True, and the rest are not
             ' measured.
             If progress.MeasureXRD(Data, progress) Then
@@ -353,7 +353,7 @@ Public Class cSpectrum
     End Sub
 
     Overridable Sub CalcBuild()
-        For Each Data In XRF
+        For Each Data As cXRF In XRF
             Data.CalcBuild()
         Next
         For Each Item In XRD
@@ -418,7 +418,7 @@ Public Class cSpectrum
     Public Sub RenameXRF()
         Dim i As Integer
 
-        For Each Data In XRF
+        For Each Data As cXRF In XRF
             i += 1
             Data.Name = "XRF" & i
         Next
@@ -439,7 +439,7 @@ Public Class cSpectrum
     Public Sub RenameXRD()
         Dim i As Integer
 
-        For Each Data In XRD
+        For Each Data As cXRD In XRD
             i += 1
             Data.Name = "XRD" & i
         Next
@@ -497,13 +497,13 @@ Public Class cSpectrum
     Public Overrides Sub Build()
         MyBase.Build()
         If isObject(XRF) Then
-            For Each Data In XRF
+            For Each Data As cXRF In XRF
                 Data.Build()
                 Data.BuildEngine(Me)
             Next
         End If
         If isObject(XRD) Then
-            For Each Data In XRD
+            For Each Data As cXRD In XRD
                 Data.Build()
             Next
         End If
@@ -511,7 +511,7 @@ Public Class cSpectrum
 
     Public Overrides Sub Update()
         MyBase.Update()
-        For Each Data In XRF
+        For Each Data As cXRF In XRF
             Data.Update()
         Next
     End Sub
@@ -560,7 +560,7 @@ Public Class cSpectrum
 
     ''' <summary>測定済みのデータから計算する</summary>
     Public Sub Make()
-        For Each Data In XRF
+        For Each Data As cXRF In XRF
             Data.Make()
         Next
     End Sub
@@ -593,7 +593,7 @@ Public Class cSpectrum
             ' itself is read from Path.
             Using Source As New cFile(System.IO.Path.ChangeExtension(Path, ".txt"), OpenMode.Input, False)
                 .Machine = "EDF01"
-                For Each Text In Source
+                For Each Text As String In Source
                     .SetLegacy(Text, .Comment, "コメント", False)
                 Next
             End Using

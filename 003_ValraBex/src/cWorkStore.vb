@@ -24,7 +24,7 @@ Public Class cWorkStore
     '引数      : Default : 省略値
     '補足      : 
     '****************************************************************
-    Public Property Value(Optional ByVal [Default] As String = Nothing) As String
+    Default Public Property Value(ByVal [Default] As String) As String
         Get
             ' With Name Nothing, reading returns Default and writing is ignored.
             If isObject(Name) Then

@@ -187,7 +187,7 @@ Public Class cXRD
         For ch = 0 To Peak.Count - 1
             Dim mn As Integer = ch
             Dim mv = Val(Peak(ch).DataX)
-            For a = ch + 1 To Peak.Count - 1
+            For a As Integer = ch + 1 To Peak.Count - 1
                 If Val(Peak(a).DataX) < mv Then
                     mn = a
                     mv = Val(Peak(a).DataX)

@@ -480,7 +480,7 @@ Public Class cXRF '2
     ''' </summary>
     Public Sub CSVLoad(Path As String, Lorbevio As cSpectrum)
         Using ReadFile As New cFile(IO.Path.ChangeExtension(Path, ".txt"), OpenMode.Input, False)
-            For Each Text In ReadFile
+            For Each Text As String In ReadFile
                 SetLegacy(Text, Me.Voltage, "管電圧", "kV")
                 SetLegacy(Text, Me.Current, "管電流", "mA")
                 SetLegacy(Text, Me.DeadRate, "無効率", "%")

@@ -5,7 +5,7 @@ Partial Public Class cXRFEngine
     Inherits cParameter3
 
 
-    Public Sub CalcFP(ByVal Detail As Boolean, ByVal Engine() As cXRFEngine)
+    Public Sub CalcFP(ByVal Detail As Boolean, ByVal ParamArray Engine() As cXRFEngine)
         Dim i1 As Integer, i2 As Integer
 
 
