@@ -186,6 +186,8 @@ Public Enum MarkerMode
     Normal
     MoveX
     MoveY
+    X
+    Y
 End Enum
 
 Public Enum GraphMark
@@ -236,6 +238,7 @@ Public Enum ScaleStyle
     Scale
     Scale12
     Line
+    Scale1
 End Enum
 
 Public Enum GroupBGMode

@@ -147,7 +147,7 @@ Partial Public Class OmegaScan
     Return New cProfile(View, Nothing)
   End Function
 
-  Private Sub Profile_BuildEvent() Handles Profile.BuildEvent
+  Private Sub Profile_BuildEvent() Handles Profile.Build
     ' Limits always follow the lists Data holds now.
     Me.Profile.CalcLimit(Data.DataX, Data.DataY, 1, 1.2)
   End Sub

@@ -48,7 +48,7 @@ Public Class PileForm
             SetList()
         End If
     End Sub
-    Private Sub Graph_ActiveCursor(ByVal Active As Boolean) Handles Profile.ActiveCursor
+    Private Sub Graph_ActiveCursor(ByVal Active As Boolean) Handles Profile.ActiveCursorEvent
         NormalButton.Enabled = Active
     End Sub
     ''' <summary>

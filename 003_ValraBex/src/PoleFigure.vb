@@ -239,7 +239,7 @@ SkipBG:
         Return Result
     End Function
 
-    Private Sub Profile_BuildEvent() Handles Profile.BuildEvent
+    Private Sub Profile_BuildEvent() Handles Profile.Build
         ' ShowData is Nothing until the first measurement, and nothing is drawn before then.
         If isObject(ShowData) Then
             Profile.CalcLimit(ShowData.DataX, ShowData.DataY, 1, 1.2)

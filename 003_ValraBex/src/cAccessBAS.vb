@@ -575,5 +575,11 @@ Public Class cAccessBAS
         Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, _
         AccessMode.Normal, AccessType.String, Nothing, Nothing, Nothing, Nothing _
     )
+    Public GraphExcelCopy As New cAccess( _
+        MsgX("Excel形式でコピー", "Excel Save"), _
+        Resource.img.ExcelCopy, _
+        Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, _
+        AccessMode.Normal, AccessType.String, Nothing, Nothing, Nothing, Nothing _
+    )
     '------------------------------------------------------------------------------------------------------------
 End Class

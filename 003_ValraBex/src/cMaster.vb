@@ -91,7 +91,7 @@ Public Class cMaster
         End If
     End Sub
 
-    Public Sub SetApplyButton(ByVal Check As Check)
+    Public Sub SetApplyButton(Optional ByVal Check As Check = Nothing)
         ApplyCheck = Check
         If isNothing(StatusApply) Then
             StatusApply = New ToolStripButton(Resource.msg.Apply)
@@ -108,9 +108,20 @@ Public Class cMaster
         Dim Flag As Boolean = True
         RaiseEvent ControlCheck(Flag)
         If Flag And isObject(ApplyCheck) Then Flag = ApplyCheck()
+        Try
+            If Flag Then Check()
+        Catch ex As Exception
+            Flag = False
+        End Try
         If Not Flag Then Beep()
         Return Flag
     End Function
+
+    ''' <summary>
+    ''' OK・適用の時のダイアログ全体の検査: 例外を投げると確定しない。
+    ''' </summary>
+    Public Overridable Sub Check()
+    End Sub
 
     Private Sub StatusOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles StatusOK.Click
         If CheckControl() Then

@@ -303,7 +303,7 @@ Public Class cProfile
     ''' history. Turning it off changes nothing.
     ''' </summary>
     Private Sub LockButton_Update() Handles LockButton.Update
-        If LockButton.Value Then
+        If LockButton.Value_ Then
             LockX1 = GraphX1
             LockX2 = GraphX2
             LockY1 = GraphY1
@@ -503,7 +503,7 @@ Public Class cProfile
     ''' </summary>
     Public Sub Wide()
         RaiseBuild()
-        If LockButton.Value Then
+        If LockButton.Value_ Then
             SetGraph(LockX1, LockY1, LockX2, LockY2, True)
         Else
             SetGraph(LimitX1, LimitY1, LimitX2, LimitY2, True)
@@ -771,12 +771,12 @@ Public Class cProfile
             With Frame()
                 With .Block
                     With .Panel(0.5)
-                        .Item(Graph, New cAccess(Profile.ScaleX, , , , , , , , , , , , , , , "GraphX1"))
-                        .Item(Graph, New cAccess(Profile.ScaleY, , , , , , , , , , , , , , , "GraphY1"))
+                        .Item(Graph, New cAccess(Profile.ScaleX, Name:="GraphX1"))
+                        .Item(Graph, New cAccess(Profile.ScaleY, Name:="GraphY1"))
                     End With
                     With .Panel(0.5)
-                        .Item(Graph, New cAccess(Profile.ScaleX, , , , , , , , , , , , , , , "GraphX2"))
-                        .Item(Graph, New cAccess(Profile.ScaleY, , , , , , , , , , , , , , , "GraphY2"))
+                        .Item(Graph, New cAccess(Profile.ScaleX, Name:="GraphX2"))
+                        .Item(Graph, New cAccess(Profile.ScaleY, Name:="GraphY2"))
                     End With
                 End With
             End With

@@ -1,0 +1,65 @@
+''' <summary>
+''' この版の画面が呼ぶ cProfile の名前（ValraBex.exe の cProfile を共に使う）: グラフビューからの
+''' 作り方、描画・マーカー・範囲ドラッグ・表示範囲の変更の知らせ、描くデータ。
+''' </summary>
+Partial Public Class cProfile
+    Public Event Draw(ByVal Canvas As cCanvas, ByVal Graph As cGraph)
+    Public Event DrawMarker(ByVal Canvas As cCanvas, ByVal Graph As cGraph)
+    Public Event GraphDrag(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double)
+    Public Event ChangeGraph()
+    Public Event Marker(ByVal Canvas As cCanvas, ByVal Graph As cGraph, ByVal px As Double, ByVal py As Double)
+    Public DataName As String
+    Public DataX, DataY As List(Of Double)
+
+    ''' <summary>
+    ''' グラフビュー（画面のグラフの欄）に描くプロファイル。
+    ''' </summary>
+    Public Sub New(ByVal View As cGraphView, ByVal Data As Object)
+        Me.New(View.Graph, View)
+    End Sub
+
+    Public Property ScaleXAccess As cAccess
+        Get
+            Return ScaleX
+        End Get
+        Set(ByVal Value As cAccess)
+            ScaleX = Value
+        End Set
+    End Property
+
+    Public Property ScaleYAccess As cAccess
+        Get
+            Return ScaleY
+        End Get
+        Set(ByVal Value As cAccess)
+            ScaleY = Value
+        End Set
+    End Property
+
+    Private Sub Graph_Draw(ByVal Canvas As cCanvas) Handles Graph.Draw
+        Me.Canvas = Canvas
+        RaiseEvent Draw(Canvas, Graph)
+    End Sub
+
+    Private Sub Graph_DrawMarker(ByVal Canvas As cCanvas) Handles Graph.DrawMarker
+        RaiseEvent DrawMarker(Canvas, Graph)
+    End Sub
+
+    Private Sub Graph_Update() Handles Graph.UpdateEvent
+        RaiseEvent ChangeGraph()
+    End Sub
+
+    ''' <summary>
+    ''' 範囲のドラッグが終わった時、選んだ範囲（カーソル）を知らせる。
+    ''' </summary>
+    Private Sub View_DragEnd3(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer) Handles View.DragEnd
+        If isCursor() Then RaiseEvent GraphDrag(CursorX1, CursorY1, CursorX2, CursorY2)
+    End Sub
+
+    ''' <summary>
+    ''' 左クリックの位置（マーカーを置く位置）を知らせる。
+    ''' </summary>
+    Private Sub View_ClickD3(ByVal px As Integer, ByVal py As Integer, ByVal Button As MouseButtons) Handles View.ClickD
+        If isObject(Canvas) And Button = MouseButtons.Left Then RaiseEvent Marker(Canvas, Graph, Graph.MouseX(Canvas, px - Canvas.AreaX1), Graph.MouseY(Canvas, py - Canvas.AreaY1))
+    End Sub
+End Class
