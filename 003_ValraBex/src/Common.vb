@@ -11,6 +11,10 @@ Public NotInheritable Class Common
         Return Basic.GetSystemValue(Name, Value)
     End Function
 
+    Public Shared Function InputBox(ByVal Text As String, ByVal Title As String, Optional ByVal Name As String = Nothing) As String
+        Return Common2.InputBox(Text, Title)
+    End Function
+
     Public Shared Function GetSpecialValue(ByVal Name As String, Optional ByVal Value As String = "") As String
         Return Common2.GetSpecialValue(Name, Value)
     End Function

@@ -187,7 +187,7 @@ Found:
             End If
             If ElementList.SelectedIndex = -1 And ElementList.Items.Count <> 0 Then ElementList.SelectedIndex = 0
         End If
-        Profile.Build()
+        Profile.RaiseBuild()
         Sample.Clear()
         Title = Split(CurveData.Sample, ",")
         For Each Line In Title

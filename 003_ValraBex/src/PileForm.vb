@@ -173,7 +173,7 @@ Public Class PileForm
             Profile.GraphX2 = MaxValueX
             Profile.GraphY1 = MinValueY
             Profile.GraphY2 = MaxValueY
-            Profile.Build()
+            Profile.RaiseBuild()
         Else
             ' Keeps the current X zoom and rescales only Y, as used after a normalize toggle.
             Profile.SetGraph(Profile.GraphX1, MinValueY, Profile.GraphX2, MaxValueY, True, True)

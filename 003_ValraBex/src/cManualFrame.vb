@@ -35,10 +35,10 @@ Public Class cManualFrame
     ''' </summary>
     Public Function CheckManual() As Boolean
         '２つの値を取得する
-        Dim sx1 As String = ActionX1.Value
-        Dim sy1 As String = ActionY1.Value
-        Dim sx2 As String = ActionX2.Value
-        Dim sy2 As String = ActionY2.Value
+        Dim sx1 As String = ActionX1.Value(False)
+        Dim sy1 As String = ActionY1.Value(False)
+        Dim sx2 As String = ActionX2.Value(False)
+        Dim sy2 As String = ActionY2.Value(False)
 
         '最大、最小のエラーとする
         If Val(sx1) = Val(sx2) Then
@@ -56,10 +56,10 @@ Public Class cManualFrame
         Sort(sx1, sx2)
         Sort(sy1, sy2)
         ' Sorted texts are written back so the fields show the same order that goes to the graph.
-        ActionX1.Value = sx1
-        ActionY1.Value = sy1
-        ActionX2.Value = sx2
-        ActionY2.Value = sy2
+        ActionX1.Value(True) = sx1
+        ActionY1.Value(True) = sy1
+        ActionX2.Value(True) = sx2
+        ActionY2.Value(True) = sy2
 
         'グラフに設定する
         Profile.SetGraph(sx1, sy1, sx2, sy2, True, True)

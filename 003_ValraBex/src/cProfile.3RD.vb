@@ -10,6 +10,12 @@ Partial Public Class cProfile
     Public Event Marker(ByVal Canvas As cCanvas, ByVal Graph As cGraph, ByVal px As Double, ByVal py As Double)
     Public DataName As String
     Public DataX, DataY As List(Of Double)
+    ''' <summary> マウスがグラフの枠の中にある </summary>
+    Public InOut As Boolean
+    ''' <summary> 上端の余白の倍率（cXRFProfile2.SetGraph2） </summary>
+    Public ScaleOffset As Double = 1
+    ''' <summary> X 軸の目盛りの間隔（EXM のグループ測定が決める） </summary>
+    Public AxisStepX As Integer
 
     ''' <summary>
     ''' グラフビュー（画面のグラフの欄）に描くプロファイル。
@@ -43,6 +49,10 @@ Partial Public Class cProfile
 
     Private Sub Graph_DrawMarker(ByVal Canvas As cCanvas) Handles Graph.DrawMarker
         RaiseEvent DrawMarker(Canvas, Graph)
+    End Sub
+
+    Private Sub View_Mouse3(ByVal px As Integer, ByVal py As Integer, ByVal InOut As Boolean) Handles View.Mouse
+        Me.InOut = InOut
     End Sub
 
     Private Sub Graph_Update() Handles Graph.UpdateEvent
