@@ -1,5 +1,5 @@
 ''' <summary>
-''' 共通ファイル（basXRDMain）が ValraBex.exe の Common モジュールの名で呼ぶ関数: この版では
+''' 共通ファイル（basXRDMain, cProfile, cDataGridView）が ValraBex.exe の Common モジュールの名で呼ぶ関数: この版では
 ''' Basic と Common2 にある。
 ''' </summary>
 Public NotInheritable Class Common
@@ -13,6 +13,14 @@ Public NotInheritable Class Common
 
     Public Shared Function InputBox(ByVal Text As String, ByVal Title As String, Optional ByVal Name As String = Nothing) As String
         Return Common2.InputBox(Text, Title)
+    End Function
+
+    Public Shared Function SaveDialog(ByVal Path As String, Optional ByVal Name As String = Nothing) As String
+        Return Basic.SaveDialog(Path, Name)
+    End Function
+
+    Public Shared Function DataPath(Optional ByVal Name As String = "") As String
+        Return mTool.DataPath(Name)
     End Function
 
     Public Shared Function GetSpecialValue(ByVal Name As String, Optional ByVal Value As String = "") As String

@@ -237,7 +237,7 @@ Public Module Common2
     End Function
 
     <System.Diagnostics.DebuggerStepThrough()> _
-    Public Function GetSpecialBool(ByVal Name As String, ByVal Flag As Boolean) As Boolean
+    Public Function GetSpecialBool(ByVal Name As String, Optional ByVal Flag As Boolean = False) As Boolean
         ' CBool throws when the stored text is not a Boolean or a number.
         Return CBool(GetSpecialValue(Name, CStr(Flag)))
     End Function

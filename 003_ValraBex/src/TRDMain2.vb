@@ -422,7 +422,7 @@ Finish:
                 Me.dgvSample.Rows(i).Cells(0).Selected = False
             Next
             If LineCheck.Checked Then
-                Me.Graph.Graph1.View.View.Setup()
+                Me.Graph.Graph1.View.Setup()
             End If
         End If
     End Sub
@@ -538,15 +538,15 @@ Finish:
     ''' new setting.
     ''' </summary>
     Private Sub chkMarkerTitle_Click(sender As System.Object, e As System.EventArgs) Handles MarkerTitleCheck.Click
-        Me.Graph.Graph1.View.View.Setup()
+        Me.Graph.Graph1.View.Setup()
     End Sub
 
     Private Sub chkMarkerValue_Click(sender As System.Object, e As System.EventArgs) Handles MarkerValueCheck.Click
-        Me.Graph.Graph1.View.View.Setup()
+        Me.Graph.Graph1.View.Setup()
     End Sub
 
     Private Sub chkMarkerMemo_Click(sender As System.Object, e As System.EventArgs) Handles MarkerMemoCheck.Click
-        Me.Graph.Graph1.View.View.Setup()
+        Me.Graph.Graph1.View.Setup()
     End Sub
 
     Private Sub mnuFile_Click(sender As Object, e As EventArgs)

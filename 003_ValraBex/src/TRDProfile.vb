@@ -314,7 +314,7 @@ Public Class TRDProfile
             If isObject(Recipe) Then
                 Recipe.Execute(XRDData)
 
-                Graph.View.View.Setup()
+                Graph.View.Setup()
             End If
         End Using
     End Sub
@@ -559,7 +559,7 @@ Public Class TRDProfile
 
     Private Sub chkProfile_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProfileCheck.CheckedChanged
         ' And evaluates both sides, so XRDData.Angle is read even when Graph is Nothing.
-        If isObject(Graph) And XRDData.Angle.Count <> 0 Then Graph.View.View.Setup()
+        If isObject(Graph) And XRDData.Angle.Count <> 0 Then Graph.View.Setup()
     End Sub
 
 

@@ -100,7 +100,7 @@ ErrLabel:
 #End Region
 
 #Region "相関係数"
-    Public Function MakeCorrelationCoefficient(ByVal Data1 As List(Of Double), ByVal Data2 As List(Of Double), ByVal Flag As Boolean) As String
+    Public Function MakeCorrelationCoefficient(ByVal Data1 As List(Of Double), ByVal Data2 As List(Of Double), Optional ByVal Flag As Boolean = False) As String
         ''除外領域
         Dim Ratio_ As Double = Common.GetSpecialValue("CorrelationCoefficientRatio", 0)
         ' When Flag is True, no points are excluded.

@@ -9,7 +9,7 @@ Public Class cList
 	Public Columns As New List(Of cColumn)
 	Public Rows As New List(Of cRow)
 
-	Public Sub AddX(ByVal Name As String, ByVal Title As String, Optional ByVal Unit As String = Nothing, Optional ByVal Size As String = Nothing, Optional ByVal Visible As Boolean = True)
+	Public Sub AddX(ByVal Name As String, Optional ByVal Title As String = Nothing, Optional ByVal Unit As String = Nothing, Optional ByVal Size As String = Nothing, Optional ByVal Visible As Boolean = True)
 		Dim nCol As New cColumn
 		nCol.Name = Name
 		nCol.Title = Title

@@ -17,6 +17,47 @@ Partial Public Class cProfile
     ''' <summary> X 軸の目盛りの間隔（EXM のグループ測定が決める） </summary>
     Public AxisStepX As Integer
 
+    ''' <summary> 重ねたグラフを分けて描く（cXRDGraph2 の二段表示） </summary>
+    Public SeparateMode As Boolean
+    ''' <summary> マーカーの色 </summary>
+    Public MarkerColor As Color = Color.Blue
+    ''' <summary> CSV 保存のボタン（SetCSVButton の処理を呼ぶ）。有効・無効は CSVButton に写る。 </summary>
+    Public WithEvents ToolCSV As New ToolStripButton With {.DisplayStyle = ToolStripItemDisplayStyle.Image}
+    Private CSVSave As EventHandler
+
+    ''' <summary>
+    ''' CSV 保存の処理をグラフのメニュー（CSVButton）とボタン（ToolCSV）に付ける。
+    ''' </summary>
+    Public Sub SetCSVButton(Optional ByVal Save As EventHandler = Nothing)
+        CSVSave = Save
+        ToolCSV.Text = CSVButton.Access.Title
+        If isObject(CSVButton.Access.Image) Then ToolCSV.Image = CSVButton.Access.Image.Bitmap
+        CSVButton.Visible = isObject(Save)
+    End Sub
+
+    Private Sub CSVButton_Action3() Handles CSVButton.Action
+        If isObject(CSVSave) And ToolCSV.Enabled Then CSVSave(Me, EventArgs.Empty)
+    End Sub
+
+    Private Sub ToolCSV_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolCSV.Click
+        If isObject(CSVSave) Then CSVSave(Me, EventArgs.Empty)
+    End Sub
+
+    Private Sub ToolCSV_EnabledChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ToolCSV.EnabledChanged
+        CSVButton.Active = ToolCSV.Enabled
+    End Sub
+
+    ''' <summary>
+    ''' ピークの印: ピーク位置の縦線とその面指数（Memo）を、試料の色で描く。
+    ''' </summary>
+    Public Sub DrawMarker2(ByVal Peak As cPeakXRD, ByVal Canvas As cCanvas, ByVal Graph As cGraph, ByVal Color As Color)
+        Dim X As Double = Val(Peak.DataX)
+        If X < Graph.GraphX1 Or X > Graph.GraphX2 Then Exit Sub
+        Dim Code As New cColor(ConvColor(Color))
+        Graph.DrawLine(Canvas, New List(Of Double) From {X, X}, New List(Of Double) From {Graph.GraphY1, Graph.GraphY2}, Code)
+        If Peak.Memo <> "" Then Graph.Text(Canvas, Peak.Memo, X, Graph.GraphY2, Code)
+    End Sub
+
     ''' <summary>
     ''' グラフビュー（画面のグラフの欄）に描くプロファイル。
     ''' </summary>
@@ -41,6 +82,13 @@ Partial Public Class cProfile
             ScaleY = Value
         End Set
     End Property
+
+    ''' <summary>
+    ''' X の表示範囲を別のグラフに揃える。
+    ''' </summary>
+    Public Sub SetGraphX(ByVal Graph As cGraph)
+        SetGraphX(Graph.GraphX1, Graph.GraphX2)
+    End Sub
 
     Private Sub Graph_Draw(ByVal Canvas As cCanvas) Handles Graph.Draw
         Me.Canvas = Canvas

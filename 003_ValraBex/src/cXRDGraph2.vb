@@ -163,8 +163,8 @@ Public Class cXRDGraph2
 			DataY2 = Nothing
 		End If
 
-		Graph1.View.View.Setup()
-		Graph2.View.View.Setup()
+		Graph1.View.Setup()
+		Graph2.View.Setup()
 	End Sub
 
 	Event SubDataEvent()
@@ -179,8 +179,8 @@ Public Class cXRDGraph2
 			DataY2(i) += Graph1.GraphY1
 		Next
 		Graph2.CalcGraph(Graph1.DataX, SubData, True)
-		Graph1.View.View.Setup()
-		Graph2.View.View.Setup()
+		Graph1.View.Setup()
+		Graph2.View.Setup()
 	End Sub
 	''' <summary>
 	''' 追加データとの差分を追加する
