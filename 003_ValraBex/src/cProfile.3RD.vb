@@ -63,7 +63,11 @@ Partial Public Class cProfile
     ''' </summary>
     Public Sub New(ByVal View As cGraphView, ByVal Data As Object)
         Me.New(View.Graph, View)
+        GraphView = View
     End Sub
+
+    ''' <summary> プロファイルを描くグラフの欄（画面に置く部品） </summary>
+    Public GraphView As cGraphView
 
     Public Property ScaleXAccess As cAccess
         Get
