@@ -112,7 +112,7 @@ Public Class cPortHID
             Marshal.WriteInt32(DetailDataBuffer, 4 + Marshal.SystemDefaultCharSize)
             SetupDiGetDeviceInterfaceDetail(DeviceInfoSet, DeviceInterfaceData, DetailDataBuffer, RequiredLength, RequiredLength, IntPtr.Zero)
             ' The path string starts right after the 4-byte cbSize field.
-            tDevicePathName = New IntPtr(DetailDataBuffer.ToInt32() + 4)
+            tDevicePathName = New IntPtr(DetailDataBuffer.ToInt64() + 4)
             DevicePathName = Marshal.PtrToStringAuto(tDevicePathName)
 
             HIDHandle = CreateFile(DevicePathName, GENERIC_READ Or GENERIC_WRITE, FILE_SHARE_READ Or FILE_SHARE_WRITE, IntPtr.Zero, OPEN_EXISTING, &H40000000 Or FILE_ATTRIBUTE_NORMAL, 0)
