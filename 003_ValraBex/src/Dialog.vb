@@ -41,11 +41,7 @@ Public Class Dialog
     End Sub
 
     Private Sub NameStrip_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles NameStrip.Resize
-        Dim Width As Integer = NameStrip.Width - 4
-        For Each Button In {NameLoad, NameSave, NameTool}
-            If Button.Available Then Width -= Button.Width + 4
-        Next
-        NameText.Width = Math.Max(Width, 0)
+        cMaster.FitName(NameStrip, NameText)
     End Sub
 
     Private Sub NameLoad_Click(ByVal sender As Object, ByVal e As EventArgs) Handles NameLoad.Click

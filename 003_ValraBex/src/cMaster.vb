@@ -260,12 +260,18 @@ Public Class cMaster
     End Function
 
     Private Sub NameStrip_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles NameStrip.Resize
-        If isNothing(NameText) Then Exit Sub
-        Dim Width As Integer = NameStrip.Width - 4
-        For Each Button In {NameLoad, NameSave, NameTool}
-            If Button.Available Then Width -= Button.Width + 4
+        If isObject(NameText) Then FitName(NameStrip, NameText)
+    End Sub
+
+    ''' <summary>
+    ''' 名前バーの名前の欄に、表示しているボタンの残りの幅を与える。
+    ''' </summary>
+    Public Shared Sub FitName(ByVal Strip As ToolStrip, ByVal Text As ToolStripLabel)
+        Dim Width As Integer = Strip.Width - 4
+        For Each Item As ToolStripItem In Strip.Items
+            If Item IsNot Text AndAlso Item.Available Then Width -= Item.Width + 4
         Next
-        NameText.Width = Math.Max(Width, 0)
+        Text.Width = Math.Max(Width, 0)
     End Sub
 
     Private Sub NameLoad_Click(ByVal sender As Object, ByVal e As EventArgs) Handles NameLoad.Click
