@@ -24,7 +24,7 @@ for test in $(awk '/^Public Class/{c=$3} /<Fact>/{f=1;next} f&&/Public Sub/{m=$3
     rm -f bin/RalvinorJALRATO/Work/Form.ini bin/Ralvinor3RD/Work/Form.ini
     PATH="$PWD/$bin:$PATH" MONO_IOMAP=all timeout 300 xvfb-run -a -s "-screen 0 1280x1024x24" mono $bin/xunit.console.exe $bin/$dll -noappdomain -parallel none -method "$test" > bin/test.log 2>&1
     cat bin/test.log >> bin/tests.log
-    pkill -f 'MachineSPC.exe|USBCamera.exe|Explorer.exe' 2>/dev/null
+    pkill -f 'MachineSPC.exe|USBCamera.exe|Explorer.exe|xdg-open' 2>/dev/null
     grep -qE "Total: 1, Errors: 0, Failed: 0, Skipped: 0" bin/test.log && break
   done
   if grep -qE "Total: 1, Errors: 0, Failed: 0, Skipped: 0" bin/test.log; then

@@ -15,6 +15,8 @@ Public Module Common2
             Dim psi As New ProcessStartInfo
             psi.FileName = path
             psi.Verb = "open"
+            ' mono has no shell association: the desktop's opener opens the file
+            If Environment.OSVersion.Platform = PlatformID.Unix Then psi.FileName = "xdg-open" : psi.Arguments = """" & path & """"
             Process.Start(psi)
         Catch err As Exception
             ErrorBox(err.Message)

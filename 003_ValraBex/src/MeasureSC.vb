@@ -63,7 +63,7 @@ Public Class MeasureSC
                     Dim Measure = Recipe.Spectrum.XRD(0).Measure(0)
                     .Ready()
                     .SetPHA(Measure.HighVoltage, Measure.PHALower, Measure.PHAWindow)
-                    ' Only an exception leaves this loop; it is reported in the Catch below.
+                    ' The loop runs until Stop; an exception is reported in the Catch below.
                     Do
                         ' A fresh counter each pass; the inner loop polls every 0.01 until
                         ' ReadCounter returns False.
@@ -73,7 +73,7 @@ Public Class MeasureSC
                         Loop
                         ShowValue(Format(SC.Value, "0.00"))
                         .DoSleep(0.01)
-                    Loop While True
+                    Loop Until .Abort()
                 Catch Ex As Exception
                     .ErrorBox(Ex)
                 End Try

@@ -143,8 +143,9 @@ Public Class cItemBox
     End Sub
 
     Private Sub CellBox_GetTable(ByRef List As List(Of String)) Handles CellBox.GetTable
+        ' A table makes the cell a combo box; without one it stays a text box.
         Dim Table As String() = ItemAction.GetTable()
-        If isObject(Table) Then List.AddRange(Table)
+        If isObject(Table) Then List = New List(Of String)(Table)
     End Sub
 
     Private Sub CellBox_Expand() Handles CellBox.Expand

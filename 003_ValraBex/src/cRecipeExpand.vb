@@ -145,11 +145,13 @@ Public Class cRecipeExpand : Inherits cExpand
          Dim Lists As String() = IO.Directory.GetFiles(IO.Path.GetDirectoryName(Me.Path), IO.Path.GetFileName(Me.Path))
          ' Gives Count + 1 slots. Slot 0 is the blank "no recipe" entry, so A.rcp and B.rcp give
          ' {"", "A", "B"}.
-         GetTable = New String(Lists.Count + 1 - 1) {}
-         GetTable(0) = ""
+         ' A local table: GetTable(n) here would call the function again, not index its result.
+         Dim Table As String() = New String(Lists.Count + 1 - 1) {}
+         Table(0) = ""
          For i As Integer = 0 To Lists.Count - 1
-            GetTable(i + 1) = IO.Path.GetFileNameWithoutExtension(Lists(i))
+            Table(i + 1) = IO.Path.GetFileNameWithoutExtension(Lists(i))
          Next
+         GetTable = Table
       Else
          ' A missing folder gives an empty list with no blank entry.
          GetTable = New String() {}

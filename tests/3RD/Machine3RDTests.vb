@@ -1,0 +1,53 @@
+Imports ValraBex
+
+'ValraBex3RD の装置の仕事（Machine3RD から開く画面）を 3RD の模擬ボードで
+Public Class Machine3RDTests
+    ''' <summary>
+    ''' Runs the action on the window thread after the delay, while the program counts or waits.
+    ''' </summary>
+    Friend Shared Sub Later(ByVal Milliseconds As Integer, ByVal Action As Action)
+        Dim Timer As New Timer With {.Interval = Milliseconds}
+        AddHandler Timer.Tick, Sub()
+                                   Timer.Stop()
+                                   Action()
+                               End Sub
+        Timer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' The PHA master recipe (Recipe\PHA\Master.pha) as the PHA scan registers it.
+    ''' </summary>
+    Friend Shared Sub SaveMasterPHA()
+        Dim Master = cRecipePHA.LoadMasterRecipePHA()
+        With Master.Spectrum.XRD(0).Measure(0)
+            .HighVoltage = "600" : .PHALower = "1" : .PHAWindow = "2" : .FixTime = "0.5" : .FixCount = "0"
+        End With
+        Master.Save(Basic.RecipePath("PHA\Master.pha"))
+    End Sub
+
+    <Fact>
+    Public Sub Counter_CountsUntilStopLogsAndExports()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            SaveMasterPHA()
+            Dim Log = Basic.DatabasePath("Counter.csv")
+            If File.Exists(Log) Then File.Delete(Log)
+            Dim Form As MeasureSC = Program.ShowDialog(GetType(MeasureSC))
+            Application.DoEvents()
+            Form.Data.Recipe = "Master"
+            Form.LogButton.Checked = True
+            ' HV の設定に 2.5 秒かかり、その後 0.5 秒ごとに数える
+            Later(6000, Sub() Form.StopButton.PerformClick())
+            Form.StartButton.PerformClick()
+            Assert.True(Form.ValueData.Count >= 2)
+            Assert.Equal(Form.ValueData.Count, File.ReadAllLines(Log).Length)
+            Assert.Equal(100.0, Val(Form.ValueData(0)), 0)
+            Form.ExcelButton.PerformClick()
+            Dim Export = Directory.GetFiles(Basic.WorkPath(""), "Counter_*.csv").OrderBy(Function(f) f).Last
+            Assert.Equal(Form.ValueData.Count, File.ReadAllLines(Export).Length)
+            Form.ClearButton.PerformClick()
+            Assert.Empty(Form.ValueData)
+            Form.Close()
+        End Using
+    End Sub
+End Class
