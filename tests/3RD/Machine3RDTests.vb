@@ -15,6 +15,22 @@ Public Class Machine3RDTests
     End Sub
 
     ''' <summary>
+    ''' Answers the message boxes the program shows next, in order (its own and mono's MsgBox).
+    ''' </summary>
+    Friend Shared Sub Answer(ByVal ParamArray Results() As DialogResult)
+        Dim Timer As New Timer With {.Interval = 100}
+        Dim Answered As Integer
+        AddHandler Timer.Tick, Sub()
+                                   For Each Box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.DialogResult = DialogResult.None).ToList
+                                       Box.DialogResult = Results(Answered)
+                                       Answered += 1
+                                       If Answered = Results.Length Then Timer.Stop() : Exit For
+                                   Next
+                               End Sub
+        Timer.Start()
+    End Sub
+
+    ''' <summary>
     ''' The PHA master recipe (Recipe\PHA\Master.pha) as the PHA scan registers it.
     ''' </summary>
     Friend Shared Sub SaveMasterPHA()
@@ -47,6 +63,34 @@ Public Class Machine3RDTests
             Assert.Equal(Form.ValueData.Count, File.ReadAllLines(Export).Length)
             Form.ClearButton.PerformClick()
             Assert.Empty(Form.ValueData)
+            Form.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub XGAging_RunsEachStepAndLeavesXrayOff()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            ' 主画面の監視タイマーが読む装置の状態（インターロック）
+            Ralvinor.Device3RD.StatusRequest()
+            Dim Form As XGAgingXRD = Program.ShowDialog(GetType(XGAgingXRD))
+            Application.DoEvents()
+            Form.Data.List.Clear()
+            Form.Data.List.Add(New cXGAgingItemXRD With {.Voltage = "20", .Current = "2", .MinuteTime = "0.05"})
+            Form.Data.List.Add(New cXGAgingItemXRD With {.Voltage = "30", .Current = "5", .MinuteTime = "0.05"})
+            Dim Seen As New HashSet(Of String)
+            Dim Timer As New Timer With {.Interval = 500}
+            AddHandler Timer.Tick, Sub() Seen.Add(Ralvinor.Device3RD.Voltage & "/" & Ralvinor.Device3RD.Current)
+            Timer.Start()
+            ' 開始と装置の初期化を問われて「はい」
+            Answer(DialogResult.Yes, DialogResult.Yes)
+            Form.StartButton.PerformClick()
+            Timer.Stop()
+            Assert.Contains("20/2", Seen)
+            Assert.Contains("30/5", Seen)
+            Dim V, C As Double
+            Ralvinor.Device3RD.GetXG(V, C)
+            Assert.Equal(0.0, V)
             Form.Close()
         End Using
     End Sub
