@@ -300,7 +300,8 @@ typedef struct {
     unsigned char report[9];
 } board_t;
 
-static board_t boards[2] = { { .product = 0xD002 }, { .product = 0xD001 } };
+/* A board starts unconfigured: STS -1 until the program has sent its port settings (INI). */
+static board_t boards[2] = { { .product = 0xD002, .status = -1 }, { .product = 0xD001, .status = -1 } };
 
 static double now_ms(void)
 {

@@ -55,7 +55,7 @@ Public Enum AccessType
     [Boolean]
     [Date]
     [Enum]
-    Numerical
+    Numerical = Number
 End Enum
 
 ''' <summary>

@@ -26,7 +26,7 @@ Public Class cData : Inherits cCore
    ''' </summary>
    Public Overrides Function Load(ByVal Path As String) As cCore
       Using New cWait(Nothing, False)
-         If (Path.IndexOf("\") = -1) Then Path = IO.Path.Combine(IO.Path.GetDirectoryName(Me.Path), Path & IO.Path.GetExtension(Me.Path))
+         If (Path.IndexOfAny("\/".ToCharArray) = -1) Then Path = IO.Path.Combine(IO.Path.GetDirectoryName(Me.Path), Path & IO.Path.GetExtension(Me.Path))
          Load = CType(MyBase.Load(Path), cData)
          ' Path is set only when a load returned an object.
          If isObject(Load) Then CType(Load, cData).Path = Path

@@ -58,7 +58,7 @@ Public Class cDataSPC
         If GetFileNameWithoutExtension(Path) = "" Then Return Nothing
 
         '相対パスの可能性
-        If Path.IndexOf("\") = -1 Then Path = IO.Path.Combine(GetDirectoryName(Me.Path), Path & GetExtension(Me.Path))
+        If Path.IndexOfAny("\/".ToCharArray) = -1 Then Path = IO.Path.Combine(GetDirectoryName(Me.Path), Path & GetExtension(Me.Path))
 
         If Not IO.File.Exists(Path) Then Return Nothing
 

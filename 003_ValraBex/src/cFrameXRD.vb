@@ -52,6 +52,9 @@ Public Class cFrameXRD
     Private Sub NewGraph()
         Profile = New cXRDProfile3(Nothing, XRD, XRD.Name)
         Profile.GraphView.Graph = XRD.Graph
+        ' 軸の表題・書式: 2θ と強度
+        Profile.ScaleX = spc.Theta2XRD
+        Profile.ScaleY = spc.IntensityXRD
         Page("Profile", MsgX("プロファイル", "Profile")).AddControl(Profile.GraphView)
     End Sub
 

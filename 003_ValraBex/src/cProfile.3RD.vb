@@ -94,9 +94,12 @@ Partial Public Class cProfile
         SetGraphX(Graph.GraphX1, Graph.GraphX2)
     End Sub
 
+    ''' <summary>
+    ''' ビューの描画: 枠の内側のキャンバス（Setup）で Draw を知らせる。
+    ''' </summary>
     Private Sub Graph_Draw(ByVal Canvas As cCanvas) Handles Graph.Draw
-        Me.Canvas = Canvas
-        RaiseEvent Draw(Canvas, Graph)
+        Me.Canvas = Setup(Canvas)
+        RaiseEvent Draw(Me.Canvas, Graph)
     End Sub
 
     Private Sub Graph_DrawMarker(ByVal Canvas As cCanvas) Handles Graph.DrawMarker

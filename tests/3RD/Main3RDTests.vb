@@ -1,0 +1,33 @@
+Imports ValraBex
+
+'ValraBex3RD の測定と解析（Main3RD から開く画面）を 3RD の模擬ボードで
+Public Class Main3RDTests
+    <Fact>
+    Public Sub NormalMeasure_ScansOnTheBoardsAndSavesSpc()
+        Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
+        Using New cProgram()
+            Basic.SetSystemValue("DataPath", Folder)
+            Ralvinor.StartDevice()
+            ' 主画面の監視タイマーが読む装置の状態（インターロック）
+            Ralvinor.Device3RD.StatusRequest()
+            Machine3RDTests.SaveMasterPHA()
+            Dim Recipe As New cRecipeXRD
+            With Recipe.Spectrum.XRD(0).Measure(0)
+                .Start = "20" : .Stop = "21" : .Step = "0.2" : .Voltage = "20" : .Current = "2" : .Move = MoveModeXRDEnum.Step : .FixTime = "0.2" : .FixCount = "0"
+            End With
+            Recipe.Save(Basic.RecipePath("T1" & cRecipeXRD.Extension))
+            Dim Form As MonitorXRD = Program.ShowDialog(GetType(MonitorXRD))
+            Application.DoEvents()
+            Form.Data.Sample.Sample = "S1"
+            Form.Data.Sample.Recipe = "T1"
+            ' 開始と装置の初期化を問われて「はい」
+            Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
+            Form.StartButton.PerformClick()
+            ' 20〜21° を 0.2° ごと: 6 点、模擬ボードの計数器は 100 cps
+            Assert.Equal({100.0, 100.0, 100.0, 100.0, 100.0, 100.0}, Form.DataSPC.Spectrum.XRD(0).Raw.ToArray)
+            Dim Files = Directory.GetFiles(Folder, "*", SearchOption.AllDirectories)
+            Assert.Contains(Files, Function(f) f.EndsWith("_S1.spc"))
+            Form.Close()
+        End Using
+    End Sub
+End Class
