@@ -30,4 +30,28 @@ Public Class Main3RDTests
             Form.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OmegaScan_MeasuresTheRockingCurveAndSaves()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            Ralvinor.Device3RD.StatusRequest()
+            Machine3RDTests.SaveMasterPHA()
+            Dim Form As OmegaScan = Program.ShowDialog(GetType(OmegaScan))
+            Application.DoEvents()
+            With Form.Data
+                .Sample = "W1" : .Start = "-1" : .Stop = "1" : .Step = "0.5" : .Speed = "60" : .Theta2 = "40" : .Voltage = "20" : .Current = "2"
+            End With
+            Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
+            Form.StartButton.PerformClick()
+            ' ω −1〜1 を 0.5 ごと: 5 点
+            Assert.Equal({-1.0, -0.5, 0.0, 0.5, 1.0}, Form.Data.DataX.ToArray)
+            Assert.Equal({100.0, 100.0, 100.0, 100.0, 100.0}, Form.Data.DataY.ToArray)
+            ' 名前バーの保存（名前の箱が決めたパスで）と読み直し
+            Dim Saved = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & cOmegaScan.Extension)
+            Form.Master.InputSaveFileName(Saved)
+            Assert.Equal(5, CType(New cOmegaScan().Load(Saved), cOmegaScan).DataY.Count)
+            Form.Close()
+        End Using
+    End Sub
 End Class
