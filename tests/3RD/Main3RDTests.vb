@@ -54,4 +54,31 @@ Public Class Main3RDTests
             Form.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PoleFigure_ScansAlphaBetaAndWritesPoleFiles()
+        Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
+        Using New cProgram()
+            Basic.SetSystemValue("DataPath", Folder)
+            Ralvinor.StartDevice()
+            Ralvinor.Device3RD.StatusRequest()
+            Machine3RDTests.SaveMasterPHA()
+            Dim Form As PoleFigure = Program.ShowDialog(GetType(PoleFigure))
+            Application.DoEvents()
+            With Form.Data
+                .Sample = "P1" : .StartA = "0" : .StopA = "15" : .StepA = "15" : .StartB = "0" : .StopB = "20" : .StepB = "5" : .SpeedB = "360" : .Voltage = "20" : .Current = "2"
+                .Item.Clear()
+                .Item.Add(New cPoleItem With {.HKL = "111", .Peak = "38", .BG = "30"})
+            End With
+            Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
+            Form.StartSampleButton.PerformClick()
+            ' α 0 と 15 の各行に β 0〜20 を 5 ごとの 4 区間、ピークとバックグラウンド
+            Dim Files = Directory.GetFiles(Folder, "*", SearchOption.AllDirectories)
+            Dim Peak = File.ReadAllLines(Files.Single(Function(f) f.EndsWith("111.spk")), Text.Encoding.GetEncoding(932))
+            Assert.Equal(2, Peak.Count(Function(l) l.StartsWith("Alpha") And Not l.Contains("=")))
+            Assert.Equal(8, Peak.Count(Function(l) l.EndsWith(",000100,00")))
+            Assert.Contains(Files, Function(f) f.EndsWith("111.sbg"))
+            Form.Close()
+        End Using
+    End Sub
 End Class
