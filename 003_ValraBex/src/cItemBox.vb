@@ -34,7 +34,7 @@ Public Class cItemBox
         ItemAction = New cAction(Access, Access.ValueToText(Value), Active And Style <> ItemBoxStyle.Title, True)
         Me.Action = ItemAction
         If Access.Type = AccessType.Boolean Then
-            CheckBox = New CheckBox With {.Text = Access.Title, .Checked = CBool(Val(ItemAction(False)) <> 0 Or ItemAction(False) = "True")}
+            CheckBox = New CheckBox With {.Text = Access.Title, .Checked = CBool(Access.TextToValue(ItemAction(False)))}
             Control.Controls.Add(CheckBox)
         Else
             CellBox = New cCellBox
@@ -121,7 +121,7 @@ Public Class cItemBox
 
     Private Sub Action_Update() Handles ItemAction.Update
         If isObject(CellBox) Then CellBox.Value = ItemAction(False)
-        If isObject(CheckBox) Then CheckBox.Checked = ItemAction(False) = "True" Or Val(ItemAction(False)) <> 0
+        If isObject(CheckBox) Then CheckBox.Checked = CBool(ItemAction.Access.TextToValue(ItemAction(False)))
     End Sub
 
     ''' <summary>
@@ -153,7 +153,7 @@ Public Class cItemBox
     End Sub
 
     Private Sub CheckBox_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CheckBox.CheckedChanged
-        Store(CStr(CheckBox.Checked))
+        Store(ItemAction.Access.ValueToText(CheckBox.Checked))
     End Sub
 
     Private Sub Button_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button.Click
