@@ -81,4 +81,35 @@ Public Class Main3RDTests
             Form.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Monitor_ShowsTheBoardsInitializesAndShowsTheErrorMainFinds()
+        Dim Seen As New List(Of String)
+        Dim Steps As Integer
+        Dim Timer As New Timer With {.Interval = 2000}
+        AddHandler Timer.Tick, Sub()
+                                   Dim Main = Application.OpenForms.OfType(Of Main3RD).First
+                                   Steps += 1
+                                   If Steps = 1 Then
+                                       Timer.Stop()
+                                       Main.ShowMonitor()
+                                       Ralvinor.Device3RD.Angle2Motor.Position = 5
+                                       ' 初期化を問われて「はい」: 原点から −5° へ
+                                       Machine3RDTests.Answer(DialogResult.Yes)
+                                       Main.Monitor.InitializeButton.PerformClick()
+                                       Basic.DoSleep(0.5)
+                                       Seen.Add(Main.Monitor.Monitor.Angle1 & " " & Main.Monitor.Monitor.Angle2)
+                                       ' 非常停止ボタンが押された
+                                       Ralvinor.Device3RD.StopButton.Fix(1)
+                                       Timer.Start()
+                                   Else
+                                       Timer.Stop()
+                                       Seen.Add(Main.Monitor.MachineStatus.Text)
+                                       Main.Close()
+                                   End If
+                               End Sub
+        Timer.Start()
+        Ralvinor.Main()
+        Assert.Equal({"-5.000 -5.000", Resource.msg.errEMButton3RD}, Seen)
+    End Sub
 End Class
