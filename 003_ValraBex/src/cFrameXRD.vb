@@ -88,8 +88,6 @@ Public Class cFrameXRD
             With .Block(0)
                 With .Panel(0.5)
                     .Item(Measure, spc.ThetaSAngleXRD, ItemBoxStyle.Normal, Active)
-                    .Item(Measure, spc.PoleA, ItemBoxStyle.Normal, Active)
-                    .Item(Measure, spc.PoleB, ItemBoxStyle.Normal, Active)
                 End With
                 With .Panel(0.5)
                     .Item(Measure, spc.DSlitXRD, ItemBoxStyle.Normal, Active)

@@ -96,10 +96,10 @@ Public Class cTabFrame
                 Tab.Tab.Controls.Clear()
                 Tab.Control.Dock = DockStyle.Fill
                 Tab.Tab.Controls.Add(Tab.Control)
-                TabControl.TabPages.Add(Tab.Tab)
                 ' The tab-change handler casts this Tag back to cTabPage, so every TabPage added
-                ' here must carry it.
+                ' here must carry it (before Add, which may already select it).
                 Tab.Tab.Tag = Tab
+                TabControl.TabPages.Add(Tab.Tab)
                 If Tab.Tab Is SelectedTab Then TabControl.SelectedTab = SelectedTab
             Next
         End If

@@ -112,4 +112,36 @@ Public Class Main3RDTests
         Ralvinor.Main()
         Assert.Equal({"-5.000 -5.000", Resource.msg.errEMButton3RD}, Seen)
     End Sub
+
+    <Fact>
+    Public Sub ProfileAnalysis_FindsThePeaksAndRegistersTheAxisOffset()
+        ' 38.2° と 44.4° にピークのある保存済みの .spc
+        Dim Saved = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".spc")
+        Dim Data As New cDataXRD
+        With Data.Spectrum.XRD(0)
+            .Measure(0).Start = "30" : .Measure(0).Stop = "50" : .Measure(0).Step = "0.02"
+            For X As Double = 30.0 To 50.001 Step 0.02
+                .Raw.Add(50 + 1000 * Math.Exp(-((X - 38.2) / 0.1) ^ 2) + 500 * Math.Exp(-((X - 44.4) / 0.1) ^ 2))
+            Next
+            .Analysis = New cAnalysisXRD With {.SMPoint = "5", .SMNumber = "1", .BGPoint = "10", .BGNumber = "0", .Ka2Width = "0", .Ka2Ratio = "0", .AutoMarkerLevel = "20"}
+            .Identify = New cIdentifyXRD
+            .Identify.List.Add(New cIdentifyItemXRD With {.HKL = "111", .Theta2 = "38.1"})
+            .Identify.List.Add(New cIdentifyItemXRD With {.HKL = "200", .Theta2 = "44.3"})
+        End With
+        Data.Save(Saved)
+        Using New cProgram()
+            Dim Form As ProfileXRD = Program.ShowDialog(GetType(ProfileXRD))
+            Application.DoEvents()
+            Form.Master.InputLoadFileName(Saved)
+            Form.StartButton.PerformClick()
+            Assert.Equal({"38.200", "44.400"}, Form.Data.Spectrum.XRD(0).Peak.Select(Function(p) p.DataX))
+            Assert.True(Form.Registry.Active)
+            ' 道具メニューの軸校正値登録を「はい」
+            Machine3RDTests.Answer(DialogResult.Yes)
+            Form.Registry.RaiseClick(MouseButtons.Left, Nothing, Form, Nothing)
+            ' 同定の 38.1° と 44.3° に対して測定は 0.1° 高い
+            Assert.Equal(-0.1, Val(Basic.GetSystemValue("Machine.XRD.OffsetAngle", "")), 3)
+            Form.Close()
+        End Using
+    End Sub
 End Class
