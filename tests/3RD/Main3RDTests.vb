@@ -113,9 +113,10 @@ Public Class Main3RDTests
         Assert.Equal({"-5.000 -5.000", Resource.msg.errEMButton3RD}, Seen)
     End Sub
 
-    <Fact>
-    Public Sub ProfileAnalysis_FindsThePeaksAndRegistersTheAxisOffset()
-        ' 38.2° と 44.4° にピークのある保存済みの .spc
+    ''' <summary>
+    ''' A saved .spc with peaks at 38.2° and 44.4° (and the 111 / 200 reflections at 38.1° / 44.3°).
+    ''' </summary>
+    Friend Shared Function SaveProfile() As String
         Dim Saved = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".spc")
         Dim Data As New cDataXRD
         With Data.Spectrum.XRD(0)
@@ -129,6 +130,12 @@ Public Class Main3RDTests
             .Identify.List.Add(New cIdentifyItemXRD With {.HKL = "200", .Theta2 = "44.3"})
         End With
         Data.Save(Saved)
+        Return Saved
+    End Function
+
+    <Fact>
+    Public Sub ProfileAnalysis_FindsThePeaksAndRegistersTheAxisOffset()
+        Dim Saved = SaveProfile()
         Using New cProgram()
             Dim Form As ProfileXRD = Program.ShowDialog(GetType(ProfileXRD))
             Application.DoEvents()
@@ -141,6 +148,37 @@ Public Class Main3RDTests
             Form.Registry.RaiseClick(MouseButtons.Left, Nothing, Form, Nothing)
             ' 同定の 38.1° と 44.3° に対して測定は 0.1° 高い
             Assert.Equal(-0.1, Val(Basic.GetSystemValue("Machine.XRD.OffsetAngle", "")), 3)
+            Form.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintPreview_WritesPaperPdfSavesAndPrints()
+        Dim Saved = SaveProfile()
+        Dim Copy = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), Path.GetFileNameWithoutExtension(Saved) & ".pdf")
+        Dim Jobs = Function() Process.Start(New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd.Split(vbLf).Length
+        Dim JobsBefore = Jobs()
+        Using New cProgram()
+            Dim Form As ProfileXRD = Program.ShowDialog(GetType(ProfileXRD))
+            Application.DoEvents()
+            Form.Master.InputLoadFileName(Saved)
+            Machine3RDTests.Later(1000, Sub()
+                                            Dim Preview = Application.OpenForms.OfType(Of PreviewForm).Single
+                                            ' 保存: ファイルの箱が示す名前のまま「Save」
+                                            Machine3RDTests.Later(1000, Sub() Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Namespace = "System.Windows.Forms").AcceptButton.PerformClick())
+                                            Preview.cmdSave.PerformClick()
+                                            ' 印刷を問われて「はい」: PDF の読み手が既定のプリンターへ
+                                            Machine3RDTests.Answer(DialogResult.Yes)
+                                            Preview.cmdPrint.PerformClick()
+                                            Preview.Close()
+                                        End Sub)
+            ' Button1 は設計で隠されている（Visible False）: ここだけ表に出して押す
+            Form.Button1.Visible = True
+            Form.Button1.PerformClick()
+            Dim Paper = File.ReadAllBytes(Basic.WorkPath("Paper.pdf"))
+            Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(Paper, 0, 4))
+            Assert.Equal(Paper, File.ReadAllBytes(Copy))
+            Assert.Equal(JobsBefore + 1, Jobs())
             Form.Close()
         End Using
     End Sub
