@@ -240,6 +240,8 @@ Public Class DataBaseForm
     End Sub
 
     Public Sub PrintPage(ByVal Paper As cPaper)
+        ' The page is set up first, as every print action does (cDataSPC.PrintPage).
+        Call Paper.Start()
         Paper.List(ListPrint, 0, False)
     End Sub
 

@@ -156,7 +156,7 @@ Public Class MonitorXRD
             End With
         End Using
     End Sub
-    Public Sub DataLoad(ByVal Path As String)
+    Public Sub DataLoad(ByVal Path As String) Handles Master.DataLoadEvent
         'Program
         Master.SetFilePath(RemoveDataPath(Path))
 

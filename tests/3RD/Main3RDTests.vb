@@ -182,4 +182,59 @@ Public Class Main3RDTests
             Form.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Database_ListsLoadsExportsPrintsAndSqueezes()
+        Dim Saved = SaveProfile()
+        Dim Sample = "DB" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim Export = Path.Combine(Path.GetTempPath(), Sample & ".csv")
+        Using New cProgram()
+            ' 解析の結果を cDataXRD が登録するとおりに
+            Dim Data = CType(New cDataXRD().Load(Saved), cDataXRD)
+            Data.Sample.Sample = Sample : Data.Sample.DateTime = Format(Now, "yyyy/MM/dd HH:mm:ss")
+            Data.Result = New cResult
+            Data.Save(Saved)
+            Data.SaveDataBase()
+            Ralvinor.StartDevice()
+            Dim Monitor As MonitorXRD = Program.ShowDialog(GetType(MonitorXRD))
+            Application.DoEvents()
+            ' データベースメニューの「今日」
+            Program.ShowToday(Monitor)
+            Dim Form = Program.DataBaseForm
+            Application.DoEvents()
+            Dim Column = Form.lstView.Columns.Cast(Of ColumnHeader).First(Function(c) c.Text.Trim = Resource.msg.Sample).Index
+            Assert.Equal(Sample, Form.lstView.Items(Form.lstView.Items.Count - 1).SubItems(Column).Text)
+            ' 選んだ行（最後の行）を開いている画面へ
+            Form.LoadButton.PerformClick()
+            Assert.Equal(Saved, Monitor.DataSPC.Path)
+            Assert.Equal(Sample, Monitor.Data.Sample.Sample)
+            ' CSV: 前に選んだ保存先のまま「Save」
+            Basic.SetWorkValue("SaveDialog", "DataBaseCSVFile", Export)
+            Machine3RDTests.Later(1000, Sub() Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Namespace = "System.Windows.Forms").AcceptButton.PerformClick())
+            Form.CSVButton.PerformClick()
+            Assert.Contains(File.ReadAllLines(Export, Text.Encoding.GetEncoding(932)), Function(l) l.Contains(Sample))
+            ' 印刷: Paper.pdf を書いてプレビュー
+            File.Delete(Basic.WorkPath("Paper.pdf"))
+            Machine3RDTests.Later(1000, Sub() Application.OpenForms.OfType(Of PreviewForm).Single.Close())
+            Form.PrintButton.PerformClick()
+            Assert.True(File.Exists(Basic.WorkPath("Paper.pdf")))
+            ' 絞り込み: サンプル名の「選択」から一覧の値を選んで確定
+            Machine3RDTests.Later(1000, Sub()
+                                            Dim Squeeze = Application.OpenForms.OfType(Of SqueezeForm).Single
+                                            Dim Row = Form.ListTitle.IndexOf(Resource.msg.Sample)
+                                            Machine3RDTests.Later(500, Sub()
+                                                                           With Application.OpenForms.OfType(Of ListBoxForm).Single
+                                                                               .ListBox.SelectedItem = Sample
+                                                                               .cmdOK.PerformClick()
+                                                                           End With
+                                                                       End Sub)
+                                            GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Squeeze.dgvList, {New DataGridViewCellEventArgs(2, Row)})
+                                            Squeeze.cmdOK.PerformClick()
+                                        End Sub)
+            Form.SqueezeButton.PerformClick()
+            Assert.Equal(1, Form.lstView.Items.Count)
+            Form.Close()
+            Monitor.Close()
+        End Using
+    End Sub
 End Class
