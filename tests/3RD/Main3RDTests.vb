@@ -165,7 +165,7 @@ Public Class Main3RDTests
             Machine3RDTests.Later(1000, Sub()
                                             Dim Preview = Application.OpenForms.OfType(Of PreviewForm).Single
                                             ' 保存: ファイルの箱が示す名前のまま「Save」
-                                            Machine3RDTests.Later(1000, Sub() Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Namespace = "System.Windows.Forms").AcceptButton.PerformClick())
+                                            AcceptFileDialog(Nothing)
                                             Preview.cmdSave.PerformClick()
                                             ' 印刷を問われて「はい」: PDF の読み手が既定のプリンターへ
                                             Machine3RDTests.Answer(DialogResult.Yes)
@@ -210,7 +210,7 @@ Public Class Main3RDTests
             Assert.Equal(Sample, Monitor.Data.Sample.Sample)
             ' CSV: 前に選んだ保存先のまま「Save」
             Basic.SetWorkValue("SaveDialog", "DataBaseCSVFile", Export)
-            Machine3RDTests.Later(1000, Sub() Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Namespace = "System.Windows.Forms").AcceptButton.PerformClick())
+            AcceptFileDialog(Nothing)
             Form.CSVButton.PerformClick()
             Assert.Contains(File.ReadAllLines(Export, Text.Encoding.GetEncoding(932)), Function(l) l.Contains(Sample))
             ' 印刷: Paper.pdf を書いてプレビュー
@@ -235,6 +235,59 @@ Public Class Main3RDTests
             Assert.Equal(1, Form.lstView.Items.Count)
             Form.Close()
             Monitor.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Accepts the file dialog (mono's) with the file name typed in.
+    ''' </summary>
+    Friend Shared Sub AcceptFileDialog(ByVal Name As String)
+        Machine3RDTests.Later(1000, Sub()
+                                        Dim Dialog = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Namespace = "System.Windows.Forms")
+                                        Dim Boxes As New List(Of Control) From {Dialog}
+                                        For i = 0 To Integer.MaxValue
+                                            If i = Boxes.Count Then Exit For
+                                            Boxes.AddRange(Boxes(i).Controls.Cast(Of Control))
+                                        Next
+                                        If isObject(Name) Then Boxes.OfType(Of ComboBox).First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = Name
+                                        Dialog.AcceptButton.PerformClick()
+                                    End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Pile_OverlaysNormalizesDeletesSavesAndLoads()
+        Dim Saved = SaveProfile()
+        Dim PileFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".pile")
+        Using New cProgram()
+            ' 二つの XRD のタブのプロファイルを重ねる: 二つ目は強度が半分
+            For Each Name In {"A", "B"}
+                Dim Data = CType(New cDataXRD().Load(Saved), cDataXRD)
+                With Data.Spectrum.XRD(0)
+                    If Name = "B" Then .Raw = .Raw.Select(Function(y) y / 2).ToList
+                    .Analysis.Execute(Data.Spectrum.XRD(0))
+                End With
+                Dim Profile = New cFrameXRD(Data.Spectrum.XRD(0)).Profile
+                Profile.DataName = Name
+                Program.ShowPile(Profile, Name)
+            Next
+            Dim Form = Program.PileForm
+            Application.DoEvents()
+            Assert.Equal({"A", "B"}, Form.chkList.Items.Cast(Of String))
+            ' 38〜39° の範囲で揃える: B の規格は 2
+            Form.Profile.SetCursor(38, 0, 39, 0)
+            Form.NormalButton.PerformClick()
+            Assert.Equal(2.0, Form.Pile(1).Standard, 3)
+            ' 保存（保存先を打って）、一つ消して、読み直す
+            AcceptFileDialog(PileFile)
+            Form.SaveButton.PerformClick()
+            Form.chkList.SelectedIndex = 0
+            Form.DeleteButton.PerformClick()
+            Assert.Equal({"B"}, Form.chkList.Items.Cast(Of String))
+            AcceptFileDialog(PileFile)
+            Form.LoadButton.PerformClick()
+            Assert.Equal({"A", "B"}, Form.chkList.Items.Cast(Of String))
+            Assert.Equal(2.0, Form.Pile(1).Standard, 3)
+            Form.Close()
         End Using
     End Sub
 End Class
