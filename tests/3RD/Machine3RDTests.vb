@@ -94,4 +94,49 @@ Public Class Machine3RDTests
             Form.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PHAScan_ScansTheLowerLevelAndRegistersMasterPHA()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            SaveMasterPHA()
+            Dim Form As MeasurePHA = Program.ShowDialog(GetType(MeasurePHA))
+            Application.DoEvents()
+            With Form.Data
+                .LLStart = "2" : .LLStop = "1" : .LLStep = "0.5" : .Window = "0.5" : .HighVoltage = "700" : .FixTime = "0.2"
+            End With
+            Form.StartButton.PerformClick()
+            ' 開始と終了は並べ替えられ 1〜2 を 0.5 ごと: 3 点、模擬ボードは 100 cps で平ら
+            Assert.Equal({1.0, 1.5, 2.0}, Form.Data.DataX.ToArray)
+            Assert.Equal({100.0, 100.0, 100.0}, Form.Data.DataY.ToArray)
+            ' 1/10 を切る点がなく、走査の両端: LL 1、WW 1
+            Answer(DialogResult.Yes)
+            Form.RegistryButton.PerformClick()
+            With cRecipePHA.LoadMasterRecipePHA().Spectrum.XRD(0).Measure(0)
+                Assert.Equal({"700", "1.000", "1.000"}, { .HighVoltage, .PHALower, .PHAWindow})
+            End With
+            Form.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HVScan_ScansTheHighVoltageAndRegistersMasterPHA()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            SaveMasterPHA()
+            Dim Form As MeasureHV = Program.ShowDialog(GetType(MeasureHV))
+            Application.DoEvents()
+            With Form.Data
+                .HVStart = "500" : .HVStop = "600" : .HVStep = "50" : .PHALower = "1" : .PHAWindow = "2" : .FixTime = "0.2"
+            End With
+            Form.StartButton.PerformClick()
+            ' 500〜600 V を 50 V ごと: 3 点、平らな計数では最初の点が最も高い
+            Assert.Equal({500.0, 550.0, 600.0}, Form.Data.DataX.ToArray)
+            Assert.Equal({100.0, 100.0, 100.0}, Form.Data.DataY.ToArray)
+            Answer(DialogResult.Yes)
+            Form.RegistryButton.PerformClick()
+            Assert.Equal("500", cRecipePHA.LoadMasterRecipePHA().Spectrum.XRD(0).Measure(0).HighVoltage)
+            Form.Close()
+        End Using
+    End Sub
 End Class
