@@ -51,7 +51,7 @@ Public Class ScanForm
     ''' 測った点を描き直す。
     ''' </summary>
     Public Sub UpdateProfile()
-        Profile.Graph.CalcProfile(Nothing, DataY, 1.2)
+        Profile.Graph.CalcProfile(DataX, DataY, 1.2)
         Profile.Graph.SetLimit()
     End Sub
 
@@ -65,10 +65,6 @@ Public Class ScanForm
         Next
         Return Index
     End Function
-
-    Private Sub Profile_Build() Handles Profile.Build
-        Profile.CalcLimit(DataX, DataY, 1, 1.2)
-    End Sub
 
     Private Sub Profile_Draw(ByVal Canvas As cCanvas, ByVal Graph As cGraph) Handles Profile.Draw
         Profile.DrawFrame(Canvas, ScaleStyle.Scale, ScaleStyle.Scale)

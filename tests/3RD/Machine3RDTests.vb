@@ -139,4 +139,30 @@ Public Class Machine3RDTests
             Form.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Calibration_ScansThetaSAndThetaDAndRegistersTheOffsets()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            Ralvinor.Device3RD.StatusRequest()
+            SaveMasterPHA()
+            Ralvinor.Device3RD.Angle1Motor.Offset0 = 0
+            Ralvinor.Device3RD.Angle2Motor.Offset0 = 0
+            Dim Form As CalibrationXRD = Program.ShowDialog(GetType(CalibrationXRD))
+            Application.DoEvents()
+            With Form.Data
+                .RoughStart = "-1" : .RoughStop = "1" : .RoughSpeed = "60" : .Range = "0.5" : .Step = "0.5" : .Speed = "60" : .Voltage = "20" : .Current = "2"
+            End With
+            ' 開始と装置の初期化を問われて「はい」
+            Answer(DialogResult.Yes, DialogResult.Yes)
+            Form.StartButton.PerformClick()
+            ' ラフ −1〜1 の平らな計数の中心は −1、芯出しはその ± 0.5 を 0.5 ごと
+            Assert.Equal({-1.5, -1.0, -0.5}, Form.Data.DataX.ToArray)
+            Assert.Equal({100.0, 100.0, 100.0}, Form.Data.DataY.ToArray)
+            Answer(DialogResult.Yes)
+            Form.RegistryButton.PerformClick()
+            Assert.Equal({-1.5, 1.5}, {Val(Basic.GetSystemValue("Machine.3RD.ofAngle1", "")), Val(Basic.GetSystemValue("Machine.3RD.ofAngle2", ""))})
+            Form.Close()
+        End Using
+    End Sub
 End Class
