@@ -97,6 +97,13 @@ Public Class cItemBox
     End Sub
 
     ''' <summary>
+    ''' データが変わったと知らせた時（モニターの値など）、読み直す。
+    ''' </summary>
+    Private Sub Data_UpdateEvent() Handles Data.UpdateEvent
+        ControlUpdate()
+    End Sub
+
+    ''' <summary>
     ''' 値の検査: 不正なら入力欄の下に警告を出して False。
     ''' </summary>
     Public Overrides Function Check() As Boolean

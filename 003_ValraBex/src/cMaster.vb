@@ -39,6 +39,8 @@ Public Class cMaster
         Me.Type = Type
         Me.Program = mProgram.Program
         Form.KeyPreview = True
+        ' フォームの Load で置いた項目を、表示の時に並べる
+        AddHandler Form.Shown, Sub() MasterSetup()
     End Sub
 
     '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－

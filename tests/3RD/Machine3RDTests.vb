@@ -41,6 +41,18 @@ Public Class Machine3RDTests
         Master.Save(Basic.RecipePath("PHA\Master.pha"))
     End Sub
 
+    ''' <summary>
+    ''' The control and every control inside it.
+    ''' </summary>
+    Friend Shared Function AllControls(ByVal Control As Control) As List(Of Control)
+        Dim List As New List(Of Control) From {Control}
+        For i = 0 To Integer.MaxValue
+            If i = List.Count Then Exit For
+            List.AddRange(List(i).Controls.Cast(Of Control))
+        Next
+        Return List
+    End Function
+
     <Fact>
     Public Sub Counter_CountsUntilStopLogsAndExports()
         Using New cProgram()
@@ -163,6 +175,37 @@ Public Class Machine3RDTests
             Form.RegistryButton.PerformClick()
             Assert.Equal({-1.5, 1.5}, {Val(Basic.GetSystemValue("Machine.3RD.ofAngle1", "")), Val(Basic.GetSystemValue("Machine.3RD.ofAngle2", ""))})
             Form.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MachineDrive_MovesTheAxesAndSwitchesTheXray()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            Ralvinor.Device3RD.StatusRequest()
+            ' 装置設定の装置駆動: モニターを横に出して開く
+            Dim Machine As Machine3RD = Program.ShowDialog(GetType(Machine3RD))
+            Application.DoEvents()
+            Machine.MachineButton.PerformClick()
+            Application.DoEvents()
+            Assert.Single(Application.OpenForms.OfType(Of Monitor3RD))
+            Dim Form = Application.OpenForms.OfType(Of Service3RD).Single
+            With Form.Data
+                .Angle1 = "10" : .Angle2 = "12" : .PoleA = "15" : .PoleB = "90" : .Voltage = "20" : .Current = "2"
+            End With
+            Form.GonioButton.PerformClick()
+            Form.PoleButton.PerformClick()
+            With Ralvinor.Device3RD
+                Assert.Equal({"10.000", "12.000", "15.00", "90.0"}, { .Angle1, .Angle2, .PoleA, .PoleB})
+            End With
+            Form.XGButton.PerformClick()
+            Assert.Equal("20/2", Ralvinor.Device3RD.Voltage & "/" & Ralvinor.Device3RD.Current)
+            Form.XGOffButton.PerformClick()
+            Dim V, C As Double
+            Ralvinor.Device3RD.GetXG(V, C)
+            Assert.Equal(0.0, V)
+            Form.Close()
+            Machine.Close()
         End Using
     End Sub
 End Class

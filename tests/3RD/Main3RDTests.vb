@@ -99,6 +99,8 @@ Public Class Main3RDTests
                                        Main.Monitor.InitializeButton.PerformClick()
                                        Basic.DoSleep(0.5)
                                        Seen.Add(Main.Monitor.Monitor.Angle1 & " " & Main.Monitor.Monitor.Angle2)
+                                       ' 画面の θS と θD の欄
+                                       Seen.Add(Machine3RDTests.AllControls(Main.Monitor).Any(Function(c) c.Text = "-5.000"))
                                        ' 非常停止ボタンが押された
                                        Ralvinor.Device3RD.StopButton.Fix(1)
                                        Timer.Start()
@@ -110,7 +112,7 @@ Public Class Main3RDTests
                                End Sub
         Timer.Start()
         Ralvinor.Main()
-        Assert.Equal({"-5.000 -5.000", Resource.msg.errEMButton3RD}, Seen)
+        Assert.Equal({"-5.000 -5.000", "True", Resource.msg.errEMButton3RD}, Seen)
     End Sub
 
     ''' <summary>
@@ -244,12 +246,7 @@ Public Class Main3RDTests
     Friend Shared Sub AcceptFileDialog(ByVal Name As String)
         Machine3RDTests.Later(1000, Sub()
                                         Dim Dialog = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Namespace = "System.Windows.Forms")
-                                        Dim Boxes As New List(Of Control) From {Dialog}
-                                        For i = 0 To Integer.MaxValue
-                                            If i = Boxes.Count Then Exit For
-                                            Boxes.AddRange(Boxes(i).Controls.Cast(Of Control))
-                                        Next
-                                        If isObject(Name) Then Boxes.OfType(Of ComboBox).First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = Name
+                                        If isObject(Name) Then Machine3RDTests.AllControls(Dialog).OfType(Of ComboBox).First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = Name
                                         Dialog.AcceptButton.PerformClick()
                                     End Sub)
     End Sub
