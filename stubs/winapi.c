@@ -264,8 +264,9 @@ int IsIconic(void *hwnd) { (void)hwnd; return 0; }
  * Vendor 0x271B, product 0xD002 (I/O and motors) and 0xD001 (PHA counter). cPortHID sends
  * 9-byte reports: [1] code, [2] sum of [3..8], [3..8] data. Code 0xFF starts a command, 0x80+n
  * carries six bytes of its text (ended by CR), 0x90+n reads six bytes of the reply (ended by CR).
- * The boards keep ports, fixed inputs, motors that move at their set speed, and a counter that
- * counts a steady COUNT_RATE per second for the time asked.
+ * The boards keep ports, fixed inputs, motors that move at their set speed up to their limit
+ * switches, a counter that counts a steady COUNT_RATE per second for the time asked, and the
+ * SC start line from the I/O board to the counter board.
  */
 #include <time.h>
 
@@ -273,9 +274,13 @@ int IsIconic(void *hwnd) { (void)hwnd; return 0; }
 #define PORTS 1024
 #define MODULES 32
 #define COUNT_RATE 100.0          /* counts per second the fake counter sees */
+#define TRAVEL 100000              /* pulses from 0 to a motor's limit switch either way */
+#define DEFAULT_US_PER_PULSE 20    /* a motor's speed until IPM sets one */
 #define SCAN_TIME_PORT 81          /* the PHA board's scan ports (cPortPHA) */
 #define SCAN_INDEX_PORT 82
 #define SCAN_VALUE_PORT 83
+#define SCAN_SYNC_PORT 80           /* the PHA board's scan start input, wired to the I/O board's */
+#define SC_START_REG 0xFFFF5D      /* SC start output (Out5 bit 0x80), as its INI names it */
 
 typedef struct {
     int bound, port;               /* INM: the module's first port (pulse / counter) */
@@ -298,10 +303,11 @@ typedef struct {
     char out[4096];
     int out_pos;
     unsigned char report[9];
+    int sc_start_port;             /* I/O board: the port set up as the SC start output */
 } board_t;
 
 /* A board starts unconfigured: STS -1 until the program has sent its port settings (INI). */
-static board_t boards[2] = { { .product = 0xD002, .status = -1 }, { .product = 0xD001, .status = -1 } };
+static board_t boards[2] = { { .product = 0xD002, .status = -1, .sc_start_port = -1 }, { .product = 0xD001, .status = -1, .sc_start_port = -1 } };
 
 static double now_ms(void)
 {
@@ -320,7 +326,7 @@ static module_t *module_of_port(board_t *b, int port)
 
 static double motor_position(module_t *m)
 {
-    double done = (now_ms() - m->t0) * 1000.0 / (m->us_per_pulse > 0 ? m->us_per_pulse : 100);
+    double done = (now_ms() - m->t0) * 1000.0 / (m->us_per_pulse > 0 ? m->us_per_pulse : DEFAULT_US_PER_PULSE);
     double span = m->to - m->from;
     if (done >= (span < 0 ? -span : span)) return m->to;
     return m->from + (span < 0 ? -done : done);
@@ -328,6 +334,8 @@ static double motor_position(module_t *m)
 
 static void motor_move(module_t *m, double target)
 {
+    if (target > TRAVEL) target = TRAVEL;     /* a motor stops at its limit switch */
+    if (target < -TRAVEL) target = -TRAVEL;
     m->from = motor_position(m);
     m->to = target;
     m->t0 = now_ms();
@@ -382,9 +390,11 @@ static void board_command(board_t *b, char *cmd, char *out, size_t size)
     } else if (!strcasecmp(name, "SET") && n > 1) {
         if ((m = module_of_port(b, i)) && m->count_ms == 0) m->from = m->to = a[1];
         b->value[i] = (int)a[1];
+        if (b->product == 0xD002 && b->sc_start_port == i) boards[1].value[SCAN_SYNC_PORT] = a[1] != 0;
         if (b->product == 0xD001 && i == SCAN_TIME_PORT) { b->scan_t0 = now_ms(); b->scan_us = a[1]; }
     } else if (!strcasecmp(name, "INI") && n > 1) {
         b->value[i] = (int)a[1];
+        if (n > 4 && a[3] == SC_START_REG && a[4] == 0x80) b->sc_start_port = i;
     } else if (!strcasecmp(name, "FIX") && n > 0) {
         b->is_fixed[i] = n > 1;
         b->fixed[i] = (int)a[1];

@@ -20,8 +20,9 @@ Public Class Machine3RDTests
     Friend Shared Sub Answer(ByVal ParamArray Results() As DialogResult)
         Dim Timer As New Timer With {.Interval = 100}
         Dim Answered As Integer
+        Dim Done As New HashSet(Of Form)
         AddHandler Timer.Tick, Sub()
-                                   For Each Box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.DialogResult = DialogResult.None).ToList
+                                   For Each Box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso Done.Add(f)).ToList
                                        Box.DialogResult = Results(Answered)
                                        Answered += 1
                                        If Answered = Results.Length Then Timer.Stop() : Exit For
@@ -174,6 +175,8 @@ Public Class Machine3RDTests
             Answer(DialogResult.Yes)
             Form.RegistryButton.PerformClick()
             Assert.Equal({-1.5, 1.5}, {Val(Basic.GetSystemValue("Machine.3RD.ofAngle1", "")), Val(Basic.GetSystemValue("Machine.3RD.ofAngle2", ""))})
+            Ralvinor.Device3RD.Angle1Motor.Offset0 = 0
+            Ralvinor.Device3RD.Angle2Motor.Offset0 = 0
             Form.Close()
         End Using
     End Sub
@@ -207,5 +210,95 @@ Public Class Machine3RDTests
             Form.Close()
             Machine.Close()
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Answers the next input boxes (InputBox2) with the texts, in order.
+    ''' </summary>
+    Friend Shared Sub AnswerInput(ByVal ParamArray Texts() As String)
+        Dim Timer As New Timer With {.Interval = 100}
+        Dim Answered As Integer
+        AddHandler Timer.Tick, Sub()
+                                   For Each Box In Application.OpenForms.OfType(Of InputBoxForm).Where(Function(f) f.DialogResult = DialogResult.None).ToList
+                                       Box.txtText.Text = Texts(Answered)
+                                       Box.cmdOK.PerformClick()
+                                       Answered += 1
+                                       If Answered = Texts.Length Then Timer.Stop() : Exit For
+                                   Next
+                               End Sub
+        Timer.Start()
+    End Sub
+
+    <Fact>
+    Public Sub Maintenance_ShowsTheStatusAndDrivesTheBoards()
+        Dim Seen As New List(Of String)
+        Using New cProgram()
+            ' System.ini の ProgramMode=Maintenance で始めた時
+            Program.ProgramMode = ProgramMode.Maintenance
+            Later(2000, Sub()
+                            Dim Form = Application.OpenForms.OfType(Of Maintenance3RD).Single
+                            Dim Board = Ralvinor.Device3RD
+                            ' 監視と駆動の画面も開き、0.1 秒ごとに状態を読む
+                            Seen.Add(Application.OpenForms.OfType(Of Monitor3RD).Count & Application.OpenForms.OfType(Of Service3RD).Count & " " & Form.VMON.Text & " " & Form.lblCode.Text)
+                            ' 警報・HV リセット・ブザー・ポールの扉の出力
+                            Form.AlarmButton.Checked = True : Form.HVResetButton.Checked = True : Form.BuzzerButton.Checked = True : Form.PoleSwitch.Checked = True
+                            Seen.Add(CSV(Board.Alarm.GetPort, Board.XGReset.GetPort, Board.BuzzerPort.GetPort, Board.PoleDoor.GetPort))
+                            ' SC の同期パルスは計数ボードの入力に届く（読んだ値を箱に示す）
+                            Answer(DialogResult.OK)
+                            Form.Button1.PerformClick()
+                            Seen.Add(Board.PortPHA.GetPort(Board.PortPHA.ScanSyncPort))
+                            ' θS だけのリミット間の往復運転: 停止は動きの合間に効き、次の動きの後で終わる
+                            For Each Motor In Board.Motor
+                                Motor.LineFlag.Checked = Motor Is Board.Angle1Motor
+                            Next
+                            Later(1000, Sub() Form.cmdStop.PerformClick())
+                            Form.cmdAuto.PerformClick()
+                            Seen.Add(Board.Angle1Motor.Busy() & " " & Board.Angle1Motor.Pulse.GetPort())
+                            ' 指定の二点の間を 1 回: 0 から 1 へ
+                            AnswerInput("0", "1", "1")
+                            Answer(DialogResult.Yes)
+                            Form.cmdAuto2.PerformClick()
+                            Seen.Add(Board.Angle1Motor.Position)
+                            Form.Close()
+                        End Sub)
+            Ralvinor.Main3RD()
+        End Using
+        Assert.Equal({"11 0 1010", "1,1,1,1", "1", "False 100000", "1"}, Seen)
+    End Sub
+
+    <Fact>
+    Public Sub MaintenancePHA_SetsUpTheCounterBoardCountsAndLogs()
+        Dim Seen As New List(Of String)
+        Using New cProgram()
+            Program.ProgramMode = ProgramMode.Maintenance
+            Later(2000, Sub()
+                            Dim Maintenance = Application.OpenForms.OfType(Of Maintenance3RD).Single
+                            Later(1000, Sub()
+                                            Dim Form = Application.OpenForms.OfType(Of MaintenancePHA).Single
+                                            ' 範囲外の HV は 1250 V に抑えて書く
+                                            Form.txtHV.Text = "1300" : Form.txtLLD.Text = "0.5" : Form.txtULD.Text = "2" : Form.chkGate.Checked = True
+                                            Form.cmdSetup.PerformClick()
+                                            With Form.PortPHA
+                                                Seen.Add(CSV(Form.txtHV.Text, Math.Round(.HV), .Gate, .GetPort(.LLDPort) = .CalcPHA(0.5), .GetPort(.ULDPort) = .CalcPHA(2)))
+                                            End With
+                                            ' 1 秒ごとの計数を停止まで
+                                            Form.txtTime.Text = "1"
+                                            Later(1500, Sub() Form.cmdStop.PerformClick())
+                                            Form.cmdStart.PerformClick()
+                                            Seen.Add(Form.lstList.Items(0).ToString.Trim)
+                                            ' 数え続けながら 1 秒ごとの記録（時刻、計数の時間、計数）: 計数が増える
+                                            Form.lstList.Items.Clear()
+                                            Later(2500, Sub() Form.cmdStop.PerformClick())
+                                            Form.Button10.PerformClick()
+                                            Dim Counts = Form.lstList.Items.Cast(Of String).Select(Function(l) Val(l.Split(","c)(2))).ToList
+                                            Seen.Add(Counts.Count >= 2 AndAlso Counts(1) > Counts(0))
+                                            Form.Close()
+                                            Maintenance.Close()
+                                        End Sub)
+                            Maintenance.MaintenancecPHA.PerformClick()
+                        End Sub)
+            Ralvinor.Main3RD()
+        End Using
+        Assert.Equal({"1250,1250,True,True,True", "100.000", "True"}, Seen)
     End Sub
 End Class
