@@ -21,4 +21,27 @@ Public Class Start3RDTests
         Assert.True(Device.Active)
         Assert.True(Seen.Timer.Enabled)
     End Sub
+
+    <Fact>
+    Public Sub SimpleCounterMode_OpensTheCounterSystem()
+        ' System\Program.ini の [Spectrum] SimpleCounterMode.Value=True
+        Dim Setting = Basic.SystemPath("Program.ini")
+        File.WriteAllText(Setting, "[Spectrum]" & vbCrLf & "SimpleCounterMode.Value=True" & vbCrLf)
+        Dim Seen As String = Nothing
+        Dim Timer As New Timer With {.Interval = 3000}
+        AddHandler Timer.Tick, Sub()
+                                   Timer.Stop()
+                                   Dim Form = Application.OpenForms.OfType(Of Machine3RD).Single
+                                   Seen = Form.PHAMode & " " & Form.XGGroup.Visible & " " & Form.MachineGroup.Visible & " " & Form.SCGroup.Visible
+                                   Form.Close()
+                               End Sub
+        Timer.Start()
+        Try
+            Ralvinor.Main()
+        Finally
+            File.Delete(Setting)
+        End Try
+        ' X 線と装置の組は隠れ、カウンターの組だけ
+        Assert.Equal("True False False True", Seen)
+    End Sub
 End Class
