@@ -77,15 +77,13 @@ Public Class CalibrationXRD
             .MoveGonio([Stop], -[Stop], Speed, False)
             For i As Integer = 0 To Data.DataX.Count - 1
                 SC.SimAngle = Data.DataX(i)
-                Dim Count As Double = .GetScanSC(i, SC)
-                Do While Count = -1
+                Dim Value As Double = .GetScanSC(i, SC)
+                Do While Value = -1
                     .BusyGonio()
                     .DoSleep(0.001)
-                    Count = .GetScanSC(i, SC)
+                    Value = .GetScanSC(i, SC)
                 Loop
-                Data.DataY(i) = Count
-                .Status(CSV(Data.DataX(i) & spc.AngleXRD.Unit, spc.IntensityXRD.TextFormat(Count) & spc.IntensityXRD.Unit))
-                UpdateProfile()
+                SetPoint(Progress, i, Value)
             Next
             .WaitGonio()
             ResultX = Data.DataX(PeakIndex())

@@ -38,16 +38,13 @@ Public Class MeasureHV
                 Try
                     .Ready()
                     For ct As Integer = 0 To Data.Count - 1
+                        Data.DataX.Add(Data.CalcHV(ct))
+                        Data.DataY.Add(0)
+                    Next
+                    For ct As Integer = 0 To Data.Count - 1
                         ' HV を変えるたびに計数器は落ち着くまで待つ
                         .SetPHA(Data.CalcHV(ct), Data.PHALower, Data.PHAWindow)
-                        Dim SC As New cSC(Data.FixTime, 0, SimulationSC.MeasureHV, 0.0)
-                        Do While .ReadCounter(SC)
-                            .DoSleep(0.01)
-                        Loop
-                        Data.DataX.Add(Data.CalcHV(ct))
-                        Data.DataY.Add(SC.Value)
-                        .Status(CSV(Data.CalcHV(ct) & spc.HighVoltage.Unit, spc.IntensityXRD.TextFormat(SC.Value) & spc.IntensityXRD.Unit))
-                        UpdateProfile()
+                        SetPoint(Progress, ct, Count(Progress, Data.FixTime, SimulationSC.MeasureHV))
                     Next
                     Data.HighVoltage = Data.CalcHV(PeakIndex())
                     ResultX = Val(Data.HighVoltage)

@@ -42,13 +42,7 @@ Public Class MeasurePHA
                     .MakeMeasureData(Data.DataX, Data.DataY, Data.LLStart, Data.LLStop, Data.LLStep, False)
                     For i As Integer = 0 To Data.DataX.Count - 1
                         .SetPHA(Data.HighVoltage, Data.DataX(i), Data.Window)
-                        Dim SC As New cSC(Data.FixTime, 0, SimulationSC.MeasurePHA, 0.0)
-                        Do While .ReadCounter(SC)
-                            .DoSleep(0.01)
-                        Loop
-                        Data.DataY(i) = SC.Value
-                        .Status(CSV(Data.DataX(i) & spc.PHALower.Unit, spc.IntensityXRD.TextFormat(SC.Value) & spc.IntensityXRD.Unit))
-                        UpdateProfile()
+                        SetPoint(Progress, i, Count(Progress, Data.FixTime, SimulationSC.MeasurePHA))
                     Next
                     CalcPHA()
                 Catch ex As Exception

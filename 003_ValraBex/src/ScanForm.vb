@@ -48,9 +48,22 @@ Public Class ScanForm
     End Sub
 
     ''' <summary>
-    ''' 測った点を描き直す。
+    ''' 計数器で FixTime 秒数えた cps。
     ''' </summary>
-    Public Sub UpdateProfile()
+    Public Function Count(ByVal Progress As cProgressXRD, ByVal FixTime As String, ByVal Simulation As SimulationSC) As Double
+        Dim SC As New cSC(FixTime, 0, Simulation, 0.0)
+        Do While Progress.ReadCounter(SC)
+            Progress.DoSleep(0.01)
+        Loop
+        Return SC.Value
+    End Function
+
+    ''' <summary>
+    ''' i 番目の点の強度を置き、状態の欄に示して描き直す。
+    ''' </summary>
+    Public Sub SetPoint(ByVal Progress As cProgressXRD, ByVal i As Integer, ByVal Value As Double)
+        DataY(i) = Value
+        Progress.Status(CSV(DataX(i) & Profile.ScaleXAccess.Unit, spc.IntensityXRD.TextFormat(Value) & spc.IntensityXRD.Unit))
         Profile.Graph.CalcProfile(DataX, DataY, 1.2)
         Profile.Graph.SetLimit()
     End Sub
