@@ -259,11 +259,15 @@ Public Class Machine3RDTests
                             Answer(DialogResult.Yes)
                             Form.cmdAuto2.PerformClick()
                             Seen.Add(Board.Angle1Motor.Position)
+                            ' β を 0 から 3600 まで 30 ごとに送る運転と、初期化前に戻す印（STS -2）
+                            Form.Button8.PerformClick()
+                            Form.Button2.PerformClick()
+                            Seen.Add(Board.PoleBMotor.Pulse.GetPort() & " " & Board.PortHID.Status)
                             Form.Close()
                         End Sub)
             Ralvinor.Main3RD()
         End Using
-        Assert.Equal({"11 0 1010", "1,1,1,1", "1", "False 100000", "1"}, Seen)
+        Assert.Equal({"11 0 1010", "1,1,1,1", "1", "False 100000", "1", "36000 -2"}, Seen)
     End Sub
 
     <Fact>
