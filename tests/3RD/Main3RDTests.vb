@@ -32,6 +32,38 @@ Public Class Main3RDTests
     End Sub
 
     <Fact>
+    Public Sub NormalMeasure_RefusesAnXrayAboveTheTubesRange()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            Ralvinor.Device3RD.StatusRequest()
+            Machine3RDTests.SaveMasterPHA()
+            Dim Recipe As New cRecipeXRD
+            With Recipe.Spectrum.XRD(0).Measure(0)
+                .Start = "20" : .Stop = "21" : .Step = "0.2" : .Voltage = "70" : .Current = "2" : .Move = MoveModeXRDEnum.Step : .FixTime = "0.2" : .FixCount = "0"
+            End With
+            Recipe.Save(Basic.RecipePath("T2" & cRecipeXRD.Extension))
+            Dim Form As MonitorXRD = Program.ShowDialog(GetType(MonitorXRD))
+            Application.DoEvents()
+            Form.Data.Sample.Sample = "S2"
+            Form.Data.Sample.Recipe = "T2"
+            ' 開始を「はい」、測る前の条件の検査が断る箱を読んで閉じる
+            Dim Message As String = Nothing
+            Machine3RDTests.Answer(DialogResult.Yes)
+            Machine3RDTests.Later(1500, Sub()
+                                            Dim Box = Application.OpenForms.OfType(Of MessageBoxForm).Single
+                                            Message = Box.Message.Text
+                                            Box.DialogResult = DialogResult.OK
+                                        End Sub)
+            Form.StartButton.PerformClick()
+            ' 管の上限（Machine.ini の XG1010: 60 kV）を超える 70 kV: X 線は点かず、何も測らない
+            Assert.StartsWith(Resource.msg.ErrorVoltMax, Message)
+            Assert.Equal(0.0, Ralvinor.Device3RD.Voltage)
+            Assert.Empty(Form.DataSPC.Spectrum.XRD(0).Raw)
+            Form.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OmegaScan_MeasuresTheRockingCurveAndSaves()
         Using New cProgram()
             Ralvinor.StartDevice()
