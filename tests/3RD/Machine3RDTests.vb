@@ -133,6 +133,22 @@ Public Class Machine3RDTests
     End Sub
 
     <Fact>
+    Public Sub PHAScan_TakesLLAndWWWhereThePeakFallsBelowATenth()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            Dim Form As MeasurePHA = Program.ShowDialog(GetType(MeasurePHA))
+            Application.DoEvents()
+            ' 2.0 V の山: 1.0 と 3.5 V で 1/10 を切る
+            Form.Data.DataX.AddRange({0.5, 1.0, 1.5, 2.0, 2.5, 3.0, 3.5, 4.0})
+            Form.Data.DataY.AddRange({5, 50, 400, 1000, 600, 200, 80, 20})
+            Form.CalcPHA()
+            Assert.Equal({"1.000", "2.500"}, {Form.Data.PHALower, Form.Data.PHAWindow})
+            Assert.True(Form.RegistryButton.Enabled)
+            Form.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub HVScan_ScansTheHighVoltageAndRegistersMasterPHA()
         Using New cProgram()
             Ralvinor.StartDevice()
