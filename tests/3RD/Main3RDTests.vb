@@ -2,24 +2,32 @@ Imports ValraBex
 
 'ValraBex3RD の測定と解析（Main3RD から開く画面）を 3RD の模擬ボードで
 Public Class Main3RDTests
+    ''' <summary>
+    ''' MonitorXRD on the boards (their status read, as Main3RD's timer does) with a recipe Name of
+    ''' 20–21° by 0.2° at Voltage kV, and the sample Sample.
+    ''' </summary>
+    Friend Shared Function OpenMeasure(ByVal Name As String, ByVal Voltage As String, ByVal Sample As String) As MonitorXRD
+        Ralvinor.StartDevice()
+        Ralvinor.Device3RD.StatusRequest()
+        Machine3RDTests.SaveMasterPHA()
+        Dim Recipe As New cRecipeXRD
+        With Recipe.Spectrum.XRD(0).Measure(0)
+            .Start = "20" : .Stop = "21" : .Step = "0.2" : .Voltage = Voltage : .Current = "2" : .Move = MoveModeXRDEnum.Step : .FixTime = "0.2" : .FixCount = "0"
+        End With
+        Recipe.Save(Basic.RecipePath(Name & cRecipeXRD.Extension))
+        Dim Form As MonitorXRD = Program.ShowDialog(GetType(MonitorXRD))
+        Application.DoEvents()
+        Form.Data.Sample.Sample = Sample
+        Form.Data.Sample.Recipe = Name
+        Return Form
+    End Function
+
     <Fact>
     Public Sub NormalMeasure_ScansOnTheBoardsAndSavesSpc()
         Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
         Using New cProgram()
             Basic.SetSystemValue("DataPath", Folder)
-            Ralvinor.StartDevice()
-            ' 主画面の監視タイマーが読む装置の状態（インターロック）
-            Ralvinor.Device3RD.StatusRequest()
-            Machine3RDTests.SaveMasterPHA()
-            Dim Recipe As New cRecipeXRD
-            With Recipe.Spectrum.XRD(0).Measure(0)
-                .Start = "20" : .Stop = "21" : .Step = "0.2" : .Voltage = "20" : .Current = "2" : .Move = MoveModeXRDEnum.Step : .FixTime = "0.2" : .FixCount = "0"
-            End With
-            Recipe.Save(Basic.RecipePath("T1" & cRecipeXRD.Extension))
-            Dim Form As MonitorXRD = Program.ShowDialog(GetType(MonitorXRD))
-            Application.DoEvents()
-            Form.Data.Sample.Sample = "S1"
-            Form.Data.Sample.Recipe = "T1"
+            Dim Form = OpenMeasure("T1", "20", "S1")
             ' 開始と装置の初期化を問われて「はい」
             Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
             Form.StartButton.PerformClick()
@@ -34,18 +42,7 @@ Public Class Main3RDTests
     <Fact>
     Public Sub NormalMeasure_RefusesAnXrayAboveTheTubesRange()
         Using New cProgram()
-            Ralvinor.StartDevice()
-            Ralvinor.Device3RD.StatusRequest()
-            Machine3RDTests.SaveMasterPHA()
-            Dim Recipe As New cRecipeXRD
-            With Recipe.Spectrum.XRD(0).Measure(0)
-                .Start = "20" : .Stop = "21" : .Step = "0.2" : .Voltage = "70" : .Current = "2" : .Move = MoveModeXRDEnum.Step : .FixTime = "0.2" : .FixCount = "0"
-            End With
-            Recipe.Save(Basic.RecipePath("T2" & cRecipeXRD.Extension))
-            Dim Form As MonitorXRD = Program.ShowDialog(GetType(MonitorXRD))
-            Application.DoEvents()
-            Form.Data.Sample.Sample = "S2"
-            Form.Data.Sample.Recipe = "T2"
+            Dim Form = OpenMeasure("T2", "70", "S2")
             ' 開始を「はい」、測る前の条件の検査が断る箱を読んで閉じる
             Dim Message As String = Nothing
             Machine3RDTests.Answer(DialogResult.Yes)
