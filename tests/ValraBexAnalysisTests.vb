@@ -168,9 +168,9 @@ Public Class ValraBexXRFTests
     End Sub
 
     ''' <summary>
-    ''' Measures an XRF recipe (Ni, Zn) in the normal measure dialog; the data keeps the saved file's path.
+    ''' Measures an XRF recipe (Ni, Zn) in the normal measure dialog, left open.
     ''' </summary>
-    Private Shared Function MeasureXRF() As cDataSPC
+    Private Shared Function MeasureXRF() As cMeasureSPCFrame
         Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
         Common.SetSystemValue("DataPath", Folder)
         Dim Recipe As New cRecipeSPC
@@ -184,9 +184,8 @@ Public Class ValraBexXRFTests
         Frame.Data.Sample.Sample = "X1"
         Frame.Data.Sample.Recipe = "NiZn"
         Frame.StartButton.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
-        Frame.ControlForm.Close()
         Assert.Single(Directory.GetFiles(Folder, "*_X1.spc", SearchOption.AllDirectories))
-        Return Frame.DataSPC
+        Return Frame
     End Function
 
     ''' <summary>
@@ -208,7 +207,15 @@ Public Class ValraBexXRFTests
     <Fact>
     Public Sub XRF_MeasuredSpectrumIsShownAndAnalysedInTheDialog()
         Dim Measured = MeasureXRF()
-        Dim Frame = Analyse(Measured)
+        ' 測定画面の解析ボタンが解析画面を開く: その欄の持ち主（cActionBox）から画面の枠へ
+        Measured.AnalysisButton.RaiseAction()
+        Application.DoEvents()
+        Dim Form = Application.OpenForms.Cast(Of Form).Last
+        Dim Box = ValraBexTests.Descendants(Form).OfType(Of cCellBox).First
+        Dim Owner As cActionBox = CType(GetType(cCellBox).GetField("ActionEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Box), [Delegate]).Target
+        Dim Frame As cFrameSPC = Owner.ControlDialog().FrameControl
+        Assert.NotSame(Measured.DataSPC, Frame.DataSPC)
+        Frame.StartButton.RaiseAction()
         ' シミュレーションのスペクトル（1024 ch）とそのエネルギー軸で描画され、解析が通る
         Dim XRF = Frame.DataSPC.XRF(0)
         Assert.Equal(1024, XRF.Raw.Count)
@@ -217,6 +224,7 @@ Public Class ValraBexXRFTests
         Assert.Equal("2", XRF.LiveTime)
         Assert.False(Frame.Registry.Active)
         Frame.ControlForm.Close()
+        Measured.ControlForm.Close()
     End Sub
 
     <Fact>

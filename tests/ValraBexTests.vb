@@ -36,7 +36,7 @@ Public Class ValraBexTests
         Recipe.Save(Path)
     End Sub
 
-    Private Shared Function Descendants(ByVal Control As Control) As IEnumerable(Of Control)
+    Friend Shared Function Descendants(ByVal Control As Control) As IEnumerable(Of Control)
         Return Control.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(Descendants(c)))
     End Function
 

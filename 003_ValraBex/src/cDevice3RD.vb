@@ -617,7 +617,7 @@ ErrorCatch:
   End If
 
   If Angle Then WaitGonio()
-  If Pole Then PoleAMotor.BusyWait()
+  If Pole Then Do While BusyPole() : DoSleep(0.01) : Loop
 
   ' Marks the axes initialized; Start and CheckError test this value.
   PortHID.Status = 1

@@ -27,9 +27,9 @@ Partial Public Class cMeasureHV : Inherits ValraBex.cData
         Update()
     End Sub
     Public Function Count() As Integer
-        ' Both ends count: start 500, stop 1000, step 50 gives 11 steps. A zero step makes CInt
-        ' throw OverflowException.
-        Return CInt((Val(HVStop) - Val(HVStart)) / Val(HVStep) + 1)
+        ' Both ends count: start 500, stop 1000, step 50 gives 11 steps; a Stop off the step grid
+        ' is rounded down onto it (600-700 by 40 gives 3). A zero step makes CInt throw OverflowException.
+        Return CInt(Math.Floor((Val(HVStop) - Val(HVStart)) / Val(HVStep) + 0.000001) + 1)
     End Function
 #End Region
 

@@ -559,9 +559,10 @@ Public Class cProgressXRD
     Public Function MakeMeasureDataCount(ByRef Start As Double, ByRef [Stop] As Double, ByRef [Step] As Double) As Integer
         ' Count is the number of whole steps that fit, plus one, and Stop is snapped back onto
         ' that grid. For example, Start 10, Stop 20.05 and Step 0.1 give Count 101 and Stop 20.0.
+        ' A Stop on the grid stays (a floating-point quotient such as 3.9999999 counts as 4).
         ' A Step of zero makes CInt overflow. A Stop below Start gives zero or fewer points, so
         ' nothing is added.
-        Dim Count As Integer = CInt(Math.Floor(([Stop] - Start) / [Step]) + 1)
+        Dim Count As Integer = CInt(Math.Floor(([Stop] - Start) / [Step] + 0.000001) + 1)
         [Stop] = (Count - 1) * [Step] + Start
         If Count > 100001 Then Throw New Exception(MsgX("データ個数は100001以下にしてください。現在:" & Count))
         Return Count

@@ -169,11 +169,14 @@ Public Class cMeasureSPCFrame
 
     Private Sub AnalysisButton_Action(ByVal Tag As Object) Handles AnalysisButton.Action
         Dim Value As cDataSPC = DataSPC.Clone
-        With Value.XRD()(0)
-            .Graph.CalcLimit(.Angle, .Raw)
-            ' This leaves 20% headroom above the top limit, e.g. a limit of 1000 becomes 1200.
-            .Graph.GraphY2 *= 1.2
-        End With
+        ' An XRF measure has no XRD tab: its analysis opens as it is.
+        If Value.XRD().Count > 0 Then
+            With Value.XRD()(0)
+                .Graph.CalcLimit(.Angle, .Raw)
+                ' This leaves 20% headroom above the top limit, e.g. a limit of 1000 becomes 1200.
+                .Graph.GraphY2 *= 1.2
+            End With
+        End If
         Value.Show(ControlForm)
     End Sub
 

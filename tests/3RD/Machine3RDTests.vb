@@ -32,14 +32,16 @@ Public Class Machine3RDTests
     End Sub
 
     ''' <summary>
-    ''' The PHA master recipe (Recipe\PHA\Master.pha) as the PHA scan registers it.
+    ''' Runs a job that registers Recipe\PHA\Master.pha, and puts the shipped master back after it.
     ''' </summary>
-    Friend Shared Sub SaveMasterPHA()
-        Dim Master = cRecipePHA.LoadMasterRecipePHA()
-        With Master.Spectrum.XRD(0).Measure(0)
-            .HighVoltage = "600" : .PHALower = "1" : .PHAWindow = "2" : .FixTime = "0.5" : .FixCount = "0"
-        End With
-        Master.Save(Basic.RecipePath("PHA\Master.pha"))
+    Friend Shared Sub KeepMasterPHA(ByVal Job As Action)
+        Dim Master = Basic.RecipePath("PHA\Master.pha")
+        Dim Shipped = File.ReadAllBytes(Master)
+        Try
+            Job()
+        Finally
+            File.WriteAllBytes(Master, Shipped)
+        End Try
     End Sub
 
     ''' <summary>
@@ -58,14 +60,13 @@ Public Class Machine3RDTests
     Public Sub Counter_CountsUntilStopLogsAndExports()
         Using New cProgram()
             Ralvinor.StartDevice()
-            SaveMasterPHA()
             Dim Log = Basic.DatabasePath("Counter.csv")
             If File.Exists(Log) Then File.Delete(Log)
             Dim Form As MeasureSC = Program.ShowDialog(GetType(MeasureSC))
             Application.DoEvents()
             Form.Data.Recipe = "Master"
             Form.LogButton.Checked = True
-            ' HV の設定に 2.5 秒かかり、その後 0.5 秒ごとに数える
+            ' 出荷の PHA 条件（Recipe\PHA\Master.pha）で HV を設定し、1 秒ごとに数える
             Later(6000, Sub() Form.StopButton.PerformClick())
             Form.StartButton.PerformClick()
             Assert.True(Form.ValueData.Count >= 2)
@@ -112,22 +113,23 @@ Public Class Machine3RDTests
     Public Sub PHAScan_ScansTheLowerLevelAndRegistersMasterPHA()
         Using New cProgram()
             Ralvinor.StartDevice()
-            SaveMasterPHA()
             Dim Form As MeasurePHA = Program.ShowDialog(GetType(MeasurePHA))
             Application.DoEvents()
             With Form.Data
-                .LLStart = "2" : .LLStop = "1" : .LLStep = "0.5" : .Window = "0.5" : .HighVoltage = "700" : .FixTime = "0.2"
+                .LLStart = "1.2" : .LLStop = "0.8" : .LLStep = "0.1" : .Window = "0.5" : .HighVoltage = "700" : .FixTime = "0.2"
             End With
             Form.StartButton.PerformClick()
-            ' 開始と終了は並べ替えられ 1〜2 を 0.5 ごと: 3 点、模擬ボードは 100 cps で平ら
-            Assert.Equal({1.0, 1.5, 2.0}, Form.Data.DataX.ToArray)
-            Assert.Equal({100.0, 100.0, 100.0}, Form.Data.DataY.ToArray)
-            ' 1/10 を切る点がなく、走査の両端: LL 1、WW 1
-            Answer(DialogResult.Yes)
-            Form.RegistryButton.PerformClick()
-            With cRecipePHA.LoadMasterRecipePHA().Spectrum.XRD(0).Measure(0)
-                Assert.Equal({"700", "1.000", "1.000"}, { .HighVoltage, .PHALower, .PHAWindow})
-            End With
+            ' 開始と終了は並べ替えられ 0.8〜1.2 を 0.1 ごと: 終了も含めて 5 点、模擬ボードは 100 cps で平ら
+            Assert.Equal({0.8, 0.9, 1.0, 1.1, 1.2}, Form.Data.DataX.Select(Function(x) Math.Round(x, 3)).ToArray)
+            Assert.Equal({100.0, 100.0, 100.0, 100.0, 100.0}, Form.Data.DataY.ToArray)
+            ' 1/10 を切る点がなく、走査の両端: LL 0.8、WW 0.4
+            KeepMasterPHA(Sub()
+                              Answer(DialogResult.Yes)
+                              Form.RegistryButton.PerformClick()
+                              With cRecipePHA.LoadMasterRecipePHA().Spectrum.XRD(0).Measure(0)
+                                  Assert.Equal({"700", "0.800", "0.400"}, { .HighVoltage, .PHALower, .PHAWindow})
+                              End With
+                          End Sub)
             Form.Close()
         End Using
     End Sub
@@ -152,19 +154,20 @@ Public Class Machine3RDTests
     Public Sub HVScan_ScansTheHighVoltageAndRegistersMasterPHA()
         Using New cProgram()
             Ralvinor.StartDevice()
-            SaveMasterPHA()
             Dim Form As MeasureHV = Program.ShowDialog(GetType(MeasureHV))
             Application.DoEvents()
             With Form.Data
-                .HVStart = "500" : .HVStop = "600" : .HVStep = "50" : .PHALower = "1" : .PHAWindow = "2" : .FixTime = "0.2"
+                .HVStart = "600" : .HVStop = "700" : .HVStep = "40" : .PHALower = "1" : .PHAWindow = "2" : .FixTime = "0.2"
             End With
             Form.StartButton.PerformClick()
-            ' 500〜600 V を 50 V ごと: 3 点、平らな計数では最初の点が最も高い
-            Assert.Equal({500.0, 550.0, 600.0}, Form.Data.DataX.ToArray)
+            ' 600〜700 V を 40 V ごと: 終了を超えず 3 点、平らな計数では最初の点が最も高い
+            Assert.Equal({600.0, 640.0, 680.0}, Form.Data.DataX.ToArray)
             Assert.Equal({100.0, 100.0, 100.0}, Form.Data.DataY.ToArray)
-            Answer(DialogResult.Yes)
-            Form.RegistryButton.PerformClick()
-            Assert.Equal("500", cRecipePHA.LoadMasterRecipePHA().Spectrum.XRD(0).Measure(0).HighVoltage)
+            KeepMasterPHA(Sub()
+                              Answer(DialogResult.Yes)
+                              Form.RegistryButton.PerformClick()
+                              Assert.Equal("600", cRecipePHA.LoadMasterRecipePHA().Spectrum.XRD(0).Measure(0).HighVoltage)
+                          End Sub)
             Form.Close()
         End Using
     End Sub
@@ -174,7 +177,6 @@ Public Class Machine3RDTests
         Using New cProgram()
             Ralvinor.StartDevice()
             Ralvinor.Device3RD.StatusRequest()
-            SaveMasterPHA()
             Ralvinor.Device3RD.Angle1Motor.Offset0 = 0
             Ralvinor.Device3RD.Angle2Motor.Offset0 = 0
             Dim Form As CalibrationXRD = Program.ShowDialog(GetType(CalibrationXRD))

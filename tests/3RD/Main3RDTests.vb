@@ -9,7 +9,6 @@ Public Class Main3RDTests
     Friend Shared Function OpenMeasure(ByVal Name As String, ByVal Voltage As String, ByVal Sample As String) As MonitorXRD
         Ralvinor.StartDevice()
         Ralvinor.Device3RD.StatusRequest()
-        Machine3RDTests.SaveMasterPHA()
         Dim Recipe As New cRecipeXRD
         With Recipe.Spectrum.XRD(0).Measure(0)
             .Start = "20" : .Stop = "21" : .Step = "0.2" : .Voltage = Voltage : .Current = "2" : .Move = MoveModeXRDEnum.Step : .FixTime = "0.2" : .FixCount = "0"
@@ -65,8 +64,7 @@ Public Class Main3RDTests
         Using New cProgram()
             Ralvinor.StartDevice()
             Ralvinor.Device3RD.StatusRequest()
-            Machine3RDTests.SaveMasterPHA()
-            Dim Form As OmegaScan = Program.ShowDialog(GetType(OmegaScan))
+                Dim Form As OmegaScan = Program.ShowDialog(GetType(OmegaScan))
             Application.DoEvents()
             With Form.Data
                 .Sample = "W1" : .Start = "-1" : .Stop = "1" : .Step = "0.5" : .Speed = "60" : .Theta2 = "40" : .Voltage = "20" : .Current = "2"
@@ -91,8 +89,7 @@ Public Class Main3RDTests
             Basic.SetSystemValue("DataPath", Folder)
             Ralvinor.StartDevice()
             Ralvinor.Device3RD.StatusRequest()
-            Machine3RDTests.SaveMasterPHA()
-            Dim Form As PoleFigure = Program.ShowDialog(GetType(PoleFigure))
+                Dim Form As PoleFigure = Program.ShowDialog(GetType(PoleFigure))
             Application.DoEvents()
             With Form.Data
                 .Sample = "P1" : .StartA = "0" : .StopA = "15" : .StepA = "15" : .StartB = "0" : .StopB = "20" : .StepB = "5" : .SpeedB = "360" : .Voltage = "20" : .Current = "2"
@@ -123,11 +120,15 @@ Public Class Main3RDTests
                                        Timer.Stop()
                                        Main.ShowMonitor()
                                        Ralvinor.Device3RD.Angle2Motor.Position = 5
-                                       ' 初期化を問われて「はい」: 原点から −5° へ
+                                       With Ralvinor.Device3RD
+                                           .MovePole(20, 45, 0, Nothing)
+                                           Do While .BusyPole() : Basic.DoSleep(0.01) : Loop
+                                       End With
+                                       ' 初期化を問われて「はい」: 原点から −5° へ、ポールは 0 へ
                                        Machine3RDTests.Answer(DialogResult.Yes)
                                        Main.Monitor.InitializeButton.PerformClick()
                                        Basic.DoSleep(0.5)
-                                       Seen.Add(Main.Monitor.Monitor.Angle1 & " " & Main.Monitor.Monitor.Angle2)
+                                       Seen.Add(Main.Monitor.Monitor.Angle1 & " " & Main.Monitor.Monitor.Angle2 & " " & Main.Monitor.Monitor.PoleA & " " & Main.Monitor.Monitor.PoleB)
                                        ' 画面の θS と θD の欄
                                        Seen.Add(Machine3RDTests.AllControls(Main.Monitor).Any(Function(c) c.Text = "-5.000"))
                                        ' 非常停止ボタンが押された
@@ -141,7 +142,7 @@ Public Class Main3RDTests
                                End Sub
         Timer.Start()
         Ralvinor.Main()
-        Assert.Equal({"-5.000 -5.000", "True", Resource.msg.errEMButton3RD}, Seen)
+        Assert.Equal({"-5.000 -5.000 0.00 0.0", "True", Resource.msg.errEMButton3RD}, Seen)
     End Sub
 
     ''' <summary>
