@@ -87,7 +87,14 @@ Public Class FileDialog
     End Sub
 
     Private Sub lstFile_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles lstFile.DoubleClick
-        If isObject(lstFile.SelectedItem) Then DialogResult = DialogResult.OK
+        If isObject(lstFile.SelectedItem) Then DialogResult = DialogResult.OK : cmdOK_Click(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' 持ち主のある箱は Show で開くので、DialogResult だけでは閉じない。
+    ''' </summary>
+    Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOK.Click
+        If Not Modal Then Close()
     End Sub
 
     ''' <summary>

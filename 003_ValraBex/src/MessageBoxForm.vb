@@ -51,6 +51,8 @@ Public Class MessageBoxForm
     Private Sub AddButton(ByVal Text As String, ByVal Result As DialogResult)
         Dim Button As New Button With {.Text = Text, .DialogResult = Result}
         Buttons.Controls.Add(Button)
+        ' 持ち主のある箱は Show で開くので、DialogResult だけでは閉じない
+        AddHandler Button.Click, Sub() If Not Modal Then Close()
         If Result = DialogResult.OK Or Result = DialogResult.Yes Then AcceptButton = Button
         If Result = DialogResult.Cancel Or Result = DialogResult.No Then CancelButton = Button
     End Sub

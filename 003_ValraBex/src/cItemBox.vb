@@ -132,6 +132,13 @@ Public Class cItemBox
     End Sub
 
     ''' <summary>
+    ''' 行の外で変えられた値（cRecipeExpand の編集・複製・名前の変更）もデータに書く。
+    ''' </summary>
+    Private Sub Action_Touch() Handles ItemAction.Touch
+        If isObject(Data) AndAlso ItemAction.Access.Name <> "" Then SetMember(Data, ItemAction.Access.Name, ItemAction.Access.TextToValue(ItemAction(False)))
+    End Sub
+
+    ''' <summary>
     ''' 入力を確定した値をデータに書き、変更を知らせる（BuildFlag の行はデータを作り直す）。
     ''' </summary>
     Private Sub Store(ByVal Text As String)
@@ -156,6 +163,7 @@ Public Class cItemBox
     End Sub
 
     Private Sub CellBox_Expand() Handles CellBox.Expand
+        If isObject(ItemAction.Access.Expand) Then ItemAction.Access.Expand.ExpandAction(ItemAction, CellBox, CellBox.FindForm)
         ItemAction.RaiseClick(MouseButtons.Left, CellBox, CellBox.FindForm, Data)
     End Sub
 

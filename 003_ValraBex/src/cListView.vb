@@ -82,6 +82,10 @@ Public Class cListView
         e.Cancel = isObject(Text)
     End Sub
 
+    ''' <summary>
+    ''' セルの値は編集中の文（EditedFormattedValue）で読む: mono は新しい行への最初の入力を、セルに
+    ''' 収める前に知らせる。
+    ''' </summary>
     Private Sub Grid_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles Grid.CellValueChanged
         If Filling Or e.RowIndex < 0 Then Exit Sub
         ' 最後の空の行への入力は新しい要素
@@ -89,10 +93,28 @@ Public Class cListView
             List.Add(NewObject(Type))
         Loop
         With Columns(e.ColumnIndex).Access
-            SetMember(List(e.RowIndex), .Name, .TextToValue(CStr(Grid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)))
+            SetMember(List(e.RowIndex), .Name, .TextToValue(CStr(Grid.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue)))
         End With
         Changed()
     End Sub
+
+    ''' <summary>
+    ''' 列の検査（列の cAction.Check の応答、例: PoleFigure の HKL）: 投げた文（"文|行"）をその行に
+    ''' 出し、誤りの箱で知らせて False。
+    ''' </summary>
+    Public Overrides Function Check() As Boolean
+        Try
+            For Each Column As cAction In Columns
+                Column.RaiseCheck()
+            Next
+        Catch ex As Exception
+            Dim Part() As String = Split(ex.Message, "|")
+            If Part.Length > 1 AndAlso Val(Part(1)) < Grid.Rows.Count Then Grid.Rows(CInt(Val(Part(1)))).ErrorText = Part(0)
+            ErrorBox(Part(0), Grid.FindForm)
+            Return False
+        End Try
+        Return True
+    End Function
 
     Private Sub Grid_UserDeletingRow(ByVal sender As Object, ByVal e As DataGridViewRowCancelEventArgs) Handles Grid.UserDeletingRow
         If e.Row.Index < List.Count Then

@@ -45,6 +45,43 @@ Public Class Machine3RDTests
     End Sub
 
     ''' <summary>
+    ''' The value cell of the item row titled Title.
+    ''' </summary>
+    Friend Shared Function Cell(ByVal Form As Control, ByVal Title As String) As cCellBox
+        Return AllControls(Form).OfType(Of cCellBox).First(Function(c) c.Parent.Controls.OfType(Of Label).Any(Function(l) l.Text = Title))
+    End Function
+
+    ''' <summary>
+    ''' Types the texts into the cells titled "Title|Text" and ends each with Enter.
+    ''' </summary>
+    Friend Shared Sub Type(ByVal Form As Control, ByVal ParamArray Entries() As String)
+        For Each Entry In Entries
+            Dim Box = Cell(Form, Entry.Split("|"c)(0))
+            Dim Edit As Control = If(CType(Box.ComboBox, Control), Box.TextBox)
+            Edit.Text = Entry.Split("|"c)(1)
+            Box.SetValue(Edit.Text)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The button of the form's tool and name bars that says Text.
+    ''' </summary>
+    Friend Shared Function Tool(ByVal Form As Control, ByVal Text As String) As ToolStripItem
+        Return AllControls(Form).OfType(Of ToolStrip).SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)).First(Function(i) i.Text = Text)
+    End Function
+
+    ''' <summary>
+    ''' The name bar's file box: picks or types Name and presses OK.
+    ''' </summary>
+    Friend Shared Function FileBox(ByVal Name As String) As FileDialog
+        Dim Box = Application.OpenForms.OfType(Of FileDialog).Single
+        If Box.txtName.Visible Then Box.txtName.Text = Name Else Box.lstFile.SelectedItem = Name
+        Box.cmdOK.PerformClick()
+        Application.DoEvents()
+        Return Box
+    End Function
+
+    ''' <summary>
     ''' The control and every control inside it.
     ''' </summary>
     Friend Shared Function AllControls(ByVal Control As Control) As List(Of Control)

@@ -4,22 +4,74 @@ Imports ValraBex
 Public Class Main3RDTests
     ''' <summary>
     ''' MonitorXRD on the boards (their status read, as Main3RD's timer does) with a recipe Name of
-    ''' 20–21° by 0.2° at Voltage kV, and the sample Sample.
+    ''' 20–21° by 0.2° at Voltage kV, made through the recipe cell's "...", and the sample Sample.
     ''' </summary>
     Friend Shared Function OpenMeasure(ByVal Name As String, ByVal Voltage As String, ByVal Sample As String) As MonitorXRD
         Ralvinor.StartDevice()
         Ralvinor.Device3RD.StatusRequest()
-        Dim Recipe As New cRecipeXRD
-        With Recipe.Spectrum.XRD(0).Measure(0)
-            .Start = "20" : .Stop = "21" : .Step = "0.2" : .Voltage = Voltage : .Current = "2" : .Move = MoveModeXRDEnum.Step : .FixTime = "0.2" : .FixCount = "0"
-        End With
-        Recipe.Save(Basic.RecipePath(Name & cRecipeXRD.Extension))
         Dim Form As MonitorXRD = Program.ShowDialog(GetType(MonitorXRD))
         Application.DoEvents()
-        Form.Data.Sample.Sample = Sample
-        Form.Data.Sample.Recipe = Name
+        ' レシピの「...」の編集: 条件を打ち、名前バーで名前を付けて保存し、OK
+        Machine3RDTests.Cell(Form, mSpectrum.spc.Recipe.Title).ExpandBox.PerformClick()
+        Dim Menus As IEnumerable = GetType(ToolStripManager).GetField("toolstrips", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Menus.Cast(Of WeakReference).Select(Function(w) TryCast(w.Target, ContextMenuStrip)).Last(Function(m) m IsNot Nothing AndAlso m.Visible).Items(0).PerformClick()
+        Dim Recipe = Application.OpenForms.OfType(Of Dialog).Single
+        Machine3RDTests.Type(Recipe, "開始角度|20", "終了角度|21", "測定幅|0.2", "管電圧|" & Voltage, "管電流|2", "Move Mode|Step", "FT|0.2", "FC|0")
+        Machine3RDTests.Tool(Recipe, Resource.msg.comFileSave).PerformClick()
+        Machine3RDTests.FileBox(Name)
+        Machine3RDTests.Tool(Recipe, Resource.msg.OK).PerformClick()
+        Application.DoEvents()
+        Machine3RDTests.Type(Form, mSpectrum.spc.Sample.Title & "|" & Sample)
+        Assert.Equal(Name, Form.Data.Sample.Recipe)
         Return Form
     End Function
+
+    ''' <summary>
+    ''' Types the texts into the cells of the plane list's row (-1: its new row), as a user ends each with Tab.
+    ''' </summary>
+    Friend Shared Sub TypeRow(ByVal Form As PoleFigure, ByVal Row As Integer, ByVal ParamArray Texts() As String)
+        Dim Grid = Machine3RDTests.AllControls(Form).OfType(Of DataGridView).Single
+        If Row = -1 Then Row = Grid.NewRowIndex
+        For Column = 0 To Texts.Length - 1
+            Grid.CurrentCell = Grid.Rows(Row).Cells(Column)
+            Grid.BeginEdit(True)
+            Grid.EditingControl.Text = Texts(Column)
+            Grid.EndEdit()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PoleFigure_RefusesAnEmptyOrRepeatedHKL()
+        Using New cProgram()
+            Ralvinor.StartDevice()
+            Ralvinor.Device3RD.StatusRequest()
+            Dim Form As PoleFigure = Program.ShowDialog(GetType(PoleFigure))
+            Application.DoEvents()
+            Form.Data.Item.Clear()
+            Form.Data.Update()
+            Dim Asked As New List(Of String)
+            Dim Start = Sub()
+                            Machine3RDTests.Later(1000, Sub()
+                                                            For Each Box In Application.OpenForms.OfType(Of MessageBoxForm).ToList
+                                                                Asked.Add(Box.Message.Text)
+                                                                CType(Box.AcceptButton, Button).PerformClick()
+                                                            Next
+                                                        End Sub)
+                            Form.StartSampleButton.PerformClick()
+                            Dim Until = Now.AddSeconds(2)
+                            Do While Now < Until : Application.DoEvents() : Loop
+                        End Sub
+            ' 二つ目の面の HKL が空、次にそれを 111 にして重ねる: 開始は誤りの箱だけを出し、何も動かない
+            TypeRow(Form, -1, "111", "38", "30")
+            TypeRow(Form, -1, "", "44", "30")
+            Start()
+            TypeRow(Form, 1, "111")
+            Start()
+            Assert.Equal({Resource.msg.errNullItem, Resource.msg.errDuplicateItem}, Asked)
+            Assert.Equal(0.0, Ralvinor.Device3RD.Voltage)
+            Form.Close()
+        End Using
+    End Sub
 
     <Fact>
     Public Sub NormalMeasure_ScansOnTheBoardsAndSavesSpc()
@@ -64,7 +116,7 @@ Public Class Main3RDTests
         Using New cProgram()
             Ralvinor.StartDevice()
             Ralvinor.Device3RD.StatusRequest()
-                Dim Form As OmegaScan = Program.ShowDialog(GetType(OmegaScan))
+            Dim Form As OmegaScan = Program.ShowDialog(GetType(OmegaScan))
             Application.DoEvents()
             With Form.Data
                 .Sample = "W1" : .Start = "-1" : .Stop = "1" : .Step = "0.5" : .Speed = "60" : .Theta2 = "40" : .Voltage = "20" : .Current = "2"
@@ -74,10 +126,18 @@ Public Class Main3RDTests
             ' ω −1〜1 を 0.5 ごと: 5 点
             Assert.Equal({-1.0, -0.5, 0.0, 0.5, 1.0}, Form.Data.DataX.ToArray)
             Assert.Equal({100.0, 100.0, 100.0, 100.0, 100.0}, Form.Data.DataY.ToArray)
-            ' 名前バーの保存（名前の箱が決めたパスで）と読み直し
-            Dim Saved = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & cOmegaScan.Extension)
-            Form.Master.InputSaveFileName(Saved)
-            Assert.Equal(5, CType(New cOmegaScan().Load(Saved), cOmegaScan).DataY.Count)
+            ' 名前バーの保存（名前の箱で名前を付けて OK）と読み直し（箱で選んで OK）
+            Dim Name = "W" & Guid.NewGuid.ToString("N").Substring(0, 6)
+            Machine3RDTests.Tool(Form, Resource.msg.FileSave).PerformClick()
+            Dim Saved = Machine3RDTests.FileBox(Name).Path
+            Assert.Empty(Application.OpenForms.OfType(Of FileDialog))
+            Assert.True(Form.Enabled)
+            Dim Measured = Form.Data
+            Machine3RDTests.Tool(Form, Resource.msg.FileOpen).PerformClick()
+            Machine3RDTests.FileBox(Name)
+            Assert.NotSame(Measured, Form.Data)
+            Assert.Equal(Saved, Form.Data.Path)
+            Assert.Equal(5, Form.Data.DataY.Count)
             Form.Close()
         End Using
     End Sub
@@ -89,13 +149,15 @@ Public Class Main3RDTests
             Basic.SetSystemValue("DataPath", Folder)
             Ralvinor.StartDevice()
             Ralvinor.Device3RD.StatusRequest()
-                Dim Form As PoleFigure = Program.ShowDialog(GetType(PoleFigure))
+            Dim Form As PoleFigure = Program.ShowDialog(GetType(PoleFigure))
             Application.DoEvents()
             With Form.Data
                 .Sample = "P1" : .StartA = "0" : .StopA = "15" : .StepA = "15" : .StartB = "0" : .StopB = "20" : .StepB = "5" : .SpeedB = "360" : .Voltage = "20" : .Current = "2"
                 .Item.Clear()
-                .Item.Add(New cPoleItem With {.HKL = "111", .Peak = "38", .BG = "30"})
+                .Update()
             End With
+            ' 面の一覧の新しい行に打つ
+            TypeRow(Form, -1, "111", "38", "30")
             Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
             Form.StartSampleButton.PerformClick()
             ' α 0 と 15 の各行に β 0〜20 を 5 ごとの 4 区間、ピークとバックグラウンド
@@ -146,10 +208,10 @@ Public Class Main3RDTests
     End Sub
 
     ''' <summary>
-    ''' A saved .spc with peaks at 38.2° and 44.4° (and the 111 / 200 reflections at 38.1° / 44.3°).
+    ''' A saved .spc (in Folder) with peaks at 38.2° and 44.4° (and the 111 / 200 reflections at 38.1° / 44.3°).
     ''' </summary>
-    Friend Shared Function SaveProfile() As String
-        Dim Saved = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".spc")
+    Friend Shared Function SaveProfile(Optional ByVal Folder As String = Nothing) As String
+        Dim Saved = Path.Combine(If(Folder, Path.GetTempPath()), Guid.NewGuid.ToString("N") & ".spc")
         Dim Data As New cDataXRD
         With Data.Spectrum.XRD(0)
             .Measure(0).Start = "30" : .Measure(0).Stop = "50" : .Measure(0).Step = "0.02"
@@ -165,13 +227,22 @@ Public Class Main3RDTests
         Return Saved
     End Function
 
+    ''' <summary>
+    ''' Loads a profile (SaveProfile, in the folder that the name bar's file box shows) through the name bar.
+    ''' </summary>
+    Friend Shared Function LoadProfile(ByVal Form As ProfileXRD) As String
+        Dim Saved = SaveProfile(Path.GetDirectoryName(Form.Master.Data.Path))
+        Machine3RDTests.Tool(Form, Resource.msg.FileOpen).PerformClick()
+        Assert.Equal(Saved, Machine3RDTests.FileBox(Path.GetFileNameWithoutExtension(Saved)).Path)
+        Return Saved
+    End Function
+
     <Fact>
     Public Sub ProfileAnalysis_FindsThePeaksAndRegistersTheAxisOffset()
-        Dim Saved = SaveProfile()
         Using New cProgram()
             Dim Form As ProfileXRD = Program.ShowDialog(GetType(ProfileXRD))
             Application.DoEvents()
-            Form.Master.InputLoadFileName(Saved)
+            LoadProfile(Form)
             Form.StartButton.PerformClick()
             Assert.Equal({"38.200", "44.400"}, Form.Data.Spectrum.XRD(0).Peak.Select(Function(p) p.DataX))
             Assert.True(Form.Registry.Active)
@@ -186,14 +257,13 @@ Public Class Main3RDTests
 
     <Fact>
     Public Sub PrintPreview_WritesPaperPdfSavesAndPrints()
-        Dim Saved = SaveProfile()
-        Dim Copy = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), Path.GetFileNameWithoutExtension(Saved) & ".pdf")
         Dim Jobs = Function() Process.Start(New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd.Split(vbLf).Length
         Dim JobsBefore = Jobs()
         Using New cProgram()
             Dim Form As ProfileXRD = Program.ShowDialog(GetType(ProfileXRD))
             Application.DoEvents()
-            Form.Master.InputLoadFileName(Saved)
+            Dim Saved = LoadProfile(Form)
+            Dim Copy = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), Path.GetFileNameWithoutExtension(Saved) & ".pdf")
             Machine3RDTests.Later(1000, Sub()
                                             Dim Preview = Application.OpenForms.OfType(Of PreviewForm).Single
                                             ' 保存: ファイルの箱が示す名前のまま「Save」
