@@ -285,6 +285,61 @@ Public Class Main3RDTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Opens the print preview of a loaded and analysed profile (ProfileXRD's preview button), presses
+    ''' the preview's Word or Excel button twice and gives the text that the stand-in's window Title
+    ''' shows after each press.
+    ''' </summary>
+    Friend Shared Function PrintToOffice(ByVal Press As Func(Of PreviewForm, Button), ByVal Title As String) As List(Of String)
+        Dim Shown As New List(Of String)
+        Using New cProgram()
+            Dim Form As ProfileXRD = Program.ShowDialog(GetType(ProfileXRD))
+            Application.DoEvents()
+            LoadProfile(Form)
+            Form.StartButton.PerformClick()
+            Machine3RDTests.Later(1000, Sub()
+                                            Dim Preview = Application.OpenForms.OfType(Of PreviewForm).Single
+                                            For Each Time In {1, 2}
+                                                Press(Preview).PerformClick()
+                                                Dim Until = Now.AddSeconds(1)
+                                                Do While Now < Until : Application.DoEvents() : Loop
+                                                Dim Window = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Text = Title)
+                                                Shown.Add(Window.Controls(0).Text)
+                                                Window.Close()
+                                            Next
+                                            Preview.Close()
+                                        End Sub)
+            ' Button1 は設計で隠されている（Visible False）: ここだけ表に出して押す
+            Form.Button1.Visible = True
+            Form.Button1.PerformClick()
+            Form.Close()
+        End Using
+        Return Shown
+    End Function
+
+    <Fact>
+    Public Sub PrintPreview_WordShowsThePrintoutsTexts()
+        Dim Shown = PrintToOffice(Function(Preview) Preview.cmdWord, "Word")
+        ' 二度とも、印刷の文（軸の表題、ページ、印刷日時）が Word の代わりの窓に出る
+        Assert.Equal(2, Shown.Count)
+        For Each Printed In Shown
+            Assert.Contains("強度(cps)", Printed)
+            Assert.Contains("(1/1)", Printed)
+            Assert.Contains("印刷日時:", Printed)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PrintPreview_ExcelShowsThePrintoutInCells()
+        Dim Shown = PrintToOffice(Function(Preview) Preview.cmdExcel, "Excel")
+        ' 二度とも、ページと印刷日時がセルに入る
+        Assert.Equal(2, Shown.Count)
+        For Each Printed In Shown
+            Assert.Matches("(?m)^[A-Z]+[0-9]+: \(1/1\)", Printed)
+            Assert.Matches("(?m)^[A-Z]+[0-9]+: 印刷日時:", Printed)
+        Next
+    End Sub
+
     <Fact>
     Public Sub Database_ListsLoadsExportsPrintsAndSqueezes()
         Dim Saved = SaveProfile()
