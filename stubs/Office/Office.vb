@@ -36,6 +36,34 @@ Public Class OfficeWindow
 End Class
 
 ''' <summary>
+''' An office program: Visible = True opens its window (Title), which shows what Render gives.
+''' </summary>
+Public MustInherit Class OfficeApplication
+    Private ReadOnly Title As String
+    Private Window As OfficeWindow
+
+    Protected Sub New(ByVal Title As String)
+        Me.Title = Title
+    End Sub
+
+    Protected MustOverride Function Render() As String
+
+    Public Property Visible As Boolean
+        Get
+            Return Window IsNot Nothing AndAlso Window.Visible
+        End Get
+        Set(ByVal Value As Boolean)
+            If Value And Not Visible Then
+                Window = New OfficeWindow(Title, AddressOf Render)
+                Window.Show()
+            ElseIf Not Value And Window IsNot Nothing Then
+                Window.Hide()
+            End If
+        End Set
+    End Property
+End Class
+
+''' <summary>
 ''' What a document holds: its texts (text boxes, table cells), lines and pictures.
 ''' </summary>
 Public Class Content
@@ -139,8 +167,12 @@ End Class
 
 <ProgId("Word.Application"), ComVisible(True)>
 Public Class WordApplication
+    Inherits OfficeApplication
     Public Documents As New Documents
-    Private Window As OfficeWindow
+
+    Public Sub New()
+        MyBase.New("Word")
+    End Sub
 
     Public ReadOnly Property ActiveDocument As Document
         Get
@@ -148,24 +180,10 @@ Public Class WordApplication
         End Get
     End Property
 
-    Public Property Visible As Boolean
-        Get
-            Return Window IsNot Nothing AndAlso Window.Visible
-        End Get
-        Set(ByVal Value As Boolean)
-            If Value And Not Visible Then
-                Window = New OfficeWindow("Word", AddressOf Render)
-                Window.Show()
-            ElseIf Not Value And Window IsNot Nothing Then
-                Window.Hide()
-            End If
-        End Set
-    End Property
-
     ''' <summary>
     ''' The texts and table cells in the order they were made, then the counts.
     ''' </summary>
-    Private Function Render() As String
+    Protected Overrides Function Render() As String
         If Documents.Last Is Nothing Then Return ""
         With Documents.Last.Content
             Return String.Join(vbCrLf, .Texts.Select(Function(t) t.Text).Where(Function(t) t <> "").Concat({"", .Summary()}))
@@ -289,27 +307,17 @@ End Class
 
 <ProgId("Excel.Application"), ComVisible(True)>
 Public Class ExcelApplication
+    Inherits OfficeApplication
     Public Workbooks As New Workbooks
-    Private Window As OfficeWindow
 
-    Public Property Visible As Boolean
-        Get
-            Return Window IsNot Nothing AndAlso Window.Visible
-        End Get
-        Set(ByVal Value As Boolean)
-            If Value And Not Visible Then
-                Window = New OfficeWindow("Excel", AddressOf Render)
-                Window.Show()
-            ElseIf Not Value And Window IsNot Nothing Then
-                Window.Hide()
-            End If
-        End Set
-    End Property
+    Public Sub New()
+        MyBase.New("Excel")
+    End Sub
 
     ''' <summary>
     ''' Each filled cell of each sheet by its address (row by row), then the counts.
     ''' </summary>
-    Private Function Render() As String
+    Protected Overrides Function Render() As String
         Dim Lines As New List(Of String)
         For Each Sheet In Workbooks.List.SelectMany(Function(b) b.SheetList)
             Lines.Add("[" & Sheet.Name & "]")

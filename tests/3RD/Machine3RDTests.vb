@@ -52,13 +52,20 @@ Public Class Machine3RDTests
     End Function
 
     ''' <summary>
-    ''' Types the texts into the cells titled "Title|Text" and ends each with Enter.
+    ''' Types the texts into the cells titled "Title|Text" (or picks them from the cell's list) and ends each with Enter.
     ''' </summary>
     Friend Shared Sub Type(ByVal Form As Control, ByVal ParamArray Entries() As String)
         For Each Entry In Entries
             Dim Box = Cell(Form, Entry.Split("|"c)(0))
             Dim Edit As Control = If(CType(Box.ComboBox, Control), Box.TextBox)
-            Edit.Text = Entry.Split("|"c)(1)
+            If isObject(Box.ComboBox) AndAlso Box.ComboBox.DropDownStyle = ComboBoxStyle.DropDownList Then
+                ' 一覧を開いて選ぶ
+                Box.ComboBox.DroppedDown = True
+                Box.ComboBox.SelectedItem = Entry.Split("|"c)(1)
+                Box.ComboBox.DroppedDown = False
+            Else
+                Edit.Text = Entry.Split("|"c)(1)
+            End If
             Box.SetValue(Edit.Text)
         Next
     End Sub

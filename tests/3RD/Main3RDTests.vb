@@ -3,28 +3,35 @@ Imports ValraBex
 'ValraBex3RD の測定と解析（Main3RD から開く画面）を 3RD の模擬ボードで
 Public Class Main3RDTests
     ''' <summary>
-    ''' MonitorXRD on the boards (their status read, as Main3RD's timer does) with a recipe Name of
-    ''' 20–21° by 0.2° at Voltage kV, made through the recipe cell's "...", and the sample Sample.
+    ''' MonitorXRD on the boards (their status read, as Main3RD's timer does) with the sample Sample typed in.
     ''' </summary>
-    Friend Shared Function OpenMeasure(ByVal Name As String, ByVal Voltage As String, ByVal Sample As String) As MonitorXRD
+    Friend Shared Function OpenMeasure(ByVal Sample As String) As MonitorXRD
         Ralvinor.StartDevice()
         Ralvinor.Device3RD.StatusRequest()
         Dim Form As MonitorXRD = Program.ShowDialog(GetType(MonitorXRD))
         Application.DoEvents()
-        ' レシピの「...」の編集: 条件を打ち、名前バーで名前を付けて保存し、OK
+        Machine3RDTests.Type(Form, mSpectrum.spc.Sample.Title & "|" & Sample)
+        Return Form
+    End Function
+
+    ''' <summary>
+    ''' Makes a new recipe Name of 20–21° by 0.2° at 20 kV through the recipe cell's "..." (its edit):
+    ''' the conditions typed, saved under Name through the name bar, and OK.
+    ''' </summary>
+    Friend Shared Sub MakeRecipe(ByVal Form As MonitorXRD, ByVal Name As String)
+        ' 新しいレシピ: レシピの欄を空にしてから
+        Machine3RDTests.Type(Form, mSpectrum.spc.Recipe.Title & "|")
         Machine3RDTests.Cell(Form, mSpectrum.spc.Recipe.Title).ExpandBox.PerformClick()
         Dim Menus As IEnumerable = GetType(ToolStripManager).GetField("toolstrips", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
         Menus.Cast(Of WeakReference).Select(Function(w) TryCast(w.Target, ContextMenuStrip)).Last(Function(m) m IsNot Nothing AndAlso m.Visible).Items(0).PerformClick()
         Dim Recipe = Application.OpenForms.OfType(Of Dialog).Single
-        Machine3RDTests.Type(Recipe, "開始角度|20", "終了角度|21", "測定幅|0.2", "管電圧|" & Voltage, "管電流|2", "Move Mode|Step", "FT|0.2", "FC|0")
+        Machine3RDTests.Type(Recipe, "開始角度|20", "終了角度|21", "測定幅|0.2", "管電圧|20", "管電流|2", "Move Mode|Step", "FT|0.2", "FC|0")
         Machine3RDTests.Tool(Recipe, Resource.msg.comFileSave).PerformClick()
         Machine3RDTests.FileBox(Name)
         Machine3RDTests.Tool(Recipe, Resource.msg.OK).PerformClick()
         Application.DoEvents()
-        Machine3RDTests.Type(Form, mSpectrum.spc.Sample.Title & "|" & Sample)
         Assert.Equal(Name, Form.Data.Sample.Recipe)
-        Return Form
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Types the texts into the cells of the plane list's row (-1: its new row), as a user ends each with Tab.
@@ -32,6 +39,8 @@ Public Class Main3RDTests
     Friend Shared Sub TypeRow(ByVal Form As PoleFigure, ByVal Row As Integer, ByVal ParamArray Texts() As String)
         Dim Grid = Machine3RDTests.AllControls(Form).OfType(Of DataGridView).Single
         If Row = -1 Then Row = Grid.NewRowIndex
+        ' 一覧を押すと、一覧に入力が移る
+        Grid.Focus()
         For Column = 0 To Texts.Length - 1
             Grid.CurrentCell = Grid.Rows(Row).Cells(Column)
             Grid.BeginEdit(True)
@@ -78,7 +87,8 @@ Public Class Main3RDTests
         Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
         Using New cProgram()
             Basic.SetSystemValue("DataPath", Folder)
-            Dim Form = OpenMeasure("T1", "20", "S1")
+            Dim Form = OpenMeasure("S1")
+            MakeRecipe(Form, "T1")
             ' 開始と装置の初期化を問われて「はい」
             Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
             Form.StartButton.PerformClick()
@@ -93,7 +103,14 @@ Public Class Main3RDTests
     <Fact>
     Public Sub NormalMeasure_RefusesAnXrayAboveTheTubesRange()
         Using New cProgram()
-            Dim Form = OpenMeasure("T2", "70", "S2")
+            ' 他の管のレシピ（70 kV: レシピの画面はこの装置の範囲を超える値を保存させない）を選ぶ
+            Dim Recipe As New cRecipeXRD
+            With Recipe.Spectrum.XRD(0).Measure(0)
+                .Start = "20" : .Stop = "21" : .Step = "0.2" : .Voltage = "70" : .Current = "2" : .Move = MoveModeXRDEnum.Step : .FixTime = "0.2" : .FixCount = "0"
+            End With
+            Recipe.Save(Basic.RecipePath("T2" & cRecipeXRD.Extension))
+            Dim Form = OpenMeasure("S2")
+            Machine3RDTests.Type(Form, mSpectrum.spc.Recipe.Title & "|T2")
             ' 開始を「はい」、測る前の条件の検査が断る箱を読んで閉じる
             Dim Message As String = Nothing
             Machine3RDTests.Answer(DialogResult.Yes)
@@ -151,12 +168,10 @@ Public Class Main3RDTests
             Ralvinor.Device3RD.StatusRequest()
             Dim Form As PoleFigure = Program.ShowDialog(GetType(PoleFigure))
             Application.DoEvents()
-            With Form.Data
-                .Sample = "P1" : .StartA = "0" : .StopA = "15" : .StepA = "15" : .StartB = "0" : .StopB = "20" : .StepB = "5" : .SpeedB = "360" : .Voltage = "20" : .Current = "2"
-                .Item.Clear()
-                .Update()
-            End With
-            ' 面の一覧の新しい行に打つ
+            Form.Data.Item.Clear()
+            Form.Data.Update()
+            ' 条件を打ち、面の一覧の新しい行に打つ
+            Machine3RDTests.Type(Form, "試料名|P1", "開始α|0", "終了α|15", "間隔α|15", "開始β|0", "終了β|20", "間隔β|5", "スピードβ|360", "管電圧|20", "管電流|2")
             TypeRow(Form, -1, "111", "38", "30")
             Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
             Form.StartSampleButton.PerformClick()
