@@ -2,8 +2,8 @@
 ' buttons replay the printout into CreateObject("Word.Application") / CreateObject("Excel.Application")
 ' (cWord, cExcel). These classes hold only the members those callers use, keep what they are given
 ' (texts, table cells, lines, pictures), and Visible = True shows the document in a plain window:
-' Word lists its texts and table cells in order, Excel each filled cell by its address, both with
-' the number of lines and pictures.
+' Word lists its texts and table cells in order, Excel each filled cell by its address and its text
+' boxes, both with the number of lines and pictures.
 Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
 
@@ -315,13 +315,14 @@ Public Class ExcelApplication
     End Sub
 
     ''' <summary>
-    ''' Each filled cell of each sheet by its address (row by row), then the counts.
+    ''' Each filled cell of each sheet by its address (row by row), its text boxes, then the counts.
     ''' </summary>
     Protected Overrides Function Render() As String
         Dim Lines As New List(Of String)
         For Each Sheet In Workbooks.List.SelectMany(Function(b) b.SheetList)
             Lines.Add("[" & Sheet.Name & "]")
             Lines.AddRange(Sheet.Cells.Where(Function(c) c.Value <> "").OrderBy(Function(c) Worksheet.RowOf(c.Key)).ThenBy(Function(c) Worksheet.ColumnOf(c.Key)).Select(Function(c) c.Key & ": " & c.Value))
+            Lines.AddRange(Sheet.Content.Texts.Where(Function(t) t.Text <> "").Select(Function(t) "Text box: " & t.Text))
             Lines.Add(Sheet.Content.Summary())
         Next
         Return String.Join(vbCrLf, Lines)

@@ -347,11 +347,12 @@ Public Class Main3RDTests
     <Fact>
     Public Sub PrintPreview_ExcelShowsThePrintoutInCells()
         Dim Shown = PrintToOffice(Function(Preview) Preview.cmdExcel, "Excel")
-        ' 二度とも、ページと印刷日時がセルに入る
+        ' 二度とも、ページと印刷日時がセルに、軸の表題がテキストボックスに入る
         Assert.Equal(2, Shown.Count)
         For Each Printed In Shown
             Assert.Matches("(?m)^[A-Z]+[0-9]+: \(1/1\)", Printed)
             Assert.Matches("(?m)^[A-Z]+[0-9]+: 印刷日時:", Printed)
+            Assert.Contains("Text box: 強度(cps)", Printed)
         Next
     End Sub
 
