@@ -67,8 +67,7 @@ Public Class Main3RDTests
                                                             Next
                                                         End Sub)
                             Form.StartSampleButton.PerformClick()
-                            Dim Until = Now.AddSeconds(2)
-                            Do While Now < Until : Application.DoEvents() : Loop
+                            Basic.DoSleep(2)
                         End Sub
             ' 二つ目の面の HKL が空、次にそれを 111 にして重ねる: 開始は誤りの箱だけを出し、何も動かない
             TypeRow(Form, -1, "111", "38", "30")
@@ -316,8 +315,7 @@ Public Class Main3RDTests
                                             Dim Preview = Application.OpenForms.OfType(Of PreviewForm).Single
                                             For Each Time In {1, 2}
                                                 Press(Preview).PerformClick()
-                                                Dim Until = Now.AddSeconds(1)
-                                                Do While Now < Until : Application.DoEvents() : Loop
+                                                Basic.DoSleep(1)
                                                 Dim Window = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Text = Title)
                                                 Shown.Add(Window.Controls(0).Text)
                                                 Window.Close()
