@@ -355,6 +355,7 @@ Public Class cCellBox
             ' Touch or storing the value.
             Flag = True                                     ' Used in GetProp
             Text = value                                     ' Align
+            Value_ = value
 
             If isObject(TextBox) Then TextBox.Text = Value
 

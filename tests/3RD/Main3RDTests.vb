@@ -15,17 +15,17 @@ Public Class Main3RDTests
     End Function
 
     ''' <summary>
-    ''' Makes a new recipe Name of 20–21° by 0.2° at 20 kV through the recipe cell's "..." (its edit):
+    ''' Makes a new recipe Name of 20° to [Stop]° by 0.2° at 20 kV through the recipe cell's "..." (its edit):
     ''' the conditions typed, saved under Name through the name bar, and OK.
     ''' </summary>
-    Friend Shared Sub MakeRecipe(ByVal Form As MonitorXRD, ByVal Name As String)
+    Friend Shared Sub MakeRecipe(ByVal Form As MonitorXRD, ByVal Name As String, ByVal [Stop] As String)
         ' 新しいレシピ: レシピの欄を空にしてから
         Machine3RDTests.Type(Form, mSpectrum.spc.Recipe.Title & "|")
         Machine3RDTests.Cell(Form, mSpectrum.spc.Recipe.Title).ExpandBox.PerformClick()
         Dim Menus As IEnumerable = GetType(ToolStripManager).GetField("toolstrips", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
         Menus.Cast(Of WeakReference).Select(Function(w) TryCast(w.Target, ContextMenuStrip)).Last(Function(m) m IsNot Nothing AndAlso m.Visible).Items(0).PerformClick()
         Dim Recipe = Application.OpenForms.OfType(Of Dialog).Single
-        Machine3RDTests.Type(Recipe, "開始角度|20", "終了角度|21", "測定幅|0.2", "管電圧|20", "管電流|2", "Move Mode|Step", "FT|0.2", "FC|0")
+        Machine3RDTests.Type(Recipe, "開始角度|20", "終了角度|" & [Stop], "測定幅|0.2", "管電圧|20", "管電流|2", "Move Mode|Step", "FT|0.2", "FC|0")
         Machine3RDTests.Tool(Recipe, Resource.msg.comFileSave).PerformClick()
         Machine3RDTests.FileBox(Name)
         Machine3RDTests.Tool(Recipe, Resource.msg.OK).PerformClick()
@@ -87,7 +87,7 @@ Public Class Main3RDTests
         Using New cProgram()
             Basic.SetSystemValue("DataPath", Folder)
             Dim Form = OpenMeasure("S1")
-            MakeRecipe(Form, "T1")
+            MakeRecipe(Form, "T1", "21")
             ' 開始と装置の初期化を問われて「はい」
             Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
             Form.StartButton.PerformClick()
@@ -95,6 +95,15 @@ Public Class Main3RDTests
             Assert.Equal({100.0, 100.0, 100.0, 100.0, 100.0, 100.0}, Form.DataSPC.Spectrum.XRD(0).Raw.ToArray)
             Dim Files = Directory.GetFiles(Folder, "*", SearchOption.AllDirectories)
             Assert.Contains(Files, Function(f) f.EndsWith("_S1.spc"))
+            ' 同じ画面で二つ目の新しいレシピ（20〜20.4°: 3 点）を作って測る。一つ目は残る
+            MakeRecipe(Form, "T3", "20.4")
+            Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
+            Form.StartButton.PerformClick()
+            Assert.Equal(3, Form.DataSPC.Spectrum.XRD(0).Raw.Count)
+            For Each Made In {({"T1", "21"}), ({"T3", "20.4"})}
+                Dim Recipe = CType(New cRecipeXRD().Load(Basic.RecipePath(Made(0) & cRecipeXRD.Extension)), cRecipeXRD)
+                Assert.Equal(CDbl(Made(1)), CDbl(Recipe.Spectrum.XRD(0).Measure(0).Stop))
+            Next
             Form.Close()
         End Using
     End Sub
