@@ -107,6 +107,7 @@ L0:
         strTemp = r.Split(",")
 
         If strTemp.GetUpperBound(0) <> 17 Then
+            streamReader.Close()
             Return New Single(0, 0) {}
         End If
         msCorFile = sfile
@@ -166,6 +167,7 @@ L0:
         Exit Function
 L0:
         WriteErrLog("ReadCorFile", "")
+        If oFs IsNot Nothing Then oFs.Close()
     End Function
 
     ''' <summary>
