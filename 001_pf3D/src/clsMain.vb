@@ -52,6 +52,10 @@ Public Class clsMain
             MsgBox("This Program is Already Running.", MsgBoxStyle.Critical)
             System.Windows.Forms.Application.Exit()
             Return
+        Catch ex As UnauthorizedAccessException
+            MsgBox("This Program is Already Running.", MsgBoxStyle.Critical)
+            System.Windows.Forms.Application.Exit()
+            Return
         End Try
 
         ' A zero timeout tests ownership without blocking. The first copy keeps the mutex until
@@ -102,9 +106,12 @@ Public Class clsMain
         procs = Process.GetProcessesByName(procthis.ProcessName)
         For Each proc In procs
             If proc.Id <> procthis.Id Then
-                If String.Compare(proc.MainModule.FileName, procthis.MainModule.FileName, True) = 0 Then
-                    Return proc
-                End If
+                Try
+                    If String.Compare(proc.MainModule.FileName, procthis.MainModule.FileName, True) = 0 Then
+                        Return proc
+                    End If
+                Catch ex As System.ComponentModel.Win32Exception
+                End Try
             End If
         Next
         Return Nothing
@@ -122,7 +129,9 @@ Public Class clsMain
         WriteLog("MYAppMain", "**********************")
         WriteLog("MYAppMain", "Application Start (" + Asm.GetName.Version.ToString + ")")
 
-        Call MyInit()
+        If Not MyInit() Then
+            Exit Sub
+        End If
 
         ' This blocks until the main form closes.
         System.Windows.Forms.Application.Run(New frm3D())
