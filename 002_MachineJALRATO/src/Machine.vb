@@ -114,7 +114,11 @@ Public Class cMachine
                 ' builds a new one.
                 SaveXML(ResultPath, New iResult(ex.Message))
 
+                If isObject(Sequence) Then
+                    Sequence.Dispose()
+                End If
                 Sequence = Nothing
+                RaiseActiveMonitor(True)
             End Try
         End If
         RaiseEvent TickEvent()
