@@ -9,6 +9,7 @@ Public Class Maintenance3RD
         If Machine.PortHID.Active = False Then
             MsgBox(msg.errNotMachineBoard)
             Me.Close()
+            Exit Sub
         End If
         For i = Machine.Motor.Count - 1 To 0 Step -1
             Machine.Motor(i).SetToolBar(MotorPanel)
@@ -197,18 +198,18 @@ Public Class Maintenance3RD
         For i = 0 To 1000000
             ToolStripStatusLabel1.Text = CStr(i)
             Machine.PoleAMotor.MovePulse(30000)
-            ' Here Stop is checked right after the move is issued, so the loop can exit while
-            ' PoleA is still moving.
+            ' Here Stop is checked after PoleA has finished each move, before the next one is
+            ' issued.
+            Machine.PoleAMotor.BusyWait()
             If cmdStop.Enabled = False Then
                 Exit For
             End If
-            Machine.PoleAMotor.BusyWait()
             Machine.DoSleep(0.1)
             Machine.PoleAMotor.MovePulse(-30000)
+            Machine.PoleAMotor.BusyWait()
             If cmdStop.Enabled = False Then
                 Exit For
             End If
-            Machine.PoleAMotor.BusyWait()
             Machine.DoSleep(0.1)
         Next
         Button6.Enabled = True
