@@ -11,6 +11,7 @@ Public Class MaintenanceEDF
     Private Sub frmMaintenance_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         ' The timer is stopped before Idle so no tick runs while the form closes.
         Timer.Stop()
+        WatchDog.Stop()
         Me.Enabled = False
         Machine.Idle(False)
         Me.Enabled = True
@@ -218,12 +219,14 @@ Public Class MaintenanceEDF
                 Timer.Start()
         End Select
 
-        msg = msg + "," + _
-            Format(xME.LiveTime, "0") + "," + _
-            Format(xME.RealTime, "0") + "," + _
-            Format(xME.DeadRate, "0.00") + "," + _
-            Format(xME.ICR, "0") + "," + _
-            Format(xME.OCR, "0")
+        If Not IsNothing(xME) Then
+            msg = msg + "," + _
+                Format(xME.LiveTime, "0") + "," + _
+                Format(xME.RealTime, "0") + "," + _
+                Format(xME.DeadRate, "0.00") + "," + _
+                Format(xME.ICR, "0") + "," + _
+                Format(xME.OCR, "0")
+        End If
         xME = Nothing
 
         StatusLabel.Text = msg
