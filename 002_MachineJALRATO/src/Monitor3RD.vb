@@ -167,7 +167,7 @@ Public Class Monitor3RD
             Units.Add("deg")
             Units.Add("deg")
 
-            DrawPanel(XRayPanel, e.Graphics, Names, Values, Units)
+            DrawPanel(GonioPanel, e.Graphics, Names, Values, Units)
         End With
     End Sub
 
@@ -194,6 +194,7 @@ Public Class Monitor3RD
             .DrawLine(pen, CalcX(0), CalcY(0), CalcX(px), CalcY(py))
             CalcAngle(px, py, Machine.ThetaD, len)
             .DrawLine(pen, CalcX(0), CalcY(0), CalcX(px), CalcY(py))
+            pen.Dispose()
         End With
     End Sub
 
