@@ -188,6 +188,7 @@ Public Class MonitorEDF
 
 
                 Graphics.DrawString(Title, Font, Brushes.White, x, y)
+                Font.Dispose()
 
             End Using
 
