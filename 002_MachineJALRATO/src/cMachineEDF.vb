@@ -239,7 +239,7 @@ GET_RETRY:
             If CDbl(Current) < Val(Me.Current) Then
                 ChangeCurrent(Val(Me.Current), CDbl(Current))
                 Me.Current = Current
-                ChangeVoltage(Val(Voltage), CDbl(Voltage))
+                ChangeVoltage(Val(Me.Voltage), CDbl(Voltage))
             Else
                 ChangeVoltage(Val(Me.Voltage), CDbl(Voltage))
                 ChangeCurrent(Val(Me.Current), CDbl(Current))
@@ -567,6 +567,7 @@ Exit_Loop2:
                         Dim Value3 As Integer = Value2
                         Graphics.DrawEllipse(BlushRed, CSng(CenterX - Value3 / 2), CSng(CenterY - Value3 / 2), Value3, Value3)
                     Next
+                    BlushRed.Dispose()
                 End Using
             End If
         End If
