@@ -92,7 +92,7 @@ Public Class cMachineUserXRD
     End Sub
 
     Overrides Function BusyTurret() As Boolean
-        MyBase.BusyTurret()
+        Return MyBase.BusyTurret()
     End Function
 
     Overrides Sub StopTurret()
@@ -108,7 +108,7 @@ Public Class cMachineUserXRD
     End Sub
 
     Overrides Function BusyGonio() As Boolean
-        MyBase.BusyGonio()
+        Return MyBase.BusyGonio()
     End Function
 
     Overrides Sub StopGonio()
@@ -122,7 +122,7 @@ Public Class cMachineUserXRD
     End Sub
 
     Overrides Function BusyPole() As Boolean
-        MyBase.BusyPole()
+        Return MyBase.BusyPole()
     End Function
 
     Overrides Sub StopPole()
