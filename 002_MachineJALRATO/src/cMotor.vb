@@ -238,7 +238,7 @@ Public Class cMotor
             MoveOrigion()
             BusyWait()
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, Title)
         End Try
         LineEnable(True)
     End Sub
@@ -423,6 +423,7 @@ Public Class cMotor
         BusyWait()
         LimitP.Fix(0)
         MoveOrigion(0)
+        BusyWait()
         ' The homed position becomes pulse 0, which makes angle 0 below the origin of the turn.
         Pulse.SetPort(0)
         MoveSideCircle(0)
@@ -473,7 +474,7 @@ Public Class cMotor
         End If
         ' While InitFlag is set, only the + limit is checked.
         If InitFlag Then
-            Return Nothing
+            Return CheckError
         End If
         ' If both limits are active, this message replaces the + limit message. Nothing is
         ' returned when neither limit is active.
