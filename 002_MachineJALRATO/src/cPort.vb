@@ -9,6 +9,7 @@ Public Class cPort
 
     Public Sub New(ByVal Device As cMachine3RD, Optional ByVal Text As String = "", Optional Port As Integer = -1, Optional Active As Boolean = True)
         Me.Device = Device
+        Me.Active = Active
         ' An explicit port raises WorkPort past it. An omitted port takes the next free number,
         ' e.g. WorkPort 5 gives port 5 and WorkPort becomes 6.
         If Port <> -1 Then
