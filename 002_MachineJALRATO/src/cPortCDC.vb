@@ -1,6 +1,7 @@
 Public Class cPortCDC : Inherits cPortZALDEFEN
 
   Public CR As Integer = 13
+  Private Const ReplyTimeout As Integer = 2000 ' ms to wait for a CR-terminated reply
   Public WithEvents Port As System.IO.Ports.SerialPort
   Public Line As String
 
@@ -49,8 +50,13 @@ Public Class cPortCDC : Inherits cPortZALDEFEN
 
       Try
         Port.Write(Text + Chr(CR))
+        Dim Waited As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
         Do
           Text = Input()
+          If isNothing(Text) Then
+            If Waited.ElapsedMilliseconds > ReplyTimeout Then Throw New TimeoutException()
+            System.Threading.Thread.Sleep(1)
+          End If
         Loop While isNothing(Text)
       Catch ex As Exception
         Active = False
