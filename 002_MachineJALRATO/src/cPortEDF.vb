@@ -44,8 +44,9 @@ Public Class cPortEDF
         End If
     End Sub
     Public Sub Clear()
-        ' Input returns Nothing when no bytes remain, which compares equal to "" here.
-        Do Until Input() = ""
+        ' Input returns Nothing when no bytes remain. An empty frame gives "", which is not the
+        ' end, so the stale data after it is read away too.
+        Do Until Input() Is Nothing
         Loop
     End Sub
     Public Function Input() As String
