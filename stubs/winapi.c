@@ -511,6 +511,7 @@ int HidD_GetAttributes(void *handle, attributes_t *attr)
 }
 
 int HidD_GetPreparsedData(void *handle, void **data) { *data = handle; return board_of(handle) != NULL; }
+int HidD_FreePreparsedData(void *data) { (void)data; return 1; }
 short HidP_GetCaps(void *data, short *caps)
 {
     (void)data;

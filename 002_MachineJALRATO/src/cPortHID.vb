@@ -33,6 +33,7 @@ Public Class cPortHID : Inherits cPortZALDEFEN
       Dim Status As Boolean
 
       Status = HidD_GetFeature(Handle, InBuffer, InBuffer.Length)
+      If Not Status Then Throw New Exception(msg.errCommunication)
       ReDim OutBuffer(BufferSize - 1)
       For i As Integer = 0 To OutBuffer.Length - 1
         OutBuffer(i) = InBuffer(i + 1)
@@ -352,6 +353,9 @@ Error1:
   <DllImport("hid.dll", SetLastError:=True)> _
   Public Shared Function HidD_GetPreparsedData(ByVal Handle As SafeFileHandle, ByRef Data As IntPtr) As Boolean
   End Function
+  <DllImport("hid.dll", SetLastError:=True)> _
+  Private Shared Function HidD_FreePreparsedData(ByVal Data As IntPtr) As Boolean
+  End Function
 
   ' Constant
 
@@ -448,8 +452,10 @@ Error1:
 
       If StatusB Then
         USBPath = DevicePath
-        HidD_GetPreparsedData(HidHandle, Preparsed)
-        Caps = New HIDP_CAPS() : HidP_GetCaps(Preparsed, Caps)
+        If HidD_GetPreparsedData(HidHandle, Preparsed) Then
+          Caps = New HIDP_CAPS() : HidP_GetCaps(Preparsed, Caps)
+          HidD_FreePreparsedData(Preparsed)
+        End If
         Items.Add(New cItemHID(HidHandle, Me))
         Active = True
       Else
