@@ -58,9 +58,9 @@ Public Class cPortZALDEFEN
         Dim Result As String
         Result = Command("OUT 0x" & Hex(Address) & ",0x" & Hex(Data))
 
-        If Result <> "OK" Then
+        If Active AndAlso Result <> "OK" AndAlso Basic.isNothing(Complex) Then
             Dim Dummy As Integer = 0
-
+            Throw New InvalidOperationException("OUT 0x" & Hex(Address) & " returned: " & Result)
         End If
     End Sub
 
