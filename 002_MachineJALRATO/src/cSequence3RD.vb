@@ -25,6 +25,10 @@ Public Class cSequence3RD
 
             ' Checks run before MyBase.Start so that any failed check throws before motors move.
             Start2()
+            If .InitialzeFlag Then
+                .InitGonioFlag = True
+                .InitPoleFlag = True
+            End If
             MyBase.Start()
             Initialize()
 
