@@ -236,9 +236,10 @@ Public Class cSequenceXRD
         If Active And Machine.ErrorText = "" Then
             With Machine
                 Machine.SetOffset("0", "0", "0", "0")
-                ' Abort is cleared so the moves and waits below run to completion, and no buzzer
-                ' sounds for an aborted run.
+                ' Abort and Cancel are cleared so the moves and waits below run to completion, and
+                ' no buzzer sounds for an aborted run.
                 If Abort Then ActiveBuzzer = False : Abort = False
+                Cancel = False
                 ' Only units this sequence changed are returned to idle.
                 If ActiveTurret Then MoveTurret(0)
                 If ActivePole Then MovePole(0, 0)
