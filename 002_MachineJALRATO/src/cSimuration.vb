@@ -23,6 +23,7 @@ Public Class cSimuration
     Public WithEvents MeasureTimer As New Timer
     Public CancelMode As Boolean
     Public Index As Integer
+    Private LastResult As iResult
 
     Sub New()
 
@@ -111,6 +112,8 @@ Public Class cSimuration
         cmdAbort = Nothing
         cmdCancel = Nothing
         Picture = Nothing
+        MeasureTimer.Stop()
+        MeasureTimer.Dispose()
         MeasureTimer = Nothing
         StatusLabel = Nothing
 
@@ -163,6 +166,7 @@ Public Class cSimuration
 
         Dim Command As New iCommand(iCommandEnum.Execute, Measure)
         MeasureTimer.Tag = Command
+        LastResult = Nothing
         ' The timer is armed before Action so polling starts as soon as the command returns.
         MeasureTimer.Interval = 100
         MeasureTimer.Start()
@@ -176,6 +180,10 @@ Public Class cSimuration
         While MeasureTimer.Enabled = True
             DoSleep(0.01)
         End While
+
+        If isObject(LastResult) = True Then
+            iResult = LastResult
+        End If
 
         If isObject(iResult.ResultXRF) = True Then
             Return iResult.ResultXRF
@@ -210,6 +218,7 @@ Public Class cSimuration
         ' The Execute command is reused as Busy (3), so each poll carries the same measurement.
         Command.Command = 3
         Dim iResult As iResult = Action(Command)
+        LastResult = iResult
 
         Dim Data As List(Of String) = Nothing
 
