@@ -9,7 +9,7 @@ Public Module Basic
 
     Public Const BackupName As String = "RalvinorBackup"
 
-    <DllImport("KERNEL32.DLL")> _
+    <DllImport("KERNEL32.DLL", CharSet:=CharSet.Auto)> _
     Private Function WritePrivateProfileString(ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
     End Function
 
@@ -583,8 +583,7 @@ Public Module Basic
         Dim Count As Integer = Data.Count - 2
 
         Section = "System"
-        ' Only names of up to four parts are split here. A five-part name keeps the full dotted
-        ' name as its key under section System.
+        ' Names of up to five parts are split here, as in GetSystemValue.
         Select Case Count
             Case 0
                 Section = Data(0)
@@ -599,6 +598,11 @@ Public Module Basic
                 Category = Data(0)
                 Section = Data(1)
                 Name = Data(2) & "." & Data(3)
+
+            Case 3
+                Category = Data(0)
+                Section = Data(1)
+                Name = Data(2) & "." & Data(3) & "." & Data(4)
         End Select
 
         ' Default writes go to System\Store.ini, which the reader checks right after the Backup
@@ -758,7 +762,7 @@ Public Module Basic
     End Sub
 
     Public Function InputBox2(ByVal Text As String, ByVal Title As String, Optional ByVal Name As String = Nothing) As String
-        Dim Form1 As New InputBoxForm
+        Using Form1 As New InputBoxForm
 
         Form1.Text = Title
         ' A value remembered under Name replaces the given text.
@@ -770,6 +774,7 @@ Public Module Basic
             Call SetWorkValue("InputBox", Name, Text)
             Return Text
         End If
+        End Using
 
         Return Nothing
     End Function
@@ -779,7 +784,7 @@ Public Module Basic
     End Function
 
     Public Function InputElement(ByVal Text As String) As String
-        Dim Form1 As New InputElementForm
+        Using Form1 As New InputElementForm
         Dim Left As Integer
         Dim Index As Integer
 
@@ -803,12 +808,13 @@ Public Module Basic
                 End If
             Next
         End If
+        End Using
 
         Return Nothing
     End Function
 
     Public Function InputMultiElement(ByVal Text As String) As String
-        Dim Form1 As New InputElementForm
+        Using Form1 As New InputElementForm
         Dim Array() As String
         Dim Left As Integer
         Dim Str As String
@@ -837,12 +843,13 @@ Public Module Basic
 
             Return Text
         End If
+        End Using
 
         Return Nothing
     End Function
 
     Public Function InputOrderElement(ByVal Text As String) As String
-        Dim Form1 As New InputElementForm
+        Using Form1 As New InputElementForm
         Dim Array() As String
         Dim Str As String
         Dim Index As Integer
@@ -868,6 +875,7 @@ Public Module Basic
 
             Return Text
         End If
+        End Using
 
         Return Nothing
     End Function
