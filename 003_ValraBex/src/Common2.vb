@@ -193,7 +193,8 @@ Public Module Common2
             ElseIf isObject(Control.Parent) Then
                 Control = Control.Parent
             Else
-                TopPtr = CType(Control, ToolStripDropDownMenu)
+                TopPtr = TryCast(Control, ToolStripDropDownMenu)
+                If IsNothing(TopPtr) OrElse IsNothing(TopPtr.OwnerItem) Then Exit Do
                 Control = TopPtr.OwnerItem.Owner
             End If
         Loop
