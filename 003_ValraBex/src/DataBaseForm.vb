@@ -59,7 +59,7 @@ Public Class DataBaseForm
         Dummy3 = Format(DateTime2_, "yyyy/MM/dd")
         TitleList = mTool.CustomList("Custom", "DatabaseTitle")
         ValueList = mTool.CustomList("Custom", "DatabaseValue")
-        Dim Dummy5(TitleList.Count + ValueList.Count) As String
+        Dim Dummy5(TitleList.Count + ValueList.Count - 1) As String
         For Each Dummy2 In TitleList
             Dummy5(LC) = Dummy2
             LC += 1
@@ -257,11 +257,13 @@ Public Class DataBaseForm
     End Sub
 
     Public Sub ShowSqueeze(ByVal Title As String)
-        With New SqueezeForm
-            .Title = Title
-            .DataBase = Me
-            .ShowDialog()
-        End With
+        Using Dlg As New SqueezeForm
+            With Dlg
+                .Title = Title
+                .DataBase = Me
+                .ShowDialog()
+            End With
+        End Using
     End Sub
 
     Public Sub Squeeze()
