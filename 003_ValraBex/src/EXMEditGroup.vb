@@ -218,6 +218,7 @@ Found:
                     Page.Element = Element
                     CurveData.Page.Add(Page)
                 End If
+                If Index = ElementList.SelectedIndex Then Me.Page = Page
                 Page.DataX.Clear()
                 Page.DataY.Clear()
                 Page.Certify.Clear()
@@ -259,14 +260,13 @@ Found:
                             Dim Result As Dictionary(Of String, String) = ToolXRF.AnalysisCertify(Message, Item(1))
                             For Each Key In Result.Keys
                                 Dim Value As Double = Result(Key)
-                                Page.Certify.Add(Value)
                                 If Element = Key Then
+                                    Page.Certify.Add(Value)
                                     If Index = ElementList.SelectedIndex Then
                                         .Text(1, .CountY - 1) = Value
                                         .Value(1, .CountY - 1) = 1
-                                        ' Me.Page points at the selected element's page only once
-                                        ' some row certifies that element, and the order and
-                                        ' origin handlers do nothing until then.
+                                        ' Me.Page already points at the selected element's page,
+                                        ' which was set when that page was found or created.
                                         Me.Page = Page
                                     End If
                                     CertifyList(Row) = Value
@@ -296,7 +296,7 @@ Found:
                                     ' Rows marked "x" and rows with no certified value for this
                                     ' element stay out of the fit and the plotted points, but
                                     ' their measured value still widens the Y range.
-                                    If .Text(0, I) <> "x" And CertifyList(I) <> "" Then
+                                    If Not IsHidden(Sample(I)) And CertifyList(I) <> "" Then
                                         Page.DataX.Add(CertifyList(I))
                                         Page.DataY.Add(Val(Data.Value))
                                         ' The fit maps measured value to certified content:
@@ -421,6 +421,12 @@ Skip:
     Public Function ConvValue(ByVal Value As String) As String
         Return Value
     End Function
+    Private Function IsHidden(ByVal Name As String) As Boolean
+        For Each Deme In CurveData.Hide
+            If Deme = Name Then Return True
+        Next
+        Return False
+    End Function
     Private Sub mnuToolRecalc_Click() Handles CalcStart.Action
         If Basic.MsgBox(Resource.msg.AskProcessStart, vbYesNo) = vbYes Then
             Using Wait As New cWait("Analysis")
@@ -468,7 +474,7 @@ Skip:
         Ready()
         Search()
         Base.RaiseLockMeasure(False)
-        StartButton.Enabled = True
+        SetMessage()
         SetupMenu.Active = True
         CalcMenu.Active = True
         ToolMenu.Active = True
