@@ -49,6 +49,7 @@ Public Class cIniFile
         Me.Path = Path
         Me.Name = Name
         Me.Key = Key & ""
+        Me.Default = [Default]
     End Sub
     Default Public Property Item(Name As String, Optional [Default] As String = "", Optional Key As String = Nothing) As String
         <DebuggerStepThrough()>
