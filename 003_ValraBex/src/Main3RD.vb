@@ -145,12 +145,12 @@ Public Class Main3RD
         Timer.Stop()
         Using Monitoring As New cProgressXRD(Nothing, Nothing, Nothing)
             Dim M As String = Nothing
-            ' Any exception from the check is discarded and M stays Nothing, so a failed check is
-            ' treated like no error and clears the status text.
+            ' An exception from the check is reported through M, so a failed check is shown in the
+            ' status text like an error.
             Try
                 M = CStr(Monitoring.CheckError())
             Catch ex As Exception
-
+                M = ex.Message
             End Try
             If isObject(M) Then
                 ' TopOrder is False here, so an error found by polling shows the monitor without
