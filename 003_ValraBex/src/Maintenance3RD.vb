@@ -11,6 +11,7 @@ Public Class Maintenance3RD
         If Device3RD.PortHID.Active = False Then
             MsgBox(Resource.msg.errNotMachineBoard, MsgBoxStyle.OkOnly, "Message")
             Close()
+            Exit Sub
         End If
 
         For iMotor = Device3RD.Motor.Count - 1 To 0 Step -1
@@ -105,10 +106,15 @@ Public Class Maintenance3RD
 
     Private Sub Button4_Click(sender As System.Object, e As System.EventArgs) Handles cmdStop.Click
         For Each m In Device3RD.Motor
-            ' Only motors whose LineFlag is checked are stopped, matching the motors the cycle
-            ' loops move.
+            ' Motors whose LineFlag is checked are stopped, matching the motors the cycle
+            ' loops move. The angle and pole loops' motors are stopped below while those loops run.
             If m.LineFlag.Checked Then m.Stop()
         Next
+        If Button3.Enabled = False Then
+            Device3RD.Angle1Motor.Stop()
+            Device3RD.Angle2Motor.Stop()
+        End If
+        If Button6.Enabled = False Then Device3RD.PoleAMotor.Stop()
         ' Disabling cmdStop is the stop signal that the cycle loops poll between moves. A click
         ' can only get here during a loop if BusyWait or DoSleep let the form process messages,
         ' since the loops run on the UI thread.
