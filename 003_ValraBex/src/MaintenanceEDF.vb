@@ -16,6 +16,7 @@ Public Class MaintenanceEDF
     ''' </summary>
     Private Sub frmMaintenance_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         Timer.Stop()
+        WatchDog.Stop()
 
         Enabled = False
         XZaldefenRF.Idle(False)
@@ -142,8 +143,9 @@ Public Class MaintenanceEDF
     End Sub
 
     Private Sub cmdStart_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MCAStartButton.Click
+        Dim measure As Double = CDbl(MeasureTime.Text)
         Enabled = False
-        MCA = XZaldefenRF.MCAStart(CDbl(MeasureTime.Text), True)
+        MCA = XZaldefenRF.MCAStart(measure, True)
         Enabled = True
         ' Checking Update enables the poll timer through CheckedChanged.
         UpdateCheck.Checked = True
@@ -189,6 +191,10 @@ Public Class MaintenanceEDF
         Dim text As String
         Dim ret As Integer
         Dim kVset, mAset As Double
+        If IsNothing(MCA) Then
+            UpdateCheck.Checked = False
+            Exit Sub
+        End If
         Enabled = False
         ' The timer is restarted only after a read that returns nonzero. Otherwise unchecking
         ' Update leaves it disabled, so ticks never overlap.
