@@ -22,6 +22,13 @@ Partial Public Class MaintenanceEXM
 
   Private Sub frmMaintenance_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
     MCATimer.Stop()
+    StatusTimer.Stop()
+    CameraTimer.Stop()
+    If isObject(Camera) Then
+      CameraPanel.Image = Nothing
+      Camera.Dispose()
+      Camera = Nothing
+    End If
 
     Me.Enabled = False
     XZaldefenRF.Idle(False)
@@ -354,9 +361,9 @@ Partial Public Class MaintenanceEXM
     Using Wait As New cWait("Filter Random Move", False)
       For I As Integer = 0 To Val(RepeatValue.Text) - 1
         If Wait.Status(I, -1) Then Exit For
-        ' Rnd is in [0, 1), so filter 1 gets 0 to 4 and filter 2 gets 0 to 3.
+        ' Rnd is in [0, 1), so filter 1 gets 0 to 4 and filter 2 gets 1 to 4.
         If Filter1Check.Checked Then XZaldefenRF.MoveFilter1(Math.Floor(Rnd() * 5))
-        If Filter2Check.Checked Then XZaldefenRF.MoveFilter2(1 * Math.Floor(Rnd() * 4))
+        If Filter2Check.Checked Then XZaldefenRF.MoveFilter2(1 + Math.Floor(Rnd() * 4))
         XZaldefenRF.WaitFilter()
       Next
     End Using
