@@ -37,10 +37,16 @@ Public Class Monitor3RD
         ' another tick run over this one.
         Timer.Stop()
         With Ralvinor.DeviceXRD
+            ' When the status cannot be read, the flags are greyed out and the readings left blank.
+            Dim ok As Boolean = True
             Try
                 .StatusRequest()
             Catch ex As Exception
+                ok = False
             End Try
+            For Each c As Control In New Control() {Door1, Door2, Door3, Door4, WaterFlow, WaterTemp, XGError, EMButton, SampleLock}
+                c.Enabled = ok
+            Next
             ' AutoCheck is off in the designer, so these buttons show only the device flags and
             ' the user cannot change them.
             Door1.Checked = .intPanel1
@@ -52,16 +58,16 @@ Public Class Monitor3RD
             XGError.Checked = .intXGError
             EMButton.Checked = .intEMButton
             SampleLock.Checked = .intSampleLock
-            Monitor.Voltage = .Voltage
-            Monitor.Current = .Current
-            Monitor.Angle1 = .Angle1
-            Monitor.Angle2 = .Angle2
-            Monitor.Theta2 = .Theta2
-            Monitor.PoleA = .PoleA
-            Monitor.PoleB = .PoleB
-            Monitor.PoleG = .PoleG
-            Monitor.Temp = .Temp
-            Monitor.Flow = .Flow
+            Monitor.Voltage = If(ok, .Voltage, "")
+            Monitor.Current = If(ok, .Current, "")
+            Monitor.Angle1 = If(ok, .Angle1, "")
+            Monitor.Angle2 = If(ok, .Angle2, "")
+            Monitor.Theta2 = If(ok, .Theta2, "")
+            Monitor.PoleA = If(ok, .PoleA, "")
+            Monitor.PoleB = If(ok, .PoleB, "")
+            Monitor.PoleG = If(ok, .PoleG, "")
+            Monitor.Temp = If(ok, .Temp, "")
+            Monitor.Flow = If(ok, .Flow, "")
             ' Called after every field is set, so each tick refreshes the shown items once.
             Monitor.Update()
         End With
