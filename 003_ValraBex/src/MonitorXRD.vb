@@ -144,12 +144,13 @@ Public Class MonitorXRD
                     .ActiveBuzzer = True
                 Catch ex As Exception
                     .ErrorBox(ex)
+                    Return
                 End Try
 
                 If .Abort Then
                     If MsgBox(msg.askDataSave, MsgBoxStyle.YesNo, msg.Select) = MsgBoxResult.No Then Return
                 End If
-                ' Reached after an error as well as after a normal run. Only an aborted run asks
+                ' Reached only when the run did not end in an error. Only an aborted run asks
                 ' first, and answering No skips the save. Index -1 marks a single run, unlike the
                 ' 0-based indices of repeat runs.
                 DataSPC.Save(DataPath(.MakeAutoPath(DataSPC.Sample.Sample, -1) & cDataSPC.Extension))
