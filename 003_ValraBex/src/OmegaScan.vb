@@ -46,7 +46,7 @@ Partial Public Class OmegaScan
           With Me.Profile
             .ScaleXAccess = spc.OmegaAngleXRD
             .ScaleYAccess = spc.IntensityXRD
-            ' Draw replaces DataName with "PHA:" plus the data name on every redraw.
+            ' Draw replaces DataName with "Omega:" plus the data name on every redraw.
             .DataName = "Omega:" & System.IO.Path.GetFileNameWithoutExtension(Data.Path) & ""
             .DataX = Me.Data.DataX
             .DataY = Me.Data.DataY
@@ -154,7 +154,7 @@ Partial Public Class OmegaScan
 
   Private Sub Profile_DrawBuild(ByVal Canvas As cCanvas, ByVal Graph As cGraph) Handles Profile.Draw
     With Me.Profile
-      .DataName = "PHA:" & Data.DataName
+      .DataName = "Omega:" & Data.DataName
       ' Reassigned on every draw, so the plot tracks the lists Data holds at that moment.
       .DataX = Data.DataX
       .DataY = Data.DataY
