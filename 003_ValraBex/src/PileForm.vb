@@ -228,6 +228,7 @@ Public Class PileForm
         With Me
             .Pile.RemoveAt(n)
             ActiveButton()
+            Build()
             SetList()
             Graph.Build()
         End With
