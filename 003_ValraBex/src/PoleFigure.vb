@@ -58,7 +58,7 @@ Public Class PoleFigure
                 .HKL = Trim(.HKL)
                 If .HKL = "" Then ThrowError(Resource.msg.errNullItem, i)
                 For j As Integer = i + 1 To Data.Item.Count - 1
-                    If .HKL = Data.Item(j).HKL Then
+                    If .HKL = Trim(Data.Item(j).HKL) Then
                         ThrowError(Resource.msg.errDuplicateItem, j)
                     End If
                 Next
@@ -82,12 +82,12 @@ Public Class PoleFigure
                 With Progress
                     Dim Path As String
 
-                    ' One timestamp covers the whole run and is written into every file it saves.
-                    Data.DateTime = .MakeNowDate
-                    .InitGonio()
                     ' Errors are shown in the progress box and not rethrown, so the start buttons
                     ' are re-enabled after a failed run too.
                     Try
+                        ' One timestamp covers the whole run and is written into every file it saves.
+                        Data.DateTime = .MakeNowDate
+                        .InitGonio()
                         Dim Recipe As cRecipePHA
                         .AskStart = True
                         .AskStop = True
