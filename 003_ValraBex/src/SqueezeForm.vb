@@ -59,7 +59,7 @@ Public Class SqueezeForm
             Next
 
             '初期化
-            Dim listbox As New ListBoxForm()
+            Using listbox As New ListBoxForm()
             listbox.Text = DataBase.ListTitle(i)
             Dim text As String = DataBase.ListChoice(i)
             ' The empty first entry allows choosing no value.
@@ -78,6 +78,7 @@ Public Class SqueezeForm
             If listbox.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 dgvList.Rows(i).Cells(1).Value = listbox.Item
             End If
+            End Using
         End If
     End Sub
 
