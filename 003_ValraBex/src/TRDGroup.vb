@@ -250,7 +250,7 @@ Public Class TRDGroup
                 StandardPath.Name = IO.Path.GetFileNameWithoutExtension(Base.Path)
                 Build()
                 SelectIndex = 0
-                BaseButton.Enabled = True
+                BaseButton.Enabled = List.Count > 1
                 Return
             End If
         Next
