@@ -52,7 +52,7 @@ Public Class TRDList
                         .Add(P(1), -1, Nothing, Nothing, Nothing, Nothing, -1)
                     Next
                 Else
-                    .AddX("Value", Resource.msg.CorrelationCoefficient, Nothing, Nothing, True)
+                    .AddX("Value", Resource.msg.FileName, Nothing, Nothing, True)
                     ' In this mode only the file name, without its extension, is shown per row.
                     For I As Integer = 0 To List.Count - 1
                         .AddY("", I + 1, True)
