@@ -269,7 +269,7 @@ Public Class TRDMain2
 
     Private Sub cmdSearch_Click(sender As System.Object, e As System.EventArgs) Handles SearchButton.Click
         Dim Path As String = Me.Path.Path & "\*" & cXRD.Extension
-        If Path <> "" Then
+        If Me.Path.Path <> "" Then
             Dim List As New List(Of cXRDList)
             Using Wait = New cWait(Resource.msg.Processing)
                 For Each Path In IO.Directory.GetFiles(System.IO.Path.GetDirectoryName(Path), "*" & cXRD.Extension)
