@@ -41,7 +41,7 @@ Public Class TRDReference
 
         Graph = New cXRDProfile3(Me.ProfilePanel, XRDData, Resource.msg.Spectrum, True)
         ' Replaces the designer default "10" with the stored AutoMarker level.
-        Me.txtLevel.Text = GetSpecialValue("AutoMarker", "")
+        Me.txtLevel.Text = GetSpecialValue("AutoMarker", Me.txtLevel.Text)
 
         Graph.SetCSVButton(AddressOf CSVSave)
 
