@@ -16,7 +16,7 @@ Public Module basXRDMain
             Dim cLib As Integer = FreeFile()
 
             On Error GoTo ErrLabel
-            FileOpen(cLib, Path, OpenMode.Output, OpenAccess.Write, OpenShare.LockWrite)
+            FileOpen(cLib, Path, OpenMode.Append, OpenAccess.Write, OpenShare.LockWrite)
             FileClose(cLib)
             Return True
 ' Any failure in FileOpen jumps here. After the message the function ends without a Return, so the
