@@ -197,7 +197,7 @@ Public Class cAccessBAS
         AccessMode.Normal, AccessType.String, False, Nothing, Nothing, Nothing _
     )
     Public PeakAnalysis As New cAccess( _
-        MsgX("ピーク解析", "Cursor Marker"), _
+        MsgX("ピーク解析", "Peak Analysis"), _
         Resource.img.PeakAnalysis, _
         Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, _
         AccessMode.Normal, AccessType.String, False, Nothing, Nothing, Nothing _
