@@ -146,7 +146,7 @@ Public Class cAnalysisXRD
                 For Work1 As Integer = -point To point
                     Y += work(ch + Work1)
                 Next
-                Background(ch) = Math.Min(work(ch), Y / BGPoint)
+                Background(ch) = Math.Min(work(ch), Y / (2 * point + 1))
             Next
         Next
     End Sub
