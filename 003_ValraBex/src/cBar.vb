@@ -52,7 +52,13 @@ Public Class cBar
                     Item.Visible = False
                 ElseIf TypeOf Item Is ToolStripMenuItem Then
                     ' A menu item counts as content only if SetupMenu finds a shown item in it.
-                    Valid = Valid Or SetupMenu(TryCast(Item, ToolStripMenuItem))
+                    If SetupMenu(TryCast(Item, ToolStripMenuItem)) Then
+                        Valid = True
+                        If IsObject(Separator) Then
+                            Separator.Visible = True
+                            Separator = Nothing
+                        End If
+                    End If
                 ElseIf Item.Available Then
                     Valid = True
                     If IsObject(Separator) Then
