@@ -220,8 +220,8 @@ Public Class cCanvas
         Dim x1 As Integer = 0, y1 As Integer = 0, x2 As Integer = SizeX - 1, y2 As Integer = SizeY - 1
         Dim rx0 As Integer = Pad, ry0 As Integer = Pad
         Dim sx As Integer = TextSizeX(Text, Color), sy As Integer = TextSizeY(Text, Color)
-        Dim rx As Integer = (x1 + x2) / 2 - sx / 2
-        Dim ry As Integer = (y1 + y2) / 2 - sy / 2
+        Dim rx As Integer = (x1 + x2) / 2
+        Dim ry As Integer = (y1 + y2) / 2
         Select Case Alignment
             Case ContentAlignment.TopLeft
             Case ContentAlignment.TopCenter : rx0 = rx - sx / 2
@@ -271,14 +271,14 @@ Public Class cCanvas
         Dim ry As Integer = (y1 + y2) / 2 - sy / 2
         Select Case Alignment
             Case ContentAlignment.TopLeft
-            Case ContentAlignment.TopCenter : rx0 = rx - sx / 2
+            Case ContentAlignment.TopCenter : rx0 = rx
             Case ContentAlignment.TopRight : rx0 = x2 - sx - Pad
             Case ContentAlignment.MiddleLeft : ry0 = ry
-            Case ContentAlignment.MiddleCenter : rx0 = rx - sx / 2 : ry0 = ry - sy / 2
-            Case ContentAlignment.MiddleRight : rx0 = x2 - sx - Pad : ry0 = x2 - sy
-            Case ContentAlignment.BottomLeft : ry0 = sy - Pad
-            Case ContentAlignment.BottomCenter : rx0 = rx - sx / 2 : ry0 = ry - sy / 2
-            Case ContentAlignment.BottomRight : rx0 = x2 - sx - Pad : ry0 = x2 - sy
+            Case ContentAlignment.MiddleCenter : rx0 = rx : ry0 = ry
+            Case ContentAlignment.MiddleRight : rx0 = x2 - sx - Pad : ry0 = ry
+            Case ContentAlignment.BottomLeft : ry0 = y2 - sy - Pad
+            Case ContentAlignment.BottomCenter : rx0 = rx : ry0 = y2 - sy - Pad
+            Case ContentAlignment.BottomRight : rx0 = x2 - sx - Pad : ry0 = y2 - sy - Pad
         End Select
 
         ' px and py shift the image as an extra offset on top of the aligned position.
