@@ -107,6 +107,11 @@ Public Class cDataSPC
         Call Spectrum.Save(Base)
 
         Call mCore.SaveXML(IO.Path.ChangeExtension(Base, cSample.Extension), Sample)
+        If isObject(Result) Then
+            Call mCore.SaveXML(IO.Path.ChangeExtension(Base, cResult.Extension), Result)
+        Else
+            IO.File.Delete(IO.Path.ChangeExtension(Base, cResult.Extension))
+        End If
 
         If isObject(Picture) Then
             ' The photo is stored as JPEG, so each save compresses it again and loses some
@@ -296,7 +301,8 @@ Public Class cDataSPC
         Dim Canvas As cCanvas = Paper.GetCanvas(10, 0.0, True)
         Dim CalcCanvas = Canvas.NewCanvas(0, 0, Canvas.SizeX, Canvas.SizeY)
 
-        ' Only the first XRD entry is printed, so at least one entry must exist.
+        ' Only the first XRD entry is printed; with no entries the graph is left out.
+        If Spectrum.XRD.Count = 0 Then Exit Sub
         Dim Xrd = Spectrum.XRD(0)
         Dim Profile As New cProfile(Xrd.Graph)
         Profile.ScaleXAccess = spc.Theta2XRD
