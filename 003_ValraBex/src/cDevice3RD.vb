@@ -536,8 +536,8 @@ Public Class cDevice3RD : Inherits cDeviceXRD
   ' Later checks overwrite earlier ones, so only the last failing condition in this order is
   ' reported; sample lock wins.
   If intPanel1 = False Then s = msg.errPanel13RD
-  If intPanel2 = False Then s = msg.errPanel33RD
-  If intPanel3 = False Then s = msg.errPanel23RD
+  If intPanel2 = False Then s = msg.errPanel23RD
+  If intPanel3 = False Then s = msg.errPanel33RD
   If intPanel4 = False Then s = msg.errPanel43RD
   If intXGError = False Then s = msg.errXGError3RD
   If intWaterTemp = False Then s = msg.errTempCheck3RD
