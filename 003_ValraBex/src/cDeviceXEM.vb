@@ -228,7 +228,7 @@ Public Class cDeviceXEM
             Dim IC As Integer = 0
             ' Sent with Write, not Command, because the reply is one line per channel and Command
             ' reads only one. Each channel's Read may wait up to 2 s.
-            Write("DQ" & vbCr)
+            Write("DQ")
             For i = 0 To .Data.Count - 1
                 .Data(i) = Read()
                 IC += .Data(i)
