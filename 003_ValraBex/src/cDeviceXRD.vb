@@ -74,10 +74,9 @@ Public Class cDeviceXRD : Inherits cDevice
                     .Time = 1
                     DoSleep(0.1)
                 Case SimulationSC.MeasureOmega
-                    .Count = SingleGauss(SC.SimAngle, 0.9, 1) * 10000
-                    ' Time grows by one on each call while Count is replaced. Value is therefore
-                    ' this reading divided by the number of reads since Time was last reset; the
-                    ' second read gives Count/2.
+                    .Count = .Count + SingleGauss(SC.SimAngle, 0.9, 1) * 10000
+                    ' Time grows by one on each call and Count adds this reading. Value is therefore
+                    ' the mean reading over the reads since Count and Time were last reset.
                     .Time = .Time + 1
                 Case SimulationSC.MeasureCalib
                     .Count = SingleGauss(SC.SimAngle, 0.4, 1) * 10000
