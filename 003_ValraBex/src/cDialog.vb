@@ -24,8 +24,8 @@ Public Class cDialog : Inherits cMaster
         Dialog.NameTool.Enabled = value
       End If
       Status = ""
-      cBar.SetToolBarActive(Dialog.MenuStrip, value)
-      cBar.SetToolBarActive(Dialog.ToolStrip, value)
+      If isObject(Dialog) Then cBar.SetToolBarActive(Dialog.MenuStrip, value)
+      If isObject(Dialog) Then cBar.SetToolBarActive(Dialog.ToolStrip, value)
     End Set
   End Property
   Public WithEvents DatabaseMenu As cAction
@@ -235,7 +235,7 @@ Public Class cDialog : Inherits cMaster
       If Dialog.NameStrip.Visible Then H += Dialog.NameStrip.Height
       H += Dialog.StatusStrip.Height
       If isObject(Frame.Board) Then H += Frame.Board.Height
-      Dialog.ClientSize = New Size(Dialog.Width, H + 100)
+      Dialog.ClientSize = New Size(Dialog.ClientSize.Width, H + 100)
     Else
       ' The result is discarded. The call is made for ControlSetup's side effects on resizable
       ' frames.
@@ -489,8 +489,8 @@ Public Class cDialog : Inherits cMaster
     Form.Close()
   End Sub
   ''' <summary>
-  ''' Variant on a plain Form, not a Dialog. It sets only the actions and mode before SubNew;
-  ''' Dialog, Frame and Panel are not assigned here.
+  ''' Variant on a plain Form, not a Dialog. It sets only the actions, mode and Panel before
+  ''' SubNew; Dialog and Frame are not assigned here.
   ''' </summary>
   Public Sub New(Name As String, Title As String, SizeX As Integer, Optional SizeY As Integer = 0, Optional BuildDialog As BuildDialog = Nothing)
     MyBase.New(New Form, Nothing)
@@ -513,6 +513,7 @@ Public Class cDialog : Inherits cMaster
     Me.FilePrint = New cAction(Resource.acs.FilePrint, Nothing, True, True)
     Me.FileExit = New cAction(Resource.acs.FileExit, Nothing, True, True)
     Me.Mode = AccessMode.Data
+    Me.Panel = New Panel With {.Dock = DockStyle.Fill}
     SubNew(Name, Title, SizeX, SizeY, BuildDialog)
   End Sub
   Public Sub SubNew(Name As String, Title As String, SizeX As Integer, Optional SizeY As Integer = 0, Optional BuildDialog As BuildDialog = Nothing)
