@@ -98,6 +98,8 @@ Public Class cDocument
                     End If
                   Loop While Reader.MoveToNextAttribute
                 End If
+              Case "summary", "remarks", "returns"
+                nodeKey = Nothing
             End Select
           Case Xml.XmlNodeType.Text
             nodeText = Reader.Value
@@ -121,7 +123,7 @@ Public Class cDocument
                 nodeKey = Nothing
               End If
             End If
-            If Basic.isObject(Document) Then
+            If Basic.isObject(Document) AndAlso Not Basic.isObject(Member) Then
               If nodeKey = "" Then
                 Select Case nodeName
                   Case "summary"
@@ -135,6 +137,7 @@ Public Class cDocument
             If Reader.Name = "member" Then
               ' Clearing here keeps text between member elements from attaching to the last class.
               Document = Nothing
+              Member = Nothing
               nodeKey = Nothing
             End If
         End Select
@@ -174,6 +177,7 @@ Public Class cDocument
   ''' <remarks></remarks>
   Public Sub WriteDoc(ByVal Path As String)
     Doc = CreateObject("Word.Application")
+    Try
     Doc.Documents.Add()
 
     ' Word stays visible while the document is built.
@@ -183,7 +187,7 @@ Public Class cDocument
     WriteLine(Title, True, 1.2, 1)
     LineFeed()
     'タイトル開始終端
-    ChangeHeader(Boolean3.Null)
+    ChangeHeader(Boolean3.False)
     For Each key As String In Data.Keys
       Dim dt = Data(key)
       WriteData(dt)
@@ -192,6 +196,9 @@ Public Class cDocument
     Doc.ActiveDocument.SaveAs(FileName:=Path, FileFormat:=0)
     Basic.MsgBox("End", MsgBoxStyle.OkOnly, "Message")
     Doc.ActiveDocument.Close()
+    Finally
+      Doc.Quit(SaveChanges:=0)
+    End Try
   End Sub
   ''' <summary>
   ''' メソッドの書き出し
