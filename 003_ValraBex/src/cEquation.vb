@@ -333,7 +333,7 @@ Public Class cEquation
 
     ''' <summary>
     ''' Dif2 ends stay 0, giving natural ends. For (0,0),(1,1),(2,4): H = 1,1, Dif1 = 1,3, Dif2(1) =
-    ''' (3-1)/2 = 1.
+    ''' 6*(3-1)/4 = 3.
     ''' </summary>
     Sub ReadySpline()
         'X values must be evenly distributed
@@ -347,8 +347,18 @@ Public Class cEquation
             SplineDif1(i) = (DataY(i) - DataY(i - 1)) / SplineH(i)
         Next
 
+        Dim diag(Count() - 1), rhs(Count() - 1) As Double
         For i = 1 To Count() - 1 - 1
-            SplineDif2(i) = (SplineDif1(i + 1) - SplineDif1(i)) / (DataX(i + 1) - DataX(i - 1))
+            diag(i) = 2 * (SplineH(i) + SplineH(i + 1))
+            rhs(i) = 6 * (SplineDif1(i + 1) - SplineDif1(i))
+            If i > 1 Then
+                Dim m As Double = SplineH(i) / diag(i - 1)
+                diag(i) -= m * SplineH(i)
+                rhs(i) -= m * rhs(i - 1)
+            End If
+        Next
+        For i = Count() - 1 - 1 To 1 Step -1
+            SplineDif2(i) = (rhs(i) - SplineH(i + 1) * SplineDif2(i + 1)) / diag(i)
         Next
     End Sub
 
