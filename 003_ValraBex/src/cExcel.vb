@@ -204,7 +204,7 @@ Public Class cExcel : Inherits cPaper
         ' Every bitmap is written to the same work file before Excel loads it.
         Bitmap.Save(path)
 
-        Dim picture As Object = Sheet.Shapes.Addpicture(path, True, True, Left:=CalcDX(px + Offset.X), top:=CalcDY(py + Offset.Y), width:=sx, height:=sy)
+        Dim picture As Object = Sheet.Shapes.Addpicture(path, False, True, Left:=CalcDX(px + Offset.X), top:=CalcDY(py + Offset.Y), width:=sx, height:=sy)
     End Sub
 
     Public Overrides Sub BlockText(ByVal Title As String, Optional ByVal Pos As Double = 0, Optional ByVal Feed As Boolean = True)
