@@ -205,14 +205,16 @@ Public Class cFrameSPC
                     i = i + 1
                 End If
                 Spectrum = Spectrum.Load(Filenames(i))
+                DataSPC.Spectrum = Spectrum
                 Spectrum.Build()
+                DataSPC.Build()
                 Exit For
             End If
         Next
     End Sub
 
     Private Sub NextData2Button_Action() Handles NextData2Button.Action
-        Spectrum.Validate()
+        If Not Spectrum.Validate() Then Exit Sub
         Spectrum.Save(Spectrum.Path)
         ' The save goes to the file's own path first, so the lookup still finds it in the folder.
         NextDataButton_Action()
@@ -857,9 +859,9 @@ NextLine2:
                     LevelFactor = LevelFactor * 0.1
                     For s = 0 To 0
                         For Each Spectrum In Spectrums
-                            ' Cancel jumps to ExitSub, which ends only the current pass. The
-                            ' following finer pass still runs.
-                            If Wait.Status(Basic.CSV(LevelFactor, s, Spectrum.DataName)) Then GoTo ExitSub
+                            ' Cancel leaves the method; no later pass runs and nothing is applied
+                            ' to the screen's spectrum.
+                            If Wait.Status(Basic.CSV(LevelFactor, s, Spectrum.DataName)) Then Exit Sub
                             Spectrum.Correct = CSV
                             Spectrum.Curve = ""
                             Spectrum.Execute()
@@ -933,13 +935,15 @@ ExitSub:
     ''' </summary>
     Function CSV2(ByVal ParamArray Value() As Double) As String
         Dim aText As String = ""
+        Dim Sep As String = ""
 
         For Each D As Double In Value
             If D <> 0 And D <> -1 And Not Double.IsNaN(D) Then
-                aText = CSV(aText, D)
+                aText = aText & Sep & CSV(D)
             Else
-                aText = aText & ","
+                aText = aText & Sep
             End If
+            Sep = ","
         Next
 
         Return aText
