@@ -280,8 +280,9 @@ Public Class cGraph
             Color.Align = align
             Color.Clip = False
             ' oy is given in text lines and converted to pixels using the height of "0".
+            ox = ox * Canvas.TextSizeX("0")
             oy = oy * Canvas.TextSizeY("0")
-            owner.Text(Text, px, py + oy, Color)
+            owner.Text(Text, px + ox, py + oy, Color)
             Color.Align = olda
             Color.Clip = oldc
         Else
@@ -347,6 +348,8 @@ Public Class cGraph
         py = CalcY(Canvas, py)
         px += Canvas.TextSizeX("0") * OffsetX
         py += Canvas.TextSizeY("0") * OffsetY
+        If IsNothing(Color) Then Color = New cColor Else Color = Color.Clone
+        Color.Align = Align
         Canvas.Text(Text, px, py, Color)
     End Sub
     Sub LineY(ByVal Canvas As cCanvas, ByVal px As Double, Optional ByVal Color As cColor = Nothing)
