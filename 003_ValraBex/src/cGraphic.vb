@@ -46,9 +46,13 @@ Public Class cGraphic
         Next
         Dim g = Ready(Offset, Clip)
         If Not Fill Then
-            g.DrawLines(New Pen(ConvColor(Color.Color), Color.Size), P)
+            Using pn As New Pen(ConvColor(Color.Color), Color.Size)
+                g.DrawLines(pn, P)
+            End Using
         Else
-            g.FillPolygon(New SolidBrush(ConvColor(Color.Color)), P)
+            Using br As New SolidBrush(ConvColor(Color.Color))
+                g.FillPolygon(br, P)
+            End Using
         End If
         g = Nothing
     End Sub
@@ -78,11 +82,12 @@ Public Class cGraphic
 
         Dim df = DefaultFont()
 
+        Using br As New SolidBrush(ConvColor(Color.Color))
         If Color.Angle = 0 Then
-            g.DrawString(Text, df, New SolidBrush(ConvColor(Color.Color)), CalcX(px) + x, CalcY(py) + y)
+            g.DrawString(Text, df, br, CalcX(px) + x, CalcY(py) + y)
             If Color.Bold Then
                 ' Bold is imitated by drawing the text again one pixel to the right.
-                g.DrawString(Text, df, New SolidBrush(ConvColor(Color.Color)), CalcX(px) + x + 1, CalcY(py) + y)
+                g.DrawString(Text, df, br, CalcX(px) + x + 1, CalcY(py) + y)
             End If
 
         Else
@@ -90,9 +95,10 @@ Public Class cGraphic
             ' text. The transform is reset afterwards so later drawing is not rotated.
             g.TranslateTransform(CalcX(px), CalcY(py))
             g.RotateTransform(Color.Angle)
-            g.DrawString(Text, df, New SolidBrush(ConvColor(Color.Color)), x, y)
+            g.DrawString(Text, df, br, x, y)
             g.ResetTransform()
         End If
+        End Using
 
         g = Nothing
     End Sub
@@ -115,9 +121,13 @@ Public Class cGraphic
     End Sub
     Overrides Function TextSizeX(Optional ByVal Text As String = "0", Optional ByVal Color As cColor = Nothing) As Integer
         ' The font size is scaled by Color.Size, and the width is rounded up: 37.2 becomes 38.
-        Return Math.Ceiling(GetGrahics.MeasureString(Text, New Font("", DefaultFont.Size * GetColor(Color).Size)).Width)
+        Using fnt As New Font("", DefaultFont.Size * GetColor(Color).Size)
+            Return Math.Ceiling(GetGrahics.MeasureString(Text, fnt).Width)
+        End Using
     End Function
     Overrides Function TextSizeY(Optional ByVal Text As String = "0", Optional ByVal Color As cColor = Nothing) As Integer
-        Return Math.Ceiling(GetGrahics.MeasureString(Text, New Font("", DefaultFont.Size * GetColor(Color).Size)).Height)
+        Using fnt As New Font("", DefaultFont.Size * GetColor(Color).Size)
+            Return Math.Ceiling(GetGrahics.MeasureString(Text, fnt).Height)
+        End Using
     End Function
 End Class
