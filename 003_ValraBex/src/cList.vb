@@ -144,7 +144,7 @@ Public Class cList
 				Dim nRow As New StringBuilder
 				nRow.Append(New String(",", TitleCountX()))
 				For II As Integer = 0 To CountX() - 1
-					nRow.Append(IIf(nRow.Length <> 0, ",", "") & TitleX(II, I))
+					nRow.Append(IIf(II <> 0, ",", "") & TitleX(II, I))
 				Next
 				sw.Write(nRow.ToString)
 			Next
