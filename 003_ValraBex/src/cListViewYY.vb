@@ -37,6 +37,7 @@ Public Class cListViewYY
             .FlagY_ = FlagY_.Clone
             .Flag_ = Flag_.Clone
 
+            .SpaceX = SpaceX.Clone
             .TitleX = TitleX.Clone
             .TitleY = TitleY.Clone
             .Text = Text.Clone
@@ -103,7 +104,7 @@ Public Class cListViewYY
         Size.Clear()
         For y As Integer = 0 To TitleY.LengthX - 1
             c = 20
-            For x As Integer = 0 To TitleLengthY() - 1
+            For x As Integer = 0 To LengthY() - 1
                 c = Max(c, Canvas.TextSizeX(TitleY(y, x)) + 10)
             Next
             ' Every width includes 3 extra pixels for the grid line. Heading columns are at
@@ -323,13 +324,13 @@ Public Class cListViewYY
     ''' <summary>Xの範囲を設定する</summary>
     Sub FillFlagX(ByVal y1 As Integer, ByVal y2 As Integer, ByVal Flag As Boolean)
         For y As Object = y1 To y2 Step IIf(y1 < y2, 1, -1)
-            FlagY(y) = True
+            FlagY(y) = Flag
         Next
     End Sub
     ''' <summary>Yの範囲を設定する</summary>
     Sub FillFlagY(ByVal x1 As Integer, ByVal x2 As Integer, ByVal Flag As Boolean)
         For x As Object = x1 To x2 Step IIf(x1 < x2, 1, -1)
-            FlagX(x) = True
+            FlagX(x) = Flag
         Next
     End Sub
 
@@ -664,7 +665,7 @@ Public Class cListViewYY
                     sb = New StringBuilder
                     sb.Append(New String(",", .TitleLengthX))
                     For x As Integer = 0 To .LengthX - 1
-                        sb.Append(IIf(sb.Length <> 0, ",", "") & .TitleX(x, y))
+                        sb.Append(IIf(x <> 0, ",", "") & .TitleX(x, y))
                     Next
                     File.Write(sb.ToString)
                 Next
@@ -703,9 +704,15 @@ Public Class cListViewYY
                     Next
                     For y2 As Integer = 0 To .LengthY - 1
                         .Text(px, y2) = .Text(x1, y2)
+                        .Align(px, y2) = .Align(x1, y2)
+                        .Color(px, y2) = .Color(x1, y2)
+                        .Flag(px, y2) = .Flag(x1, y2)
                     Next
                     px += 1
                 End If
+            Next
+            For x2 As Integer = px To .LengthX - 1
+                .FlagX(x2) = False
             Next
             .TitleX.SetLength(px, .TitleLengthY())
             .Text.SetLength(px, .LengthY)
