@@ -46,6 +46,7 @@ Public Class cMachine
             If IO.File.Exists(name) Then
                 ic = New Icon(name)
                 img = ic.ToBitmap()
+                ic.Dispose()
             End If
 
             Dim Title As String = Nothing
@@ -380,6 +381,7 @@ Public Class cMachine
                 Graphics.DrawString(Title, Font, Brushes.Black, x + 1, y)
                 Graphics.DrawString(Title, Font, Brushes.Black, x, y + 1)
                 Graphics.DrawString(Title, Font, Brushes.White, x, y)
+                Font.Dispose()
             End Using
         End If
     End Sub
@@ -573,6 +575,7 @@ Public Class cMachine
 
                         DataSPC.Sample.DateTime = NowDate()
                         Dim mca As cMCA = StartXRF(x)
+                        If IsNothing(mca) Then GoTo Exit_Measure
 
                         While ReadXRF(mca, x, False)
                             ' Cancelling in the wait dialog stops at once. The spectrum being
@@ -621,6 +624,7 @@ Exit_Measure:
             Next
         Next
         MsgBox("Filter1 Error")
+        Return Nothing
 Exit_Loop1:
 
         For n2 = 1 To 4
@@ -629,6 +633,7 @@ Exit_Loop1:
             Next
         Next
         MsgBox("Filter2 Error")
+        Return Nothing
 Exit_Loop2:
 
         ' The order is cover, both filters, tube, then WaitFilter. MCAStart comes last, so
@@ -707,7 +712,7 @@ Exit_Loop2:
 
             ' The defaults apply only when the analysis file lacks the key: 48 kV, 0.15 mA,
             ' primaryA, secondaryA, 10 s.
-            Dim file As New cAnalysisFile("Analysis", " Analysis" + Format(Mode, "00"))
+            Dim file As New cAnalysisFile("Analysis", "Analysis" + Format(Mode, "00"))
             DataSPC.Spectrum.Machine = Machine
             DataSPC.Spectrum.AddXRF()
             Dim x As cXRF = DataSPC.Spectrum.XRF(0)
@@ -726,6 +731,7 @@ Exit_Loop2:
                 Build()
 
                 Dim mca As cMCA = StartXRF(x)
+                If IsNothing(mca) Then GoTo Exit_Measure
                 While DataMeasure(mca, x, Nothing, True)
                     .Make()
                     Update()
@@ -772,8 +778,12 @@ Exit_Measure:
                 .XRF = New List(Of cXRF)
             End With
             DataSPC.Result = New cResult
+            DataSPC.Sample.DateTime = NowDate()
 
-            MeasureSub("Control", 1)      'メインスペクトル測定を一通り実施
+            If Not MeasureSub("Control", 1) Then      'メインスペクトル測定を一通り実施
+                RaiseLockMeasure(False)
+                Exit While
+            End If
 
             ' The control file name comes from the measurement time, e.g. Control\20240131_081500.
             ' Later Measure2 calls stamp this name into each spectrum's Control.
@@ -797,7 +807,7 @@ Exit_Measure:
         Dim Pb As String = "", Cr As String = ""
         For Each Peak As cPeakXRF In DataSPC.Spectrum.Peak
             If Peak.Name = "Pb" Then Pb = Peak.Value
-            If Peak.Name = "Cr" Then Cr = Peak.Value
+            If Peak.Name = "Cd" Then Cr = Peak.Value
         Next
         Dim x As Double
         Dim b As Boolean
@@ -957,6 +967,10 @@ Exit_Measure:
                     System.Windows.Forms.Application.DoEvents()
 
                     Dim mca As cMCA = StartXRF(Xrf)
+                    If IsNothing(mca) Then
+                        Ralvinor.DeviceXRF.Idle(True)
+                        Return False
+                    End If
                     Dim Live As Double = 3
                     Dim mt As Double
                     Xrf.GetSystemCalibrate(DataSPC.Spectrum)         '機器較正取り込み
@@ -1296,16 +1310,16 @@ Exit_Loop:
     Sub CheckXGAging()
         Dim xrd As Integer = CInt(Val(GetSystemValue("Machine.XGAging.Day", CStr(7))))      '基本は1週間（7日）に１度
 
-        ' The current time is stored before the check. A declined prompt is therefore not repeated
-        ' until the interval has passed again.
+        ' The current time is stored once the interval has passed, before the prompt. A declined
+        ' prompt is therefore not repeated until the interval has passed again.
         Dim Last As String = XGAgingDate.Text
-        XGAgingDate.Text = CStr(Now)
 
         If Last <> "" Then       '以前にTrialとかあった時の為チェック
             ' Example: with the default 7 days, an aging 5 days ago skips the prompt. An empty
             ' stored date always prompts.
             If Now.Subtract(CDate(Last)).TotalDays <= xrd Then Exit Sub
         End If
+        XGAgingDate.Text = CStr(Now)
 
         If MsgBox(Resource.msg.askXGAging, MsgBoxStyle.YesNo, "Message") = MsgBoxResult.Yes Then
             XGAging2()
