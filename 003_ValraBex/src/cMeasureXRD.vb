@@ -63,7 +63,7 @@ Public Class cMeasureXRD
             If IsNothing(FixTime) Then FixTime = .FixTime
             If IsNothing(FixCount) Then FixCount = .FixCount
 
-            If IsNothing(Move) Then Move = .Move
+            If Move = Nothing Then Move = .Move
             If IsNothing(Speed) Then Speed = .Speed
             If IsNothing(Rotate) Then Rotate = .Rotate
         End With
