@@ -410,7 +410,8 @@ Public Class cMotor
         ' The axis only moves forward. Example: Position 725 gives Circle 720 and angle 5. Target
         ' 90 moves to 810. Target 0 moves to 1080.
         Dim Circle As Double = Math.Floor(Position / 360) * 360
-        Dim Pos As Double = Math.Abs(GetSideCircle())
+        Dim Pos As Double = GetSideCircle()
+        If Pos < 0 Then Pos += 360
         If Pos = Angle Then Exit Sub
         If Pos > Angle Then
             Position = Circle + 360 + Angle
