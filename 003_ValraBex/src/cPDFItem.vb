@@ -42,7 +42,8 @@ Public Class cPDFItem
     
     Sub AddColor(ByVal Color As System.Drawing.Color, ByVal Command As String)
         ' Components are scaled to 0..1: 255 gives 1 and 0 gives 0.
-        Stream.Append(Color.R / 255 & " " & Color.G / 255 & " " & Color.B / 255 & " " & Command & vbCrLf)
+        Dim Inv As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
+        Stream.Append((Color.R / 255).ToString(Inv) & " " & (Color.G / 255).ToString(Inv) & " " & (Color.B / 255).ToString(Inv) & " " & Command & vbCrLf)
     End Sub
 
     Function ShiftJis(ByVal Text As String) As String
