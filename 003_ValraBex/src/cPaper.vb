@@ -130,7 +130,7 @@ Public Class cPaper : Inherits cCanvas
     End Sub
     Public Overridable Sub BlockText(ByVal Title As String, Optional ByVal Pos As Double = 0, Optional ByVal Feed As Boolean = True)
         If Title <> "" Then
-            With GetCanvas(1, , Feed)
+            With GetCanvas(1, Pos, Feed)
                 .FrameText2(Title, System.Drawing.ContentAlignment.MiddleLeft, Nothing)
             End With
         End If
@@ -180,6 +180,11 @@ Public Class cPaper : Inherits cCanvas
             End If
 
             cy = CalcCellY(List, celly, yc, LengthY - ly)
+            If cy = 0 And ly <> 0 Then
+                NewPage()
+                ly = 0
+                cy = CalcCellY(List, celly, yc, LengthY - ly)
+            End If
 
             PageX = 0
 
@@ -255,7 +260,7 @@ Public Class cPaper : Inherits cCanvas
     End Function
     ''' <summary>
     ''' CellX receives cumulative boundaries starting at 0. Title columns come first, then as
-    ''' many data columns from px as fit within the scaled limit. Example: title width 20, data
+    ''' many data columns from px as fit within the scaled limit, and at least one. Example: title width 20, data
     ''' widths 30, 30, 30 and a limit that scales to 70 give 0, 20, 50, and 1 is returned.
     ''' </summary>
     Function CalcCellX(ByVal List As cList, ByVal CellX As List(Of Integer), ByVal SizeX As List(Of Integer), ByVal px As Integer, ByVal LengthX As Integer, ByRef LenX2 As Integer) As Integer
@@ -272,7 +277,7 @@ Public Class cPaper : Inherits cCanvas
 
         For i = px To List.CountX - 1
             x += SizeX(i + List.TitleCountX)
-            If x > CalcScaleX(LengthX) Then Exit For
+            If x > CalcScaleX(LengthX) AndAlso CalcCellX > 0 Then Exit For
             CellX.Add(x)
             CalcCellX += 1
         Next
