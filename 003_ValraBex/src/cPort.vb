@@ -11,6 +11,7 @@ Public Class cPort
     Public Sub New(Device As cDevice, Optional Text As String = "", Optional Port As Integer = -1, Optional Active As Boolean = True)
 
         Me.Device = Device
+        Me.Active = Active
 
         If Port <> -1 Then
             Me.Port = Port ' Номер порта задан пользователем
