@@ -21,7 +21,8 @@ Public Class cPortEDF
             Case "E" : Parity = IO.Ports.Parity.Even
             Case "O" : Parity = IO.Ports.Parity.Odd
         End Select
-        Port = New IO.Ports.SerialPort(Ary(0), CInt(Ary(1)), Parity, CInt(Ary(3)), CInt(Ary(4)))
+        Dim StopBits As IO.Ports.StopBits = If(Ary(4).Trim = "1.5", IO.Ports.StopBits.OnePointFive, CType(CInt(Ary(4)), IO.Ports.StopBits))
+        Port = New IO.Ports.SerialPort(Ary(0), CInt(Ary(1)), Parity, CInt(Ary(3)), StopBits)
         ' Holds a full 6144-byte spectrum payload with room to spare.
         Port.ReadBufferSize = 20000
     End Sub
