@@ -60,6 +60,7 @@ Public Class cPortHID
     Public Declare Function HidD_GetAttributes Lib "hid.dll" (ByVal Handle As SafeFileHandle, ByRef Attributes As HIDD_ATTRIBUTES) As Boolean
     Public Declare Function HidP_GetCaps Lib "hid.dll" (ByVal Data As IntPtr, ByRef Cap As HIDP_CAPS) As Int16
     Public Declare Function HidD_GetPreparsedData Lib "hid.dll" (ByVal Handle As SafeFileHandle, ByRef Data As IntPtr) As Boolean
+    Private Declare Function HidD_FreePreparsedData Lib "hid.dll" (ByVal Data As IntPtr) As Boolean
 
     Public Shared BufferSize As Integer = 4096
 
@@ -126,6 +127,7 @@ Public Class cPortHID
                 HidD_GetPreparsedData(HIDHandle, PreparsedData)
                 Capabilities = New HIDP_CAPS
                 HidP_GetCaps(PreparsedData, Capabilities)
+                HidD_FreePreparsedData(PreparsedData)
                 ' The item takes over the handle; only non-matching handles are closed here.
                 Items.Add(New cItemHID(HIDHandle, Me))
                 Active = True
@@ -211,6 +213,7 @@ Public Class cPortHID
         Public Function GetBuffer() As Byte()
             Dim r(BufferSize) As Byte
             Dim Ret As Boolean = HidD_GetFeature(Handle, r, r.Length)
+            If Not Ret Then Throw New Exception(Resource.msg.errCommunication)
             Dim tr(BufferSize - 1) As Byte
             For i = 0 To tr.Length - 1
                 tr(i) = r(i + 1)
@@ -241,7 +244,7 @@ Public Class cPortHID
                     Ret1 = HidD_SetOutputReport(Handle, Buffer1, Buffer1.Length)
                     Ret2 = HidD_GetInputReport(Handle, Buffer2, Buffer2.Length)
                     If Ret1 Then Exit Do
-                    ' Count is never reset across outer retries, so more than 100 failed sends in
+                    ' Count is never reset across outer retries, so more than 100 failed attempts in
                     ' total end the call.
                     Count += 1
                     If Count > 100 Then
@@ -257,6 +260,10 @@ Public Class cPortHID
                         CheckSum2 = (CheckSum2 + Buffer2(i)) And &HFF
                     Next
                     If Buffer2(2) = CheckSum2 Then Return False
+                End If
+                Count += 1
+                If Count > 100 Then
+                    Return True
                 End If
             Loop
         End Function
@@ -294,7 +301,7 @@ Public Class cPortHID
                         Throw New Exception(Resource.msg.errCommunication)
                     End If
                 Loop
-                Dim Data As String = ""
+                Dim Data As New List(Of Byte)
                 Do While True
                     ' Read requests use &H90+n and continue the same counter.
                     Buffer1(1) = &H90 + TextCount
@@ -318,10 +325,9 @@ Public Class cPortHID
                     For i = 0 To Len - 1
                         TextData(i) = ReadBuffer(i + 3)
                     Next
-                    Dim Line As String = System.Text.Encoding.GetEncoding(932).GetString(TextData)
-                    Data = Data & Line
+                    Data.AddRange(TextData)
                     If CR Then
-                        Return Data
+                        Return System.Text.Encoding.GetEncoding(932).GetString(Data.ToArray())
                     End If
                 Loop
             End If
