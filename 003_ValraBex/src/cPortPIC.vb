@@ -47,6 +47,7 @@ Public Class cPortPIC
         ''' True as failure.
         ''' </summary>
         Public Function Command2(ByVal Buffer1() As Byte, ByVal Buffer2() As Byte) As Boolean
+            Dim Attempts As Integer = 0
             Do While True
                 ' Packets use byte 1 for the packet code, byte 2 for the checksum and bytes 3
                 ' onward for the payload.
@@ -59,7 +60,7 @@ Public Class cPortPIC
                     Retry += 1
                     If Retry > 100 Then Return True
                     Continue Do
-                ElseIf 255 = Buffer2(1) Then
+                ElseIf R2 AndAlso 255 = Buffer2(1) Then
                     Return False
                 ElseIf R2 And Buffer1(1) = Buffer2(1) Then
                     ' The checksum is the payload sum kept to one byte, e.g. payload 200 and 100
@@ -70,6 +71,8 @@ Public Class cPortPIC
                     Next J
                     If Buffer2(2) = SumCheck Then Return False
                 End If
+                Attempts += 1
+                If Attempts > 100 Then Return True
             Loop
         End Function
         ''' <summary>
@@ -96,6 +99,7 @@ Public Class cPortPIC
                     Buffer1(I + 3) = Byte1(Pointer1)
                     Pointer1 += 1
                 Next I
+                Buffer1(2) = CByte(SumCheck And &HFF)
                 ' Send packets carry codes 128 to 143. The counter wraps after 15, so a 14-byte
                 ' command goes as codes 128, 129 and 130.
                 Buffer1(1) = TextBufferSize + CommandCount
@@ -192,6 +196,7 @@ Public Class cPortPIC
     Public Declare Function HidD_GetAttributes Lib "hid.dll" (ByVal Handle As SafeFileHandle, ByRef Attributes As HIDD_ATTRIBUTES) As Boolean
     Public Declare Function HidP_GetCaps Lib "hid.dll" (ByVal Data As IntPtr, ByRef Cap As HIDP_CAPS) As Short
     Public Declare Function HidD_GetPreparsedData Lib "hid.dll" (ByVal Handle As SafeFileHandle, ByRef Data As IntPtr) As Boolean
+    Private Declare Function HidD_FreePreparsedData Lib "hid.dll" (ByVal Data As IntPtr) As Boolean
     Public Items As New List(Of cItemHID)
     Public VenderID As Integer
     Public ProductID As Integer
@@ -205,6 +210,9 @@ Public Class cPortPIC
     ''' sets Active if any does.
     ''' </summary>
     Public Sub Restart()
+        For Each Item As cItemHID In Items
+            Item.Handle.Close()
+        Next Item
         Items.Clear()
         Dim G As New Guid
         HidD_GetHidGuid(G)
@@ -225,7 +233,7 @@ Public Class cPortPIC
             Marshal.WriteInt32(Buffer, (4 + Marshal.SystemDefaultCharSize))
             SetupDiGetDeviceInterfaceDetail(DevInfoSet, DevInterfaceData, Buffer, RequiredSize, RequiredSize, Nothing)
             ' The device path string starts right after the 4-byte cbSize field.
-            Dim PDevicePathName As New IntPtr(Buffer.ToInt32 + 4)
+            Dim PDevicePathName As New IntPtr(Buffer.ToInt64 + 4)
             Dim pathName As String = Marshal.PtrToStringAuto(PDevicePathName)
             ' Opens for read and write, shared for read and write, as an existing device,
             ' overlapped with normal attributes.
@@ -240,6 +248,7 @@ Public Class cPortPIC
                 HidD_GetPreparsedData(Handle, PreParsedData)
                 Dim Cap As New HIDP_CAPS
                 HidP_GetCaps(PreParsedData, Cap)
+                HidD_FreePreparsedData(PreParsedData)
                 ' The item takes over the open handle, so it is not closed here.
                 Items.Add(New cItemHID(Handle, Me))
                 Active = True
@@ -253,7 +262,7 @@ Public Class cPortPIC
     End Sub
     ''' <summary>
     ''' Returns "0" when no device is active. Otherwise it repeats the command, re-enumerating
-    ''' devices after each failed exchange, until a reply arrives.
+    ''' devices after each failed exchange, until a reply arrives or no device is found.
     ''' </summary>
     Public Overrides Function Command1(ByVal Text1 As String) As String
         If Active Then
@@ -262,6 +271,10 @@ Public Class cPortPIC
                 Dim Text2 As String = Items(0).Command3(Text1)
                 If IsNothing(Text2) Then
                     Restart()
+                    If Items.Count = 0 Then
+                        Active = False
+                        Throw New Exception(Resource.msg.errCommunication)
+                    End If
                 Else
                     ' Replies have the form value@command. Only the part before "@" is returned.
                     Dim Texts() As String = Split(Text2, "@")
