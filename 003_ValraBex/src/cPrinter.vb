@@ -23,7 +23,7 @@ Public Class cPrinter
         End Using
     End Sub
     Public Sub Printout()
-        Dim p As New Process()
+        Using p As New Process()
         p.StartInfo.FileName = "AcroRd32.exe"
         p.StartInfo.Verb = "open"
         p.StartInfo.Arguments = " /n /t """ + Path + """"
@@ -32,8 +32,8 @@ Public Class cPrinter
         p.Start()
         ' Waits at most 5 seconds, then ends the reader process whether or not printing has
         ' finished.
-        p.WaitForExit(5000)
-        p.Kill()
+        If Not p.WaitForExit(5000) Then p.Kill()
+        End Using
     End Sub
     Public Sub Preview(Optional Office As Boolean = True)
         Dim PreviewForm As New PreviewForm
@@ -48,6 +48,7 @@ Public Class cPrinter
         PreviewForm.Web.Url = New Uri(Path)
         PreviewForm.Printer = Me
         PreviewForm.ShowDialog()
+        PreviewForm.Dispose()
     End Sub
     Public Sub Save(Path As String)
         ' File.Copy is called without overwrite, so an existing target file raises an exception.
