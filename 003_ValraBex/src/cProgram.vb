@@ -389,7 +389,7 @@ Public Class cProgram
         Dim d As New Date(Now.Year, Now.Month, Now.Day)
         ' DayOfWeek is 0 for Sunday, so the week starts on the latest Sunday at 00:00.
         d = d.AddDays(-d.DayOfWeek)
-        Dim d2 As Date = d.AddDays(8).AddSeconds(-1)
+        Dim d2 As Date = d.AddDays(7).AddSeconds(-1)
         ShowDataBase(Form, d, d2)
     End Sub
     Public Sub ShowThisMonth(ByVal Form As System.Windows.Forms.Form)
@@ -408,7 +408,7 @@ Public Class cProgram
     Public Sub ShowLastWeek(ByVal Form As System.Windows.Forms.Form)
         Dim d As New Date(Now.Year, Now.Month, Now.Day)
         d = d.AddDays(-d.DayOfWeek - 7)
-        Dim d2 As Date = d.AddDays(8).AddSeconds(-1)
+        Dim d2 As Date = d.AddDays(7).AddSeconds(-1)
         ShowDataBase(Form, d, d2)
     End Sub
     Public Sub ShowLastMonth(ByVal Form As System.Windows.Forms.Form)
