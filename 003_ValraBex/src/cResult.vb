@@ -570,7 +570,7 @@ NextPPM:
                                 Item.JudgeStandard = ">" & RangeItem.RangeHigh
                             End If
 
-                            Item.JudgeStandard = RangeItem.RangeHigh
+                            If Item.Judge = 0 Then Item.JudgeStandard = RangeItem.RangeHigh
                         End If
                     End If
 
