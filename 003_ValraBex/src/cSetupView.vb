@@ -182,8 +182,8 @@ Public Class cSetupView
             For i As Integer = 0 To List.Count - 1
                 Text = List(i).Check(Me.Data)
                 If Text <> "" Then
-                    For j As Integer = 0 To Setup.TabControl.TabPages.Count - 1
-                        If Setup.TabControl.TabPages(j) Is TabPage Then Setup.TabControl.SelectedIndex = j
+                    For j As Integer = 0 To Page.TabControl.TabPages.Count - 1
+                        If Page.TabControl.TabPages(j) Is TabPage Then Page.TabControl.SelectedIndex = j
                     Next
                     With View
                         .ClearSelection()
