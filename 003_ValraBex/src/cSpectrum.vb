@@ -477,17 +477,26 @@ Public Class cSpectrum
             End If
         Next
         ReDim Temp(Count - 1)
-        For i = 0 To Count - 1
-            Temp(i) = XRF(i).NewEngine()
+        Count = 0
+        For i = 0 To XRF.Count - 1
+            If XRF(i).Raw.Count Then
+                Temp(Count) = XRF(i).NewEngine()
+                Count += 1
+            End If
         Next
         Return Temp
     End Function
 
     Public Sub ResultExecute(Element As cXRFElement, Engine() As cXRFEngine)
-        ' Engine(i) is written back into XRF(i), so engines must be in the same order as XRF. Peak
+        ' Each engine is written back into the next XRF entry holding raw data, so engines must be
+        ' in the same order as those entries. Peak
         ' values are then computed, then certification, then the display update, in that order.
-        For i = 0 To Engine.Count - 1
-            XRF(i).ResultEngine(Engine(i))
+        Dim j As Integer
+        For i = 0 To XRF.Count - 1
+            If j < Engine.Count AndAlso XRF(i).Raw.Count Then
+                XRF(i).ResultEngine(Engine(j))
+                j += 1
+            End If
         Next
         cPeakXRF.Execute(Me)
         cPeakXRF.MakeCertify(Me)
