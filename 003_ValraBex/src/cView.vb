@@ -84,6 +84,7 @@ Public Class cView
 
         Dim mg As Graphics = Graphics.FromImage(cBMP)
         mg.DrawImage(newBitmap, New Point(-2, -2))
+        mg.Dispose()
         mg = Nothing
 
         My.Computer.Clipboard.SetImage(cBMP)
@@ -359,7 +360,7 @@ Public Class cView
 
         If isObject(ViewBitmap) Then
 
-            RaiseEvent Mouse(e.X, e.Y, ViewBitmap.isRange(0, e.Y))
+            RaiseEvent Mouse(e.X, e.Y, ViewBitmap.isRange(e.X, e.Y))
 
         End If
 
