@@ -181,9 +181,9 @@ Public Class cWord
         ''一覧印字
         With Document
             Dim Para As Object = Nothing
-            ' This loop must run at least once so that Para is set. That requires ListLine to be
-            ' no greater than PosY + MarginY.
-            For i As Integer = ListLine To CInt(PosY + MarginY)
+            ' This loop must run at least once so that Para is set, so its upper bound is never
+            ' less than ListLine.
+            For i As Integer = ListLine To System.Math.Max(ListLine, CInt(PosY + MarginY))
                 Para = Document.Paragraphs.Add
                 Para.DisableLineHeightGrid = True
                 ListLine += 1
