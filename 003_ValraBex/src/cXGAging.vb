@@ -75,9 +75,9 @@ Public Class cXGSetFrame
     End Sub
 
     Private Sub XGOFF_Action() Handles XGOFF.Action
-        ' X-ray off is sent as zero voltage and zero current. It is gated by the same Validate
-        ' check as X-ray on.
-        If XGSet.Validate Then Ralvinor.DeviceXRF.SetXG(0, 0)
+        ' X-ray off is sent as zero voltage and zero current. It does not depend on the values
+        ' entered in the panel.
+        Ralvinor.DeviceXRF.SetXG(0, 0)
     End Sub
 
 End Class
