@@ -143,8 +143,11 @@ Public Class cXRD
             Dim Half = CDbl(Item.DataY) / 2
 
             Dim ch = GetChanel(pX)
+            If ch = -1 Then Continue For
             For r = 0 To 10000
                 Dim c = ch - r
+                If c < 0 Then Exit For
+                If c + 1 >= Profile.Count Then Continue For
                 If Profile(c) <= Half Then
                     ' Profile is passed as x and angle as y, so the result is the angle where the
                     ' profile crosses half height.
@@ -155,6 +158,8 @@ Public Class cXRD
             Next
             For r = 0 To 10000
                 Dim c = ch + r
+                If c >= Profile.Count Then Exit For
+                If c < 1 Then Continue For
                 If Profile(c) <= Half Then
                     Dim cX = CalcLine(Profile(c - 1), Angle(c - 1), Profile(c), Angle(c), Half)
                     Item.WidthR = spc.WidthXRD.ValueToText(cX - pX)
@@ -216,6 +221,7 @@ Public Class cXRD
             ' channel and the right width from it onwards.
             Dim ch1 As Integer = GetChanel(pX - CDbl(Item.WidthL) * 3)
             Dim ch2 As Integer = GetChanel(pX + CDbl(Item.WidthR) * 3)
+            If ch2 = -1 Then ch2 = Angle.Count - 1
             For ch = ch1 To ch2
                 If ch < chM Then
                     Y += SingleGauss(Angle(ch), pX, CDbl(Item.WidthL) * 2) * pY * 2
@@ -260,6 +266,7 @@ Public Class cXRD
                     End If
                 End If
             Next
+            If MaxCh <> -1 Then AddMarker(CStr(aX(MaxCh)), CStr(aY(MaxCh)))
         Next
         Graph.Update()
     End Sub
