@@ -117,13 +117,13 @@ Public Class cXRF '2
     ''' Each output channel is the sum of 2*Frame+1 inputs divided by CutOff, then clipped so it
     ''' never exceeds the input. Peaks are cut down while the valley floor stays. For example,
     ''' CutOff 4 gives Frame 2, so five samples are summed and divided by 4. Indices below ChL are
-    ''' clamped to ChL, and ChH must stay below the array length.
+    ''' clamped to ChL, and ChH plus Frame must stay below the array length.
     ''' </summary>
     Public Sub BGSmoothing(ByRef x As Double(), ByRef y As Double(), ChL As Integer, ChH As Integer, CutOff As Double)
         Dim Frame As Integer = Math.Floor(CutOff / 2)
         Dim Acc As Double
 
-        For ch = ChL - Frame To ChH - Frame - 1
+        For ch = ChL To ChH
             Acc = 0
             For i = -Frame To Frame
                 Acc += x(Max(ChL, ch + i))
