@@ -393,8 +393,8 @@ Partial Public Class cXRFEngine
                 I3 = Math.Max(I3, Intensity3(Index))
             Next
             MaxPeak = 0
-            For Index = 0 To Profile.Count - 1
-                MaxPeak = Math.Max(MaxPeak, Profile(Index))
+            For Index = 0 To Raw.Count - 1
+                MaxPeak = Math.Max(MaxPeak, Raw(Index))
             Next
             For Index = 0 To Energy0.Count - 1
                 Intensity1(Index) *= MaxPeak / I1
