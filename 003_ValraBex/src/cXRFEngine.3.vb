@@ -72,8 +72,8 @@ Partial Public Class cXRFEngine
         If CH1 > IndexMax Then Return False
         x = CH1 * ENR1		' チャンネルをエネルギーに換算
         ' ピーク高さ
-        PH1 = Spectrum(k)
         k = CInt(CH1)
+        PH1 = Spectrum(k)
         ' The search window moves with CH1, because CH1 is updated whenever a higher channel is
         ' found.
         Do While k > CH1 * 0.8 And Spectrum(k) > PH1 * 0.1 And k > 0
@@ -136,7 +136,7 @@ Partial Public Class cXRFEngine
                 dCH = k - CH1
                 dCH2 = dCH * dCH
                 dGaussPW = -1 * PRL * dCH2
-                dENR = k - x
+                dENR = k - CH1 * ENR1
                 dENR2 = dENR * dENR
                 dGaussCH = -1 * PRL * dENR2
 
@@ -239,7 +239,7 @@ Partial Public Class cXRFEngine
         Start()
 
         ' バランス値追加
-        If TrimSpace(Balance <> "") Then
+        If TrimSpace(Balance & "") <> "" Then
             ' Balance is a comma-separated list of element and value pairs, and it is added before
             ' the fitting lists, so later modes reuse those atoms.
             Px = Split(Balance, ",")
@@ -511,6 +511,7 @@ RemoveCheck:
                 ' shares will not sum to one.
                 JumpTemp(Pk.Edge) += R
             Next
+            .Line.Clear()
             For Each LineItem In Atom.Line
                 If (CheckEdge(Atom, LineItem.Edge, (Mode = LineMode.FittingL) = False)) Then
                     Dim Line1 As New cFPLine
@@ -539,7 +540,7 @@ RemoveCheck:
                         ' ライン
                         .Name = LineItem.Name
                         .Energy = LineItem.Energy
-                        .Width = PRToFWHM(LineItem.Energy) / 1000
+                        .Width = ResolutionToFWHM(EnergyToResolution(LineItem.Energy)) / 1000
                         .Line = LineItem.Line
                         .Edge = LineItem.Edge
                         ' エッジ吸収端エネルギー
