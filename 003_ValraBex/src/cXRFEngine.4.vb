@@ -32,7 +32,7 @@ Partial Public Class cXRFEngine
             If c1.Balance = False Then
                 c1.Weight = c1.WeightFP / sum
             Else
-                c1.WeightFP = c1.Weight / 100 * sum
+                c1.WeightFP = c1.Weight * sum
             End If
             If Double.IsNaN(c1.Weight) Then
                 i1 = 0
@@ -320,7 +320,7 @@ Partial Public Class cXRFEngine
                 ' Lamda2.
                 Intensity0(i1) = T * Target.Atom * ((Lamda / Lamda2) - 1) ^ A * (1 / (Lamda * Lamda))
                 For Each c2 In c1.Line
-                    Dim Fluor As Double = c1.FluorYield(CInt(c2.Edge)) * c2.Ratio
+                    Dim Fluor As Double = c1.FluorYield(CInt(c2.Edge))
                     Intensity0(i1) += T * J * SingleGauss(EnergyToChannel(En), _
                                                         EnergyToChannel(c2.Energy), EnergyToResolutionCh(c2.Energy)) * Fluor * c2.Ratio
 
