@@ -331,7 +331,7 @@ Partial Public Class cXRFEngine
         Dim r As Double
 
         Call statCorr(x, y, Offset, n, r, avx, avy, sdx, sdy)
-        If sdx <> 0 Then
+        If sdx <> 0 AndAlso sdy <> 0 Then
             a = r * sdy / sdx
         Else
             a = 0
@@ -378,7 +378,7 @@ Partial Public Class cXRFEngine
             For j As Integer = -ofs To ofs
                 a = a + x(i + j)
             Next
-            y(i) = Math.Min(x(i), a / CutOff)
+            y(i) = Math.Min(x(i), a / (2 * ofs + 1))
         Next i
     End Sub
 End Class
