@@ -291,7 +291,7 @@ Public Class cXRFProfile2
             Dim i As Integer
             ' Each bar spans channels i-1 to i, so the loop starts at 1. The height is the mean of
             ' the pair: raw 10 and 20 give 15.
-            For i = 1 To X.Count - 1
+            For i = 1 To Math.Min(X.Count, Y.Count) - 1
                 Dim clr As New cColor("255, 255, 170")
                 Graph.Box(Canvas, X.Item(i - 1), 0.0, X.Item(i), (Y.Item(i - 1) + Y.Item(i)) / 2, clr, True)
             Next
