@@ -40,15 +40,16 @@ Public Module mCore
     <DebuggerStepThrough()>
     Public Sub SaveXML(ByVal Path As String, ByVal Data As Object)
         ' Creates the folder first so that opening the file does not fail.
-        If Not Directory.Exists(IO.Path.GetDirectoryName(Path)) Then
+        If Not String.IsNullOrEmpty(IO.Path.GetDirectoryName(Path)) AndAlso Not Directory.Exists(IO.Path.GetDirectoryName(Path)) Then
             Directory.CreateDirectory(IO.Path.GetDirectoryName(Path))
         End If
         ' Uses the runtime type, so the fields of a subclass are written too.
         Dim Serializer As New XmlSerializer(Data.GetType)
         ' FileMode.Create overwrites an existing file.
-        Dim Writer As New FileStream(Path, FileMode.Create)
-        Serializer.Serialize(Writer, Data)
-        Writer.Close()
+        Using Writer As New FileStream(Path, FileMode.Create)
+            Serializer.Serialize(Writer, Data)
+            Writer.Close()
+        End Using
     End Sub
     '-------------------------------------------------------------------------------
     <DebuggerStepThrough()>
@@ -56,9 +57,10 @@ Public Module mCore
         ' Returns Nothing when the file does not exist.
         If File.Exists(Path) Then
             Dim Serializer As New XmlSerializer(Type)
-            Dim Reader As New FileStream(Path, FileMode.Open)
-            LoadXML = Serializer.Deserialize(Reader)
-            Reader.Close()
+            Using Reader As New FileStream(Path, FileMode.Open)
+                LoadXML = Serializer.Deserialize(Reader)
+                Reader.Close()
+            End Using
             Exit Function
         End If
     End Function
