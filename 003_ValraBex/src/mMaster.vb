@@ -23,9 +23,9 @@ Public Module mMaster
             X = Group.Left
             W = I
             For J = I + 1 To List.Count - 1
-                ' A later group replaces the pick only when it is further left and its top is no
-                ' lower.
-                If X > List.Item(J).Left And Y >= List.Item(J).Top Then
+                ' A later group replaces the pick when it is higher, or at the same top and
+                ' further left.
+                If List.Item(J).Top < Y OrElse (List.Item(J).Top = Y AndAlso List.Item(J).Left < X) Then
                     Group = List.Item(J)
                     Y = Group.Top
                     X = Group.Left
