@@ -181,7 +181,7 @@ Public Class cPaper
         Dim ListSizeX As List(Of Integer), ListSizeY As List(Of Integer), CellX As List(Of Integer)
         Dim PosX As Integer, cyA As Integer, Lz As Integer, ExistsLine As Boolean
 
-        Dim Ly As Integer
+        Dim Ly As Integer, Sx As Integer
 
         Dim Lx As Integer, cx As Integer
         Dim ix As Integer, iy As Integer
@@ -205,20 +205,21 @@ Public Class cPaper
         ' Step 0 means the loop advances only by the rows and columns each piece consumes.
         ' Progress therefore depends on Lz and cx being at least 1.
         For iy = 0 To List.CountY - 1 Step 0
-            If iy <> 0 And ExistsLine Then PageY += 1 : NewPage() : PosX = 0 : cyA = 0
+            If iy <> 0 And ExistsLine Then PageY += 1 : NewPage() : PosX = 0 : cyA = 0 : Sx = 0
             Lz = CalcCellY(List, ListSizeY, iy, LengthY - cyA)
+            If Lz = 0 And cyA <> 0 Then NewPage() : cyA = 0 : Lz = CalcCellY(List, ListSizeY, iy, LengthY - cyA)
 
             PageX = 0
 
             For ix = 0 To List.CountX - 1 Step 0
-                If ix <> 0 Then PageX += 1 : NewPage() : PosX = 0
+                If ix <> 0 Then PageX += 1 : NewPage() : PosX = 0 : Sx = 0
 
                 Ly = 0
                 cx = CalcCellX(List, CellX, ListSizeX, ix, LengthX - PosX, Ly)
-                DrawList(PosX, cyA, List, CellX, ListSizeY, ix, iy)
-                ix += cx : PosX += Ly + 2
+                DrawList(PosX, cyA, List, CellX, ListSizeY, ix, iy, Sx)
+                ix += cx : Sx += Ly + 2
 
-                ExistsLine = PosX + Ly >= CalcScaleX(LengthX)
+                ExistsLine = CalcScaleX(PosX) + Sx + Ly >= CalcScaleX(LengthX)
             Next
 
             ' The cursor moves past the data rows and the repeated title rows of this band.
@@ -271,7 +272,7 @@ Public Class cPaper
 
     ''' <summary>
     ''' Fills CellX with cumulative column edges. Title columns are always included. Data
-    ''' columns from px are then added while they fit. Example: titles 40 and data 100, 100, 100
+    ''' columns from px are then added while they fit; the first is added even when it does not. Example: titles 40 and data 100, 100, 100
     ''' against a limit of 250 give edges 0, 40, 140, 240 and a return of 2.
     ''' </summary>
     Public Function CalcCellX(ByVal List As cList, ByVal CellX As List(Of Integer), ByVal SizeX As List(Of Integer), ByVal px As Integer, ByVal LengthX As Integer, ByRef LenX2 As Integer) As Integer
@@ -286,7 +287,7 @@ Public Class cPaper
 
         For cx = px To List.CountX - 1
             Lx += SizeX(cx + List.TitleCountX)
-            If Lx > CalcScaleX(LengthX) Then Exit For
+            If Lx > CalcScaleX(LengthX) And ret > 0 Then Exit For
             CellX.Add(Lx) : ret += 1
         Next
 
@@ -514,7 +515,7 @@ Public Class cPaper
             Sx += Len2 + 10
             ExistsLine = Sx + Len2 >= CalcScaleX(LengthX)
 
-            iy += Lz : Cursor += Lz + List.TitleCountY
+            iy += Lz : Cursor = Math.Max(Cursor, cyA + Lz + List.TitleCountY)
         Next
 
         PageX = 0 : PageY = 0
@@ -545,7 +546,7 @@ Public Class cPaper
             cx = CalcCellX(List, CellX, ListSizeX, 0, LengthX - PosX, Len2)
             DrawList(PosX, cyA, List, CellX, ListSizeY, 0, iy)
 
-            iy += Lz
+            iy += Lz : Cursor += Lz + List.TitleCountY
         Next
 
         PageX = 0 : PageY = 0
