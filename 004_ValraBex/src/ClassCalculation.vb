@@ -330,7 +330,7 @@ Public Class cElement
         Dim ratio As Double = 1
         ' Slot i + 1 follows the No numbering in NewAbsorption (K = 1, L1 = 2, ...), so Edge is
         ' taken as 0 for K through 3 for L3. Each excited edge below the requested one in this
-        ' order takes its jump fraction off the ratio. For example, K at 0.88 leaves 0.12 for L1.
+        ' order scales the ratio by one minus its jump fraction. For example, K at 0.88 leaves 0.12 for L1.
         For i = 0 To CInt(Edge)
             Dim x As cAbsorption = Absorption(i + 1)
             If isObject(x) Then
@@ -338,7 +338,7 @@ Public Class cElement
                     If i = Edge Then
                         Return ratio * x.JumpRatio(Energy)
                     Else
-                        ratio -= x.JumpRatio(Energy)
+                        ratio *= 1 - x.JumpRatio(Energy)
                     End If
                 End If
             End If
@@ -432,10 +432,12 @@ Public Class cElementMarker
 
             End Select
         Next
-        ' Kb is added whenever Ka exists. L groups are used only for markers without Ka lines.
+        ' Kb is added when Ka exists and Kb lines exist. L groups are used only for markers without Ka lines.
         If Not ka_no = 0 Then
             Easy.Add(New cLine("Ka", ka / ka_no))
-            Easy.Add(New cLine("Kb", kb / kb_no))
+            If Not kb_no = 0 Then
+                Easy.Add(New cLine("Kb", kb / kb_no))
+            End If
         Else
             If Not la_no = 0 Then
                 Easy.Add(New cLine("La", la / la_no))
