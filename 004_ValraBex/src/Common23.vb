@@ -19,8 +19,15 @@ Public Module Common23
                 Control = Control.Parent
             Else
                 '	ContextMenuStrip の場合は origin から辿る
-                Dim P = DirectCast(Control, ToolStripDropDownMenu)
-                Control = P.OwnerItem.Owner
+                Dim P = TryCast(Control, ToolStripDropDownMenu)
+                If isNothing(P) Then Exit While
+                If isObject(P.OwnerItem) Then
+                    Control = P.OwnerItem.Owner
+                ElseIf TypeOf P Is ContextMenuStrip Then
+                    Control = DirectCast(P, ContextMenuStrip).SourceControl
+                Else
+                    Exit While
+                End If
             End If
         End While
         Return Nothing
