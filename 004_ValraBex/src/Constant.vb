@@ -228,8 +228,10 @@ Public Class cAccess
                 Case AccessType.Boolean
                     Return iif(Text = "ON", "True", "False")
                 Case AccessType.Number
-                    ' The result is a formatted string. With Style "0.00", "1.5" gives "1.50"; Val
-                    ' reads the leading number, so "12abc" gives "12.00".
+                    ' The result is a formatted string. With Style "0.00", "1.5" gives "1.50"; text
+                    ' that is not numeric goes through Val, which reads the leading number, so
+                    ' "12abc" gives "12.00".
+                    If IsNumeric(Text) Then Return Format(CDbl(Text), Style)
                     Return Format(Val(Text), Style)
                 Case AccessType.String
                     Return Text
