@@ -87,7 +87,7 @@ Public Class cDataBaseDialog
 
         TitleList = CustomList("Custom", "DatabaseTitle")
         ValueList = CustomList("Custom", "DatabaseValue")
-        Dim ll(TitleList.Count + ValueList.Count) As String
+        Dim ll(TitleList.Count + ValueList.Count - 1) As String
 
         For Each Line In TitleList
             ll(r) = Line
