@@ -40,7 +40,7 @@ Public Class cMeasureXRD : Inherits cRecipePHA
             If isNothing(PHAWindow) Then PHAWindow = .PHAWindow
             If isNothing(FixTime) Then FixTime = .FixTime
             If isNothing(FixCount) Then FixCount = .FixCount
-            If isNothing(Move) Then Move = .Move
+            If Move = Nothing Then Move = .Move
             If isNothing(Speed) Then Speed = .Speed
             If isNothing(Rotate) Then Rotate = .Rotate
         End With
