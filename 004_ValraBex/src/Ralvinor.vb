@@ -25,12 +25,13 @@ Public Module Ralvinor
                 If prg.isShowRecipe Then
                     Dim dat As New cRecipeSPC
                     dat = DirectCast(dat.RecipeLoad(path), cRecipeSPC)
-                    dat.UseMeasure = False : dat.ShowDialog()
+                    If IsObject(dat) Then dat.UseMeasure = False : dat.ShowDialog()
                 End If
                 If prg.isShowAnalysis Then
                     Dim dat As New cDataSPC
                     If path <> "" Then
-                        dat = DirectCast(cDataSPC.LoadXRD(path), cDataSPC)
+                        Dim loaded As Object = cDataSPC.LoadXRD(path)
+                        If IsObject(loaded) Then dat = DirectCast(loaded, cDataSPC)
                         ' The sample's named recipe replaces Analysis and Identify on the first
                         ' XRD before re-executing. If that recipe cannot be loaded, the stored
                         ' results are kept.
