@@ -258,6 +258,8 @@ unsigned int GetPrivateProfileIntA(const char *s, const char *k, int d, const ch
 int SetForegroundWindow(void *hwnd) { (void)hwnd; return 0; }
 int ShowWindowAsync(void *hwnd, int cmd) { (void)hwnd; (void)cmd; return 0; }
 int IsIconic(void *hwnd) { (void)hwnd; return 0; }
+/* mono's Bitmap.GetHicon gives no user32 icon handle, so there is nothing to free. */
+int DestroyIcon(void *icon) { (void)icon; return 1; }
 
 /*
  * ---- USB HID: two plain fake ZALDEFEN boards (not the devices) ----

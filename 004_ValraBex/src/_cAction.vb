@@ -218,9 +218,21 @@ Public Class cImage
     End Sub
 
     'Icon
+    <System.Runtime.InteropServices.DllImport("user32.dll")>
+    Private Shared Function DestroyIcon(hIcon As IntPtr) As Boolean
+    End Function
+
     <DebuggerStepThrough()>
     Public Function Icon() As Icon
-        Return Icon.FromHandle(Me.Bitmap.GetHicon())
+        If Me.Bitmap Is Nothing Then Return Nothing
+        Dim h As IntPtr = Me.Bitmap.GetHicon()
+        Try
+            Using tmp As System.Drawing.Icon = System.Drawing.Icon.FromHandle(h)
+                Return CType(tmp.Clone(), System.Drawing.Icon)
+            End Using
+        Finally
+            DestroyIcon(h)
+        End Try
     End Function
 
 
