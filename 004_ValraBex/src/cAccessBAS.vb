@@ -64,7 +64,7 @@ Public Class cAccessBAS
         Public RedLine As New cAccess(MsgX("BGライン", "BG Line"), img.RedLine, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, True, Nothing, Nothing, Nothing, False)
         Public GreenLine As New cAccess(MsgX("ピークライン", "Peak Line"), img.GreenLine, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, False, Nothing, Nothing, Nothing, False)
         Public FlatBG As New cAccess(MsgX("BGを直線で表示する", "Flat BG"), img.FlatBG, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, False, Nothing, Nothing, Nothing, False)
-        Public PeakAnalysis As New cAccess(MsgX("ピーク解析", "Cursor Marker"), img.PeakAnalysis, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, False, Nothing, Nothing, Nothing, False)
+        Public PeakAnalysis As New cAccess(MsgX("ピーク解析", "Peak Analysis"), img.PeakAnalysis, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, False, Nothing, Nothing, Nothing, False)
         ''' <summary>
         ''' Repeats PileButton's caption and icon as a separate object; the three entries under it
         ''' also pass Nothing as the English caption.
@@ -147,6 +147,6 @@ Public Class cAccessBAS
     ''' </summary>
     Public GraphBitmap As New cAccess(MsgX("ビットマップコピー", "Copy Bitmap"), img.BitmapCopy, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)
     Public GraphCSVSave As New cAccess(MsgX("CSV形式で保存", "CSV Save"), img.CSV, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)
-    Public GraphExcelCopy As New cAccess(MsgX("Excel形式でコピー", "Excel Save"), img.ExcelCopy, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)
+    Public GraphExcelCopy As New cAccess(MsgX("Excel形式でコピー", "Excel Copy"), img.ExcelCopy, Nothing, Nothing, Nothing, Nothing, Nothing, False, Nothing, True, True, True, AccessType.String, Nothing, Nothing, Nothing, Nothing, False)
 
 End Class
