@@ -147,7 +147,7 @@ Public Class cActionBox : Inherits cControl
         ' The value is written both to the action and to the data, so the display and the bound
         ' member stay equal.
         Dim VpValue As Object = Action.Access.TextToValue(CellBox.Value)
-        Action.Value = VpValue
+        Action.Value = CellBox.Value
         SetMember(Data, Action.Access.Name, VpValue)
         ControlTouch()
     End Sub
