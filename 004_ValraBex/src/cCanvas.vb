@@ -270,8 +270,8 @@ Public Class cCanvas
 		py1 = b
 		sx = TextSizeX(Text, Color)
 		sy = TextSizeY(Text, Color)
-		px2 = CInt((x1 + x2) / 2 - sx / 2)
-		py2 = CInt((y1 + y2) / 2 - sy / 2)
+		px2 = CInt((x1 + x2) / 2)
+		py2 = CInt((y1 + y2) / 2)
 		Select Case Alignment
 			Case ContentAlignment.TopLeft
 			Case ContentAlignment.TopCenter
@@ -289,13 +289,13 @@ Public Class cCanvas
 				py1 = CInt(py2 - sy / 2)
 
 			Case ContentAlignment.BottomLeft
-				py1 = x2 - sy
+				py1 = y2 - sy
 			Case ContentAlignment.BottomCenter
 				px1 = CInt(px2 - sx / 2)
-				py1 = x2 - sy
+				py1 = y2 - sy
 			Case ContentAlignment.BottomRight
 				px1 = x2 - sx - b
-				py1 = x2 - sy
+				py1 = y2 - sy
 		End Select
 		Me.Text(Text, px1, py1 + 3, GetColor(Color))
 
@@ -348,27 +348,27 @@ Public Class cCanvas
 		Select Case Alignment
 			Case ContentAlignment.TopLeft
 			Case ContentAlignment.TopCenter
-				px1 = CInt(px2 - sx / 2)
+				px1 = px2
 			Case ContentAlignment.TopRight
 				px1 = x2 - sx - b
 
 			Case ContentAlignment.MiddleLeft
 				py1 = py2
 			Case ContentAlignment.MiddleCenter
-				px1 = CInt(px2 - sx / 2)
-				py1 = CInt(py2 - sy / 2)
+				px1 = px2
+				py1 = py2
 			Case ContentAlignment.MiddleRight
 				px1 = x2 - sx - b
-				py1 = x2 - sy
+				py1 = py2
 
 			Case ContentAlignment.BottomLeft
-				py1 = sy - b
+				py1 = y2 - sy - b
 			Case ContentAlignment.BottomCenter
-				px1 = CInt(px2 - sx / 2)
-				py1 = CInt(py2 - sy / 2)
+				px1 = px2
+				py1 = y2 - sy - b
 			Case ContentAlignment.BottomRight
 				px1 = x2 - sx - b
-				py1 = x2 - sy
+				py1 = y2 - sy - b
 		End Select
 		DrawBitmap(Bitmap, px1, py1, sx, sy, New Point(px, py))
 	End Sub
