@@ -46,6 +46,7 @@ Public Class cCellBox
         ComboBox = Nothing
         ExpandBox = Nothing
         CommentBox = Nothing
+        If isObject(ToolTip) Then ToolTip.Dispose()
         ToolTip = Nothing
     End Sub
 #End Region
@@ -57,6 +58,7 @@ Public Class cCellBox
     ''' Can be called again: it disposes the previous child controls and builds new ones.
     ''' </summary>
     Public Sub Setup(Text As String, Edit As Boolean, Align As Integer, Expand As Boolean, Comment As String)
+        If isObject(ToolTip) Then ToolTip.Dispose()
         ToolTip = New System.Windows.Forms.ToolTip
         ' Removing a focused child can fire its LostFocus. With this False, SetValue ignores it,
         ' so tearing down reports no change.
@@ -88,13 +90,14 @@ Public Class cCellBox
 
         ChangeFlag2 = True
         Value_ = Text
+        Me.Text = Text
         Me.Align = Align
 
         Dim List As List(Of String) = Nothing
         ' List is ByRef. If a handler sets it, the cell becomes a combo box.
         RaiseEvent GetTable(List)
 
-        Dim Interf As Control = Nothing
+        Dim Interf As Control = Me
         If isObject(List) Then                          ' Get Table Event connected
             ' The new control is set up through a local before it goes into the WithEvents field.
             ' Its setup TextChanged and SelectedIndexChanged events therefore never reach
@@ -277,7 +280,9 @@ Public Class cCellBox
     ''' </summary>
     Private Sub Control_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         With e.Graphics
-            .FillRectangle(New SolidBrush(BackColor), 0, 0, Me.Width, Me.Height)
+            Using Brush As New SolidBrush(BackColor)
+                .FillRectangle(Brush, 0, 0, Me.Width, Me.Height)
+            End Using
             Dim Width = CInt(.MeasureString(Text, DefaultFont).Width)
             Dim Top = 2
             Dim Left As Integer
