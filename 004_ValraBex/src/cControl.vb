@@ -296,15 +296,21 @@ Public Class cControl
         End If
         If isPanelY Then
             total = Space
+            Dim Sep As Boolean
             For Each Control As cControl In Member
                 If Control.Control.Visible Then
+                    If Sep Then
+                        total += 8
+                        Sep = False
+                    End If
                     total += Control.Size + Space
                     total_ratio_y += Control.Ratio
+                    If Control.Separator Then Sep = True
                 End If
             Next
+            Sep = False
             total = Math.Max(10, Me.Control.Height - total)
             pos_y = Space
-            Dim Sep As Boolean
             For Each Control As cControl In Member
                 If Control.Control.Visible Then
                     Dim y As Integer = Control.Size
@@ -472,7 +478,7 @@ Public Class cControl
         Dim X As New cLogoBox(Me, Bitmap)
     End Sub
     Public Function Block(Optional ByVal Size As Integer = 0) As cControl
-        Dim Return0 = FrameX(0, 1.0#, 0)
+        Dim Return0 = FrameX(Size, 1.0#, 0)
         Return0.Mode = ControlMode.Block
         Return Return0
     End Function
