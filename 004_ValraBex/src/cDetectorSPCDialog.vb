@@ -73,6 +73,9 @@ Public Class cDetectorSPCDialog
         DataA.Clear()
         DataB.Clear()
         DataC.Clear()
+        DataD.Clear()
+        Data1.Clear()
+        Data2.Clear()
         For i = 0 To DataSize - 1
             DataX.Add(i)
             DataY.Add(0)
