@@ -434,7 +434,7 @@ Public Class cDialog
                 Case Boolean3.True
                     ' Yes closes only when the save succeeds. No closes and discards the changes.
                     ' Cancel keeps the window open.
-                    e.Cancel = Not DataSaveAction(BaseData.Path)
+                    If Not DataSaveAction(BaseData.Path) Then e.Cancel = True
                 Case Boolean3.False
 
                 Case Boolean3.Null
@@ -474,6 +474,8 @@ Public Class cDialog
         Next
 
         RaiseEvent CloseEvent()
+
+        If isObject(StatusMenu) Then StatusMenu.Dispose()
 
         ' Clearing Program unhooks its WithEvents handlers, so a closed dialog no longer answers
         ' CheckSingleDialog. Clearing OpenFlag then ends the wait loop in ShowDialog(cDialog).
@@ -636,9 +638,13 @@ Public Class cDialog
         Form.Close()
     End Sub
 
+    Private StatusMenu As ContextMenuStrip
+
     Private Sub StatusLabel_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles StatusLabel.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
+            If isObject(StatusMenu) Then StatusMenu.Dispose()
             Dim C As New ContextMenuStrip
+            StatusMenu = C
             C.Items.Add(Resource.acs.GraphBitmap.Title, Nothing, AddressOf CopyBitmapForm_Action)
             C.Show(StatusStrip, StatusStrip.PointToClient(Cursor.Position))
             C = Nothing
@@ -651,6 +657,7 @@ Public Class cDialog
         ' The bitmap goes to one fixed work file, overwritten on each copy. The path is quoted for
         ' Paint in case it contains spaces.
         B.Save(WorkPath("Bitmap.bmp"))
+        B.Dispose()
         System.Diagnostics.Process.Start("MSPaint.exe", """" & WorkPath("Bitmap.bmp") & """")
     End Sub
 
@@ -947,10 +954,10 @@ Public Class cDialog
                     If Path <> "" Then
                         Return DataOverwriteAction(Path)
                     Else
-                        Return True
+                        Return False
                     End If
                 Case Boolean3.Null
-                    Return True
+                    Return False
             End Select
         End If
 
