@@ -163,7 +163,7 @@ Public Class cDim2(Of T)
     Default Public Property Data(cx As Integer, cy As Integer) As T
         <DebuggerStepThrough()>
         Get
-            If isObject(Data_(cx)) Then
+            If isObject(Data_(cx)) AndAlso cy < Data_(cx).Length Then
                 Return Data_(cx)(cy)
             Else
                 Return [Default]
