@@ -291,7 +291,7 @@ Public Class cEngineXRD
                 For j As Integer = -Point To Point
                     ave += y01(i + j)
                 Next
-                Background(i) = Math.Min(y01(i), ave / Analysis.BGPoint)
+                Background(i) = Math.Min(y01(i), ave / (2 * Point + 1))
             Next
         Next
     End Sub
@@ -545,6 +545,7 @@ Public Class cEngineXRD
     End Sub
 
     Public Sub DeleteKa2Marker(ByVal Width As Double)
+        SortPeak()
 DeleteKa2Marker:
         With XRD
             ' Peaks within Width of each other are taken as a primary line and its weaker
