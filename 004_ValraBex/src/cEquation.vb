@@ -285,6 +285,7 @@ Public Class cEquation
         Dim k As Integer
         For i As Integer = 0 To n - 1
             Dim max = 0.0
+            k = i
             For j = i To n - 1
                 If Math.Abs(aa(j, i)) > max Then
                     max = Math.Abs(aa(j, i))
