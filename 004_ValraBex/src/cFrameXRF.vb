@@ -478,14 +478,14 @@ Public Class cFrameXRF
 
                     If isObject(Marker) Then
                         Dim x As Double = Marker.MarkerEnergy
-                        Dim y As Double = XRF.Fitting(XRF.Engine.EnergyToChannel(x))
+                        Dim y As Double = XRF.Fitting(Basic.RangeLimit(0, XRF.Engine.EnergyToChannel(x), XRF.Fitting.Count - 1))
 
                         XRF.Graph.Text(Canvas, name, x, y, Color, 0, -1 / 2)
                     Else
                         For Each Marker In basEngine.Element.Marker
                             If Marker.KLMName = name Then
                                 Dim x As Double = Marker.Energy
-                                Dim y As Double = XRF.Fitting(XRF.Engine.EnergyToChannel(x))
+                                Dim y As Double = XRF.Fitting(Basic.RangeLimit(0, XRF.Engine.EnergyToChannel(x), XRF.Fitting.Count - 1))
 
                                 XRF.Graph.Text(Canvas, name, x, y, Color, 0, -1 / 2)
                             End If
@@ -512,7 +512,7 @@ Public Class cFrameXRF
             If PeakAnalysis.Value Then
 
 
-                Dim Key As Object = Nothing
+                Dim Key As Object = System.Windows.Forms.Control.ModifierKeys
                 If Key = Keys.Control And isObject(SearchMarker) Then
                     If isNothing(XRF.Analysis) Then
                         XRF.Analysis = New cAnalysisXRF
@@ -618,7 +618,7 @@ Public Class cFrameXRF
                 DrawCursor1(Canvas, graph, SearchMarker, py)
             End If
 
-            For I As Integer = 0 To mAtom.AtomMax - 1
+            For I As Integer = 0 To mAtom.AtomMax
                 If isObject(SearchMarker2(I)) Then
                     DrawCursor1(Canvas, graph, SearchMarker2(I), SearchMarker2Y(I))
                 End If
@@ -634,7 +634,7 @@ Public Class cFrameXRF
 
             If .isCursor Then
                 Dim P1 As Integer = Math.Max(0, XRF.Engine.EnergyToChannel(.CursorX1))
-                Dim P2 As Integer = Math.Min(XRF.Engine.EnergyToChannel(.CursorX2), XRF.Profile.Count - 1)
+                Dim P2 As Integer = Math.Min(Math.Min(XRF.Engine.EnergyToChannel(.CursorX2), XRF.Profile.Count - 1), XRF.Background.Count - 1)
 
                 Dim TotalPS As Double
                 Dim TotalBG As Double
@@ -659,7 +659,7 @@ Public Class cFrameXRF
         ' When peak analysis is switched off, all pinned markers are dropped and the graph is
         ' redrawn without them.
         If Not PeakAnalysis.Value Then
-            For I As Integer = 0 To mAtom.AtomMax - 1
+            For I As Integer = 0 To mAtom.AtomMax
                 SearchMarker2(I) = Nothing
             Next
             XRF.Graph.Update()
