@@ -221,7 +221,7 @@ Public Class cGraph
                         cx = Canvas.AreaX2
                         osx = -1
                     Case 9
-                        cx = .AreaX2
+                        cx = .SizeX
                         osx = 1
                     Case 0
                         cx = (Canvas.AreaX1 + Canvas.AreaX2) / 2
@@ -301,7 +301,7 @@ Public Class cGraph
         End If
         Dim cx As New List(Of Double)
         Dim cy As New List(Of Double)
-        For Index = 0 To PosX.Count - 1
+        For Index = 0 To Math.Min(PosX.Count, PosY.Count) - 1
             cx.Add(CalcX(Canvas, PosX(Index)))
             cy.Add(CalcY(Canvas, PosY(Index)))
         Next
@@ -355,6 +355,12 @@ Public Class cGraph
         py = CalcY(Canvas, py)
         px += (Canvas.TextSizeX("0") * OffsetX)
         py += (Canvas.TextSizeY("0") * OffsetY)
+        If isNothing(Color) Then
+            Color = New cColor
+        Else
+            Color = Color.Clone
+        End If
+        Color.Align = Align
         Canvas.Text(Text, px, py, Color)
     End Sub
     Sub LineY(Canvas As cCanvas, px As Double, Optional Color As cColor = Nothing)
