@@ -26,7 +26,8 @@ Public Class cGraphic
     Me.AreaY2 = SizeY - 1
   End Sub
   Public Overrides Sub Dispose()
-    Graphics.Dispose()
+    If isObject(Graphics) Then Graphics.Dispose()
+    MyBase.Dispose()
   End Sub
   Public Function DefaultFont() As Font
     Return Control.DefaultFont
@@ -63,9 +64,13 @@ Public Class cGraphic
     If Fill = False Then
       ' The ellipse is given by its bounding box: a centre of (100,50) with radius 10 gives a
       ' 20x20 box at (90,40).
-      Graphics.DrawEllipse(New Pen(ConvColor(Color.Color), Color.Size), px - Radius, py - Radius, Radius * 2, Radius * 2)
+      Using CirclePen As New Pen(ConvColor(Color.Color), Color.Size)
+        Graphics.DrawEllipse(CirclePen, px - Radius, py - Radius, Radius * 2, Radius * 2)
+      End Using
     Else
-      Graphics.FillEllipse(New SolidBrush(ConvColor(Color.Color)), px - Radius, py - Radius, Radius * 2, Radius * 2)
+      Using CircleBrush As New SolidBrush(ConvColor(Color.Color))
+        Graphics.FillEllipse(CircleBrush, px - Radius, py - Radius, Radius * 2, Radius * 2)
+      End Using
     End If
     Graphics = Nothing
   End Sub
@@ -88,9 +93,13 @@ Public Class cGraphic
     End If
     Dim Graphics As Graphics = Ready(Offset, Clip)
     If Fill = False Then
-      Graphics.DrawLines(New Pen(ConvColor(Color.Color), Color.Size), Point)
+      Using LinePen As New Pen(ConvColor(Color.Color), Color.Size)
+        Graphics.DrawLines(LinePen, Point)
+      End Using
     Else
-      Graphics.FillPolygon(New SolidBrush(ConvColor(Color.Color)), Point)
+      Using LineBrush As New SolidBrush(ConvColor(Color.Color))
+        Graphics.FillPolygon(LineBrush, Point)
+      End Using
     End If
     Graphics = Nothing
   End Sub
@@ -135,21 +144,24 @@ Public Class cGraphic
     End Select
     px += Offset.X
     py += Offset.Y
+    Dim TextBrush As New SolidBrush(ConvColor(Color.Color))
     If Color.Angle = 0 Then
-      Graphics.DrawString(Text, Font, New SolidBrush(ConvColor(Color.Color)), CalcX(px) + OffsetX, CalcY(py) + OffsetY)
+      Graphics.DrawString(Text, Font, TextBrush, CalcX(px) + OffsetX, CalcY(py) + OffsetY)
       ' Bold is imitated by drawing the text a second time one pixel to the right. Rotated text
       ' gets no bold.
       If Color.Bold Then
-        Graphics.DrawString(Text, Font, New SolidBrush(ConvColor(Color.Color)), CalcX(px) + OffsetX + 1, CalcY(py) + OffsetY)
+        Graphics.DrawString(Text, Font, TextBrush, CalcX(px) + OffsetX + 1, CalcY(py) + OffsetY)
       End If
     Else
       ' The origin moves to the anchor before rotating, so the alignment offsets apply in rotated
       ' space. The reset keeps later calls on the shared Graphics unrotated.
       Graphics.TranslateTransform(CalcX(px), CalcY(py))
       Graphics.RotateTransform(Color.Angle)
-      Graphics.DrawString(Text, Font, New SolidBrush(ConvColor(Color.Color)), OffsetX, OffsetY)
+      Graphics.DrawString(Text, Font, TextBrush, OffsetX, OffsetY)
       Graphics.ResetTransform()
     End If
+    TextBrush.Dispose()
+    If Color.Size <> 1.0 Then Font.Dispose()
     Graphics = Nothing
   End Sub
   Public Overrides Sub DrawBitmap(Bitmap As cBitmap, px As Integer, py As Integer, sx As Integer, sy As Integer, Offset As Point)
@@ -167,10 +179,14 @@ Public Class cGraphic
     Graphics = Nothing
   End Sub
   Public Overrides Function TextSizeX(Optional Text As String = "0", Optional Color As cColor = Nothing) As Integer
-    Return CInt(Math.Ceiling(GetGrahics.MeasureString(Text, New Font("", DefaultFont.Size * GetColor(Color).Size)).Width))
+    Using TextFont As New Font("", DefaultFont.Size * GetColor(Color).Size)
+      Return CInt(Math.Ceiling(GetGrahics.MeasureString(Text, TextFont).Width))
+    End Using
   End Function
   Public Overrides Function TextSizeY(Optional Text As String = "0", Optional Color As cColor = Nothing) As Integer
-    Return CInt(Math.Ceiling(GetGrahics.MeasureString(Text, New Font("", DefaultFont.Size * GetColor(Color).Size)).Height))
+    Using TextFont As New Font("", DefaultFont.Size * GetColor(Color).Size)
+      Return CInt(Math.Ceiling(GetGrahics.MeasureString(Text, TextFont).Height))
+    End Using
   End Function
   ''' <summary>
   ''' One X unit is 1.6 widths of "0". With "0" 7 pixels wide, Size 10 gives 112.
