@@ -475,7 +475,7 @@ Public Class cListView
         SelectY = cy
 
         If ListActive() And Items.Count <> 0 Then
-            Action = Items(CursorX)
+            Action = ListMember(CursorX)
 
 
             ' A blank cell clears the action's value rather than passing an empty string through
@@ -615,8 +615,8 @@ Public Class cListView
             Next
         Next
         For Y = 0 To Count - 1
-            For X = 0 To Items.Count - 1
-                Dim Member As cAction = Items(X)
+            For X = 0 To ListMember.Count - 1
+                Dim Member As cAction = ListMember(X)
                 If Member.Active Then
                     Dim Message As String = Member.Access.CheckText(ListWork.Text(X, Y))
                     ' The first failing cell gets the cursor and a warning. The exception aborts
@@ -654,8 +654,8 @@ Public Class cListView
             ' The record is added before its members are set. Because it is added by reference,
             ' the members set below still apply to it.
             List.add(Record)
-            For X = 0 To Items.Count - 1
-                Dim Member As cAction = Items(X)
+            For X = 0 To ListMember.Count - 1
+                Dim Member As cAction = ListMember(X)
                 SetMember(Record, Member.Access.Name, Member.Access.TextToValue(ListWork.Text(X, Y)))
             Next
             Record = NewObject([Type], "")
