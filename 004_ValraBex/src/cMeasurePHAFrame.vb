@@ -187,7 +187,7 @@ Public Class cMeasurePHAFrame
     End Function
 
     Private Sub ResetButton_Action() Handles ResetButton.Action
-        CalcPHA()
+        If Data.DataY.Count > 0 Then CalcPHA()
     End Sub
 
     Sub UpdateControl()
