@@ -122,8 +122,9 @@ Public Class cMeasureXRFDialog
             Dim bmp As Bitmap = Nothing
             ' Without the icon file the Start button shows no image.
             If IO.File.Exists(iconfile) Then
-                Dim icon As New Icon(iconfile)
-                bmp = icon.ToBitmap
+                Using icon As New Icon(iconfile)
+                    bmp = icon.ToBitmap
+                End Using
             End If
             Dim Title As String = Nothing
             Select Case mode
@@ -206,7 +207,7 @@ Public Class cMeasureXRFDialog
 
     Private Sub dgvReport1_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ReportPanel1.CellClick
         With Data.Result
-            If .Identify <> "" Then
+            If .Identify <> "" AndAlso e.RowIndex >= 0 Then
                 If e.RowIndex = 0 Then
                     ' Row 0 stores the first candidate unchanged; any other row is stored with a
                     ' leading "*". Nothing changes while Identify is empty.
