@@ -34,9 +34,11 @@ Public Class cMenu
     ''' their handlers.
     ''' </summary>
     Private Sub cMenu_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed, ContextMenuStrip.Disposed, MenuStrip.Disposed
+        Dim Strip As ContextMenuStrip = ContextMenuStrip
         ContextMenuStrip = Nothing
         MenuStrip = Nothing
         Action = Nothing
+        If sender Is Me AndAlso Strip IsNot Nothing Then Strip.Dispose()
     End Sub
 
     Public Function Menu(ByVal Action As cAction) As cMenu
