@@ -341,8 +341,8 @@ Public Class cPDF
 
   End Sub
   Public Overrides Sub Start(Optional Horizontal As Boolean = False)
-    ' Calling Start with Horizontal twice swaps the shared sizes back.
-    If Horizontal Then Swap(PaperSizeX, PaperSizeY)
+    ' The shared sizes are swapped only when their orientation differs from Horizontal.
+    If Horizontal Xor (PaperSizeX > PaperSizeY) Then Swap(PaperSizeX, PaperSizeY)
     MyBase.Start(Horizontal)
   End Sub
 
