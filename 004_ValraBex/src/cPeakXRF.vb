@@ -49,7 +49,7 @@ Public Class cPeakXRF : Inherits cData
             Next
             For Each a In PeakList
                 If a.Profile <> "XRF0" Then
-                    a.Value = Format(Val(a.Value) / total * (100 - unknown), "0.0000")
+                    a.Value = Format(If(total <> 0, Val(a.Value) / total * (100 - unknown), 0), "0.0000")
                     a.Unit = "%"
                 End If
             Next
