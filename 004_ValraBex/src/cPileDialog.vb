@@ -81,7 +81,7 @@ Public Class cPileDialog
 
     Public Sub Add(ByVal Pile As cPile, ByVal RefGraph As cProfileSPC)
 
-        If isNothing(RefProfile) Then RefProfile = RefGraph
+        If isObject(RefGraph) Then RefProfile = RefGraph
 
         Me.Pile.Add(Pile)
 
@@ -197,7 +197,7 @@ Public Class cPileDialog
                     ' follow the scaled values.
                     If ShowStandard.Value Then
                         P.WorkY(i%) *= P.Standard
-                        P.WorkY2(i%) *= P.Standard
+                        P.WorkY2(i% + 1) *= P.Standard
                     End If
                     y1 = Math.Min(y1, P.WorkY(i%))
                     y2 = Math.Max(y2, P.WorkY(i%))
@@ -397,6 +397,7 @@ Public Class cPileDialog
         Dim Index As Integer = Me.chkList.SelectedIndex
         With Me
             .Pile.RemoveAt(Index)
+            .Build3()
             .ActiveButton()
             .SetList()
             .Graph.Build()
