@@ -204,7 +204,7 @@ Public Class cPoleFigure
                     If x = x1 Then
                         If Val(StopB) >= 360 Then
                             ' A scan that reaches 360 closes its last cell back onto beta point 0.
-                            r1 = r + CDbl(StepA) : pd = .Value(0) : pc = Data(i + 1).Value(0)
+                            r1 = r + CDbl(StepB) : pd = .Value(0) : pc = Data(i + 1).Value(0)
                             ' In a spiral the end of ring i runs into the start of ring i+1, so
                             ' the closing corners come from the next two rings. The last ring pair
                             ' has no ring i+2 and is left open.
@@ -292,7 +292,7 @@ Public Class cPoleFigure
                     End If
                     If x = x1 Then
                         If Val(StopB) >= 360 Then
-                            r1 = r + CDbl(StepA) : pd = .Value(0) : pc = Me.Data(i + 1).Value(0)
+                            r1 = r + CDbl(StepB) : pd = .Value(0) : pc = Me.Data(i + 1).Value(0)
                             If Spiral Then
                                 If i + 2 >= Me.Data.Count Then Exit For
                                 pd = Me.Data(i + 1).Value(0) : pc = Me.Data(i + 2).Value(0)
