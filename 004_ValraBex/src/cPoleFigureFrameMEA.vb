@@ -155,10 +155,13 @@ Public Class cPoleFigureFrameMEA
                             ' rows are at 7.5, 22.5, ... instead of 0, 15, ...
                             DataA.PoleA = spc.PoleA.ValueToText(Data.StepA * PA + Data.StartA + Basic.iif(Spiral = True, Data.StepA / 2, 0))
                             'Βカウント数
-                            Dim PoleBCount As Integer = .DataCount(Data.StartB, Data.StopB, Data.StepB)
+                            Dim StartB As Double = Data.StartB
+                            Dim StopB As Double = Data.StopB
+                            If Spiral = True Then StartB = 0 : StopB = 360
+                            Dim PoleBCount As Integer = .DataCount(StartB, StopB, Data.StepB)
                             'B軸
                             For PB As Integer = 0 To PoleBCount - 1 - 1 'スパイラルは1つ少ない
-                                DataA.PoleB.Add(spc.PoleB.ValueToText(Data.StepB * PB + Data.StartB + Data.StepB / 2))
+                                DataA.PoleB.Add(spc.PoleB.ValueToText(Data.StepB * PB + StartB + Data.StepB / 2))
                                 DataA.Value.Add(0)
                             Next
                             'スパイラルモード
@@ -390,7 +393,7 @@ Public Class cPoleFigureFrameMEA
                     For L As Integer = 0 To Result.ResultXRD.Data.Count - 1
 
                         '1列分を取得したらポインタを移動
-                        If L Mod DataCountB = 0 Then DataX = Data.Data(DataN) : DataX.Raw.Clear() : DataN += 1
+                        If PeakMode = True AndAlso L Mod DataCountB = 0 Then DataX = Data.Data(DataN) : DataX.Raw.Clear() : DataN += 1
 
                         Data1 = spc.IntensityXRD.ValueToText(Result.ResultXRD.Data(L))
                         'ピークデーターの場合
@@ -666,8 +669,10 @@ Public Class cPoleFigureFrameMEA
     Private Sub OffsetB_Update() Handles OffsetB.Update
         ' Only the plane on screen is redrawn; saved images take Me.Data.OffsetB the next time
         ' Analysis1 runs.
-        GraphData.OffsetB = OffsetB.Value
-        Graph.Build()
+        If Basic.isObject(GraphData) Then
+            GraphData.OffsetB = OffsetB.Value
+            Graph.Build()
+        End If
     End Sub
 #End Region
 
