@@ -25,6 +25,7 @@ Public Class cPrinter
 
     Public Sub Start()
         Index = 0
+        Document.DefaultPageSettings.Landscape = Horizontal
     End Sub
 
     ''' <summary>
@@ -53,6 +54,7 @@ Public Class cPrinter
         Dim Dialog As New PrintPreviewDialog
         Dialog.Document = Document
         Dialog.ShowDialog()
+        Dialog.Dispose()
         Dialog = Nothing
     End Sub
 
