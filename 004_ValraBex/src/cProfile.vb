@@ -62,7 +62,7 @@ Public Class cProfile
     Public Event PreDraw(ByVal Canvas As cCanvas, ByVal Graph As cGraph)
 
     Private Sub View_ClickR(ByVal px As Integer, ByVal py As Integer, ByVal Special As Boolean) Handles View.ClickR
-        ClickR(px, py)
+        If isObject(Canvas) Then ClickR(Graph.MouseX(Canvas, px - Canvas.AreaX1), Graph.MouseY(Canvas, py - Canvas.AreaY1))
     End Sub
 
     Public Sub New(ByVal Graph As cGraph, Optional ByVal View As cGraphView = Nothing)
@@ -170,7 +170,7 @@ Public Class cProfile
     End Sub
 
     Private Sub View_ClickD(ByVal px As Integer, ByVal py As Integer, ByVal Button As MouseButtons) Handles View.ClickD
-        ClickD(Graph.CalcX(Canvas, px), Graph.CalcY(Canvas, py), Button)
+        ClickD(Graph.MouseX(Canvas, px - Canvas.AreaX1), Graph.MouseY(Canvas, py - Canvas.AreaY1), Button)
     End Sub
 
     ''' <summary>
@@ -270,7 +270,6 @@ Public Class cProfile
 
     Public Function isCursorRange() As Boolean
         If isCursor() Then
-        Else
             Return RangeCheck(GraphX1, CursorX1, GraphX2) And RangeCheck(GraphY1, CursorY1, GraphY2)
         End If
     End Function
@@ -335,13 +334,13 @@ Public Class cProfile
             Dim AY1 = .TextSizeY("0") * SpaceY1
             Dim AX2 = .SizeX - 1 - .TextSizeX(New String("0", SpaceX2), basColor.ColorBlack.NewColor(1, ContentAlignment.TopLeft, 0, False, True))
             Dim AY2 = .SizeY - 1 - .TextSizeY("0", basColor.ColorBlack.NewColor(1, ContentAlignment.TopLeft, 0, False, True)) * SpaceY2 - 2
-            Dim ASX As Integer = AX1 + AX2 + 1
-            Dim ASY As Integer = AY1 + AY2 + 1
+            Dim ASX As Integer = AX2 - AX1 + 1
+            Dim ASY As Integer = AY2 - AY1 + 1
             If Square And (ASX <> ASY) Then
                 If ASX > ASY Then
-                    AX2 = AX1 + ASX - 1
+                    AX2 = AX1 + ASY - 1
                 Else
-                    AY2 = AY1 + ASY - 1
+                    AY2 = AY1 + ASX - 1
                 End If
             End If
             SetupFrame = Canvas.NewCanvas(AX1, AY1, AX2, AY2)
@@ -618,7 +617,7 @@ Public Class cProfile
         Me.Graph.GraphY1 = Graph.GraphY1
         Me.Graph.GraphX2 = Graph.GraphX2
         Me.Graph.GraphY2 = Graph.GraphY2
-        Graph.Build()
+        Me.Graph.Build()
     End Sub
 
     ''' <summary>
