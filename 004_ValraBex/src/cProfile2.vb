@@ -162,6 +162,9 @@ Public Class cProfile2
                         End If
                     End If
                 Next
+                For Each Marker4 In Marker2
+                    Me.DragMode2 = Me.DragMode2 Or Marker4.Flag
+                Next
             End If
         End If
 
