@@ -108,6 +108,8 @@ Public Class cProfileSPC
                 ' The top of the view is 30% above the peak. Edges are the first samples below a
                 ' tenth of that, which is 13% of the peak.
                 px = DataX(i) : py = DataY(i) * 1.3
+                ' Where no sample on a side falls that low, the outermost sample is the edge.
+                xx1 = DataX(0) : xx2 = DataX(DataX.Count - 1)
 
                 For j = i To 0 Step -1
                     If py / 10 > DataY(j) Then
