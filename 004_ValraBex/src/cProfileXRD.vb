@@ -258,6 +258,8 @@ Public Class cProfileXRD
     End Sub
 
     Private Sub cProfileXRD_BuildMarkerEvent() Handles MyBase.BuildMarkerEvent
-        XRD.Update()
+        If isObject(XRD) Then
+            XRD.Update()
+        End If
     End Sub
 End Class
