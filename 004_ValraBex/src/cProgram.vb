@@ -131,7 +131,7 @@ Public Class cProgram
         ' midnight.
         Date1 = Date1.AddDays(-Date1.DayOfWeek)
 
-        Dim Date2 = Date1.AddDays(8).AddSeconds(-1)
+        Dim Date2 = Date1.AddDays(7).AddSeconds(-1)
 
         ShowDataBase(Form, Date1, Date2)
 
@@ -159,7 +159,7 @@ Public Class cProgram
         Dim Date1 = New Date(Now.Year, Now.Month, Now.Day)
         ' Goes back to the Sunday that starts the previous week.
         Date1 = Date1.AddDays(-Date1.DayOfWeek - 7)
-        Dim Date2 = Date1.AddDays(8).AddSeconds(-1)
+        Dim Date2 = Date1.AddDays(7).AddSeconds(-1)
 
         ShowDataBase(Form, Date1, Date2)
 
