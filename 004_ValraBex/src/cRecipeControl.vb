@@ -231,7 +231,7 @@ Public Class cRecipeControl
     End Sub
 
     Private Sub RecipeLink_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles RecipeLink.CheckedChanged
-        RecipeData.isRecipeLink = RecipeLink.Checked
+        If isObject(RecipeData) Then RecipeData.isRecipeLink = RecipeLink.Checked
     End Sub
 
 
