@@ -75,11 +75,13 @@ Public Class cRecipeExpand
 
         With New cMenu
             .Item(RecipeEdit, Action)
-            .Item(Nothing, Nothing)
-            .Item(RecipeDuplicate, Action)
-            .Item(RecipeRename, Action)
-            .Item(Nothing, Nothing)
-            .Item(RecipeDelete, Action)
+            If Enabled Then
+                .Item(Nothing, Nothing)
+                .Item(RecipeDuplicate, Action)
+                .Item(RecipeRename, Action)
+                .Item(Nothing, Nothing)
+                .Item(RecipeDelete, Action)
+            End If
             .Show(Action.GetControl)
         End With
     End Sub
