@@ -298,13 +298,13 @@ Public Class cResult : Inherits cData
                             UnitText = ""
                         Else
                             Select Case C.PeakMode
-                                Case GroupCurveMode.Net
+                                Case GroupCurveMode.Balance, GroupCurveMode.Net
                                     Weight = Format(Atom.Net, "0.000")
                                     UnitText = "cps/mA"
                             End Select
                         End If
                     Case GroupCurveMode.Weight
-                        Weight = Atom.Weight
+                        If isNothing(Atom) Then Weight = "0" Else Weight = Atom.Weight
                         UnitText = "%"
 
                     Case Else
@@ -368,7 +368,7 @@ Public Class cResult : Inherits cData
                     Dim N1, N2 As Double
                     Dim D As Double
 
-                    GetROI(N1, N2, C.CorrectionROI2)
+                    GetROI(N1, N2, C.CorrectionROI1)
                     D = E.CalcNetROI(N1, N2)
 
                     If C.CorrectionMode = GroupCorrectionMode.ROI12 Then
@@ -605,7 +605,7 @@ End1:
                                 Judge = Boolean3.False
                                 R.JudgeStandard = ">" & RR.RangeHigh
                             End If
-                            R.JudgeStandard = RR.RangeHigh
+                            If R.Judge = 0 Then R.JudgeStandard = RR.RangeHigh
                         End If
 
                     End If
