@@ -19,11 +19,13 @@ Public Class cResultValue
             Range1 = CInt(engine.EnergyToChannel(energy1))
             Range2 = CInt(engine.EnergyToChannel(energy2))
             Dim a As cFPAtom = Nothing
-            For Each a In engine.Atom
-                If a.AtomIndex = mAtom.AtomData(Result.Name).Index Then
+            For Each candidate As cFPAtom In engine.Atom
+                If candidate.AtomIndex = mAtom.AtomData(Result.Name).Index Then
+                    a = candidate
                     Exit For
                 End If
             Next
+            If a Is Nothing Then Continue For
             For i As Integer = Range1 To Range2
                 Me.Fitting.Add(a.LineData(i))
                 Me.Background.Add(engine.Background(i))
