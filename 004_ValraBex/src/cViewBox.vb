@@ -57,6 +57,7 @@ Public Class cViewBox
         nBitmap = New System.Drawing.Bitmap(Me.Width - 3, Me.Height - 3)
         With Graphics.FromImage(nBitmap)
             .DrawImage(tBitmap, New Point(-2, -2))
+            .Dispose()
         End With
         My.Computer.Clipboard.SetImage(nBitmap)
         ' With Shift held, the file is also saved to the work folder and opened in Paint.
