@@ -21,6 +21,7 @@ Public Class cXGAgingSPC
 
 
     Public Sub Action(ByVal Progress As cProgress)
+        Dim Started As Boolean
         Try
             With Progress
                 Dim TotalTime As Integer
@@ -32,6 +33,7 @@ Public Class cXGAgingSPC
                     TotalTime += Val(List(I).MinuteTime) * 60
                 Next
                 .Start()
+                Started = True
                 For I = 0 To List.Count - 1
                     With List(I)
                         SetXG(Progress, .Voltage, .Current)
@@ -49,6 +51,13 @@ E:              SetXG(Progress, 0, 0)
             End With
         Catch ex As Exception
             Common.ErrorBox(ex)
+            If Started Then
+                Try
+                    SetXG(Progress, 0, 0)
+                Catch ex2 As Exception
+                    Common.ErrorBox(ex2)
+                End Try
+            End If
         End Try
     End Sub
 
