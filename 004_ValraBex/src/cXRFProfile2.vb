@@ -124,7 +124,7 @@ Public Class cXRFProfile2
 
 
             For Each Line1 As cLine In Name.Easy
-                Dim Profile2 As Double
+                Dim Profile2 As Double = 0
                 For Index As Integer = 0 To Energy.Count - 1
                     If Energy(Index) > Line1.Energy Then
                         If Result.Main Then
