@@ -96,6 +96,7 @@ L0:
         ' of raising an error.
         If aTmp.GetUpperBound(0) <> 17 Then
             ReDim fDat(0, 0)
+            f.Close()
             Return fDat
         End If
         msCorFile = sfile
@@ -137,6 +138,11 @@ L0:
         fDat = DataDeviation(fDat)
         Return fDat
 L0:
+        If f IsNot Nothing Then
+            f.Close()
+        ElseIf f0 IsNot Nothing Then
+            f0.Close()
+        End If
     End Function
 
 
