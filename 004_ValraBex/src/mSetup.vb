@@ -59,7 +59,8 @@ Public Module mSetup
     ''' </summary>
     Function RemoveDataPath(ByVal Path As String) As String
         Dim DataPath1 = DataPath()
-        If DataPath1 = Left(Path, Len(DataPath1)) Then
+        Dim Sep1 = Mid(Path, Len(DataPath1) + 1, 1)
+        If DataPath1 = Left(Path, Len(DataPath1)) AndAlso (Sep1 = "\" OrElse Sep1 = "/") Then
             Path = Mid(Path, Len(DataPath1) + 2)
         End If
         Return Path
