@@ -14,7 +14,7 @@ Public Module Basic
     Public Const BackupName = "RalvinorBackup"
 
     'INIファイルへの保存
-    Private Declare Function WritePrivateProfileString Lib "KERNEL32.DLL" _
+    Private Declare Auto Function WritePrivateProfileString Lib "KERNEL32.DLL" _
      (ByVal lpAppName As String, ByVal lpKeyName As String, _
      ByVal lpString As String, ByVal lpFileName As String) As Int32
 
@@ -587,8 +587,7 @@ Public Module Basic
 
         Key = "System"
 
-        ' Splitting matches GetSystemValue, except that a five-part name is not joined back and
-        ' falls through to section System with the full dotted name.
+        ' Splitting matches GetSystemValue.
         Select Case Data.Count - 2
             Case 0
                 Key = Data(0)
@@ -601,6 +600,10 @@ Public Module Basic
                 File = Data(0)
                 Key = Data(1)
                 Name = Data(2) + "." + Data(3)
+            Case 3
+                File = Data(0)
+                Key = Data(1)
+                Name = Data(2) + "." + Data(3) + "." + Data(4)
         End Select
         If Work = False Then
             Basic.SetIniFileValue(Name, Key, SystemPath("Store.ini"), Value)

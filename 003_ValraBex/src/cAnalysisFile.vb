@@ -5,7 +5,7 @@ Imports System.IO
 ''' sections.
 ''' </summary>
 Public Class cAnalysisFile
-  <Runtime.InteropServices.DllImport("KERNEL32.DLL")> _
+  <Runtime.InteropServices.DllImport("KERNEL32.DLL", CharSet:=Runtime.InteropServices.CharSet.Auto)> _
    Private Shared Function WritePrivateProfileString(ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
   End Function
   <Runtime.InteropServices.DllImport("KERNEL32.DLL", CharSet:=Runtime.InteropServices.CharSet.Auto)> _

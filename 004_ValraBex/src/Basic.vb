@@ -13,7 +13,7 @@ Public Module Basic
     Public Const DateTimeFormat As String = "yyyyMMdd_HHmmss"
     Public Const DateTimeStyle As String = "yyyy/MM/dd HH:mm:ss"
 
-    <DllImport("KERNEL32.DLL")> _
+    <DllImport("KERNEL32.DLL", CharSet:=CharSet.Auto)> _
     Private Function WritePrivateProfileString _
     (ByVal lpAppName As String, _
      ByVal lpKeyName As String, _

@@ -21,7 +21,7 @@ Public Class cAnalysisFile
         Me.Key = Key
     End Sub
 
-    <DllImport("KERNEL32.DLL")> _
+    <DllImport("KERNEL32.DLL", CharSet:=CharSet.Auto)> _
     Private Shared Function WritePrivateProfileString( _
        ByVal lpAppName As String, _
        ByVal lpKeyName As String, _
