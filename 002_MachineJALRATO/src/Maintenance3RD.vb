@@ -50,8 +50,9 @@ Public Class Maintenance3RD
 
 
     ''' <summary>
-    ''' Despite its name, this handles cmdStop. Button4 is handled by Button4_Click_1. It stops only
-    ''' motors whose LineFlag is checked, which are the same motors the cycle loops drive.
+    ''' Despite its name, this handles cmdStop. Button4 is handled by Button4_Click_1. It stops the
+    ''' motors whose LineFlag is checked, which are the same motors the cycle loops drive, and the
+    ''' motors of the angle and pole loops while those run.
     ''' </summary>
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdStop.Click
         For Each m As cMotor In Machine.Motor
@@ -59,6 +60,11 @@ Public Class Maintenance3RD
                 m.Stop()
             End If
         Next
+        If Button3.Enabled = False Then
+            Machine.ThetaSMotor.Stop()
+            Machine.ThetaDMotor.Stop()
+        End If
+        If Button6.Enabled = False Then Machine.PoleAMotor.Stop()
         cmdStop.Enabled = False
     End Sub
 
