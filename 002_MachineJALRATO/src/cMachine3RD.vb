@@ -483,10 +483,10 @@ L1:
             ' priority runs from sample lock, then flow, temperature, XG error, then panel 3 and
             ' panel 2.
             If Not .stPanel2 Then
-                Message = msg.errPanel33RD
+                Message = msg.errPanel23RD
             End If
             If Not .stPanel3 Then
-                Message = msg.errPanel23RD
+                Message = msg.errPanel33RD
             End If
             ' CancelWaterError suppresses the XG error check as well as both water checks.
             If Not CancelWaterError Then
