@@ -79,7 +79,7 @@ Public Class cDeviceXRD : Inherits cDevice
                     ' the mean reading over the reads since Count and Time were last reset.
                     .Time = .Time + 1
                 Case SimulationSC.MeasureCalib
-                    .Count = SingleGauss(SC.SimAngle, 0.4, 1) * 10000
+                    .Count = .Count + SingleGauss(SC.SimAngle, 0.4, 1) * 10000
                     .Time = .Time + 1
             End Select
             ' Guards the division. A simulation mode that leaves Time at 0 yields Value 0.
