@@ -114,9 +114,9 @@ Public Class cXRF '2
     End Sub
 
     ''' <summary>
-    ''' Each output channel is the sum of 2*Frame+1 inputs divided by CutOff, then clipped so it
-    ''' never exceeds the input. Peaks are cut down while the valley floor stays. For example,
-    ''' CutOff 4 gives Frame 2, so five samples are summed and divided by 4. Indices below ChL are
+    ''' Each output channel is the mean of 2*Frame+1 inputs, then clipped so it never exceeds the
+    ''' input. Peaks are cut down while the valley floor stays. For example, CutOff 4 gives
+    ''' Frame 2, so five samples are averaged. Indices below ChL are
     ''' clamped to ChL, and ChH plus Frame must stay below the array length.
     ''' </summary>
     Public Sub BGSmoothing(ByRef x As Double(), ByRef y As Double(), ChL As Integer, ChH As Integer, CutOff As Double)
@@ -128,7 +128,7 @@ Public Class cXRF '2
             For i = -Frame To Frame
                 Acc += x(Max(ChL, ch + i))
             Next i
-            y(ch) = Min(x(ch), Acc / CutOff)
+            y(ch) = Min(x(ch), Acc / (2 * Frame + 1))
         Next ch
     End Sub
 
