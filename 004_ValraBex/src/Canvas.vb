@@ -222,8 +222,9 @@ Public Class cPaper
                 ExistsLine = CalcScaleX(PosX) + Sx + Ly >= CalcScaleX(LengthX)
             Next
 
-            ' The cursor moves past the data rows and the repeated title rows of this band.
-            iy += Lz : Cursor += Lz + List.TitleCountY
+            ' The cursor moves past the data rows and the repeated title rows of this band. Bands
+            ' side by side share their rows.
+            iy += Lz : Cursor = Math.Max(Cursor, cyA + Lz + List.TitleCountY)
         Next
 
         PageX = 0 : PageY = 0
