@@ -400,6 +400,7 @@ Public Class cMotor
         BusyWait()
         LimitP.Fix(0)
         MoveOrigion(0)
+        BusyWait()
         ' The counter is zeroed after the origin search, so the angle 0 that follows is measured
         ' from this origin.
         Pulse.SetPort(0)
