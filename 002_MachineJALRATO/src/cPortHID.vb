@@ -53,9 +53,9 @@ Public Class cPortHID : Inherits cPortZALDEFEN
       ' 40, 50, 200 sums to 350, so the checksum is 94.
       Buffer1(2) = CByte(Temp)
 
-      ' Returns False on success and True only after more than 100 failed sends. Loop1 is never
-      ' reset, so that count covers every resend in this call. Replies with a wrong echo or
-      ' checksum are resent with no limit.
+      ' Returns False on success and True only after more than 100 failed attempts. Loop1 is
+      ' never reset, so that count covers every resend in this call, replies with a wrong echo or
+      ' checksum included.
       Do
         ' Cleared so that a 255 left over from an earlier reply cannot end the exchange.
         Buffer2(1) = 0
@@ -81,6 +81,10 @@ Public Class cPortHID : Inherits cPortZALDEFEN
             Temp2 = (Temp2 + Buffer2(i)) And &HFF
           Next i
           If Buffer2(2) = Temp2 Then Return False
+        End If
+        Loop1 += 1
+        If Loop1 > 100 Then
+          Return True
         End If
 
       Loop
