@@ -804,10 +804,10 @@ Exit_Measure:
 
         Dim Dialog As XRFControlResult = New XRFControlResult()
 
-        Dim Pb As String = "", Cr As String = ""
+        Dim Pb As String = "", Cd As String = ""
         For Each Peak As cPeakXRF In DataSPC.Spectrum.Peak
             If Peak.Name = "Pb" Then Pb = Peak.Value
-            If Peak.Name = "Cd" Then Cr = Peak.Value
+            If Peak.Name = "Cd" Then Cd = Peak.Value
         Next
         Dim x As Double
         Dim b As Boolean
@@ -830,8 +830,8 @@ Exit_Measure:
             b = True
         End If
         Dialog.ResultMessage2.Visible = True
-        Dialog.ResultMessage2.Text = "Cd  " + Cr + "   (" + c1 + " < x < " + c2 + ")"
-        x = Val(Cr)
+        Dialog.ResultMessage2.Text = "Cd  " + Cd + "   (" + c1 + " < x < " + c2 + ")"
+        x = Val(Cd)
         If RangeCheck(Val(c1), x, Val(c2)) Then
             Dialog.ResultMessage2.BackColor = Color.Yellow
             b = True
