@@ -59,7 +59,6 @@ Public Class cPortZALDEFEN
         Result = Command("OUT 0x" & Hex(Address) & ",0x" & Hex(Data))
 
         If Active AndAlso Result <> "OK" AndAlso Basic.isNothing(Complex) Then
-            Dim Dummy As Integer = 0
             Throw New InvalidOperationException("OUT 0x" & Hex(Address) & " returned: " & Result)
         End If
     End Sub

@@ -265,9 +265,6 @@ Found:
                                     If Index = ElementList.SelectedIndex Then
                                         .Text(1, .CountY - 1) = Value
                                         .Value(1, .CountY - 1) = 1
-                                        ' Me.Page already points at the selected element's page,
-                                        ' which was set when that page was found or created.
-                                        Me.Page = Page
                                     End If
                                     CertifyList(Row) = Value
                                     ' -1 marks that no value has been seen yet.
