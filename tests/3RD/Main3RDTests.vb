@@ -413,6 +413,15 @@ Public Class Main3RDTests
                                         End Sub)
             Form.SqueezeButton.PerformClick()
             Assert.Equal(1, Form.lstView.Items.Count)
+            ' 「今週」は日曜から土曜まで: 次の日曜の記録は入らない
+            Data.Sample.Sample = Sample & "S" : Data.Sample.DateTime = Format(Today.AddDays(7 - Today.DayOfWeek), "yyyy/MM/dd HH:mm:ss")
+            Data.SaveDataBase()
+            Program.ShowThisWeek(Monitor)
+            Form = Program.DataBaseForm
+            Application.DoEvents()
+            Dim Week = Form.lstView.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(Column).Text).ToList
+            Assert.Contains(Sample, Week)
+            Assert.DoesNotContain(Sample & "S", Week)
             Form.Close()
             Monitor.Close()
         End Using
