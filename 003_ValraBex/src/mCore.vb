@@ -48,7 +48,6 @@ Public Module mCore
         ' FileMode.Create overwrites an existing file.
         Using Writer As New FileStream(Path, FileMode.Create)
             Serializer.Serialize(Writer, Data)
-            Writer.Close()
         End Using
     End Sub
     '-------------------------------------------------------------------------------
@@ -59,7 +58,6 @@ Public Module mCore
             Dim Serializer As New XmlSerializer(Type)
             Using Reader As New FileStream(Path, FileMode.Open)
                 LoadXML = Serializer.Deserialize(Reader)
-                Reader.Close()
             End Using
             Exit Function
         End If
