@@ -19,12 +19,11 @@ Public Class cSequence3RD
                     ' Answering No aborts the start by throwing with an empty message.
                     If MsgBox(Basic.msg.AskInitialize, vbYesNo, Basic.msg.Initialize) = vbNo Then Throw New Exception("")
                 End If
-                .InitGonioFlag = True
-                .InitPoleFlag = True
             End If
 
             ' Checks run before MyBase.Start so that any failed check throws before motors move.
             Start2()
+            ' Start2 may have set the flag too (the board lost its initialization).
             If .InitialzeFlag Then
                 .InitGonioFlag = True
                 .InitPoleFlag = True

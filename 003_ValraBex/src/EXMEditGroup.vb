@@ -293,7 +293,7 @@ Found:
                                     ' Rows marked "x" and rows with no certified value for this
                                     ' element stay out of the fit and the plotted points, but
                                     ' their measured value still widens the Y range.
-                                    If Not IsHidden(Sample(I)) And CertifyList(I) <> "" Then
+                                    If Not CurveData.Hide.Contains(Sample(I)) And CertifyList(I) <> "" Then
                                         Page.DataX.Add(CertifyList(I))
                                         Page.DataY.Add(Val(Data.Value))
                                         ' The fit maps measured value to certified content:
@@ -417,12 +417,6 @@ Skip:
     End Function
     Public Function ConvValue(ByVal Value As String) As String
         Return Value
-    End Function
-    Private Function IsHidden(ByVal Name As String) As Boolean
-        For Each Deme In CurveData.Hide
-            If Deme = Name Then Return True
-        Next
-        Return False
     End Function
     Private Sub mnuToolRecalc_Click() Handles CalcStart.Action
         If Basic.MsgBox(Resource.msg.AskProcessStart, vbYesNo) = vbYes Then

@@ -18,14 +18,14 @@ Public Class cDialog : Inherits cMaster
     End Get
     Set(ByVal value As Boolean)
       MyBase.Active = value
+      Status = ""
       If isObject(Dialog) Then
         Dialog.NameSave.Enabled = value
         Dialog.NameLoad.Enabled = value
         Dialog.NameTool.Enabled = value
+        cBar.SetToolBarActive(Dialog.MenuStrip, value)
+        cBar.SetToolBarActive(Dialog.ToolStrip, value)
       End If
-      Status = ""
-      If isObject(Dialog) Then cBar.SetToolBarActive(Dialog.MenuStrip, value)
-      If isObject(Dialog) Then cBar.SetToolBarActive(Dialog.ToolStrip, value)
     End Set
   End Property
   Public WithEvents DatabaseMenu As cAction

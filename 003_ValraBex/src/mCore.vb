@@ -40,8 +40,9 @@ Public Module mCore
     <DebuggerStepThrough()>
     Public Sub SaveXML(ByVal Path As String, ByVal Data As Object)
         ' Creates the folder first so that opening the file does not fail.
-        If Not String.IsNullOrEmpty(IO.Path.GetDirectoryName(Path)) AndAlso Not Directory.Exists(IO.Path.GetDirectoryName(Path)) Then
-            Directory.CreateDirectory(IO.Path.GetDirectoryName(Path))
+        Dim Folder As String = IO.Path.GetDirectoryName(Path)
+        If Not String.IsNullOrEmpty(Folder) AndAlso Not Directory.Exists(Folder) Then
+            Directory.CreateDirectory(Folder)
         End If
         ' Uses the runtime type, so the fields of a subclass are written too.
         Dim Serializer As New XmlSerializer(Data.GetType)
