@@ -50,16 +50,9 @@ Public Class cBar
                 If TypeOf Item Is ToolStripSeparator Then
                     If Valid Then Separator = Item
                     Item.Visible = False
-                ElseIf TypeOf Item Is ToolStripMenuItem Then
-                    ' A menu item counts as content only if SetupMenu finds a shown item in it.
-                    If SetupMenu(TryCast(Item, ToolStripMenuItem)) Then
-                        Valid = True
-                        If IsObject(Separator) Then
-                            Separator.Visible = True
-                            Separator = Nothing
-                        End If
-                    End If
-                ElseIf Item.Available Then
+                ElseIf If(TypeOf Item Is ToolStripMenuItem, SetupMenu(TryCast(Item, ToolStripMenuItem)), Item.Available) Then
+                    ' A menu item counts as content only if SetupMenu finds a shown item in it, any
+                    ' other item if it is available.
                     Valid = True
                     If IsObject(Separator) Then
                         Separator.Visible = True
