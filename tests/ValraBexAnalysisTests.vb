@@ -61,6 +61,16 @@ Public Class ValraBexAnalysisTests
             Assert.Contains(.Columns.Cast(Of ColumnHeader), Function(c) c.Text.Trim = "_FilePath")
             Assert.Contains(.Items.Cast(Of ListViewItem), Function(i) i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Any(Function(s) s.Text = dat.Path))
         End With
+        ' 絞り込みのボタンは一覧の項目を並べた窓を開く
+        Dim Squeezed As Boolean
+        ValraBexMachineTests.Later(1000, Sub()
+                                             For Each Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Name = "SqueezeDialog" Or f.GetType.Name = "MessageBoxForm").ToList
+                                                 Squeezed = Squeezed Or Form.Name = "SqueezeDialog"
+                                                 Form.Close()
+                                             Next
+                                         End Sub)
+        Ralvinor.prg.DataBaseForm.SqueezeButton.RaiseAction()
+        Assert.True(Squeezed)
         Ralvinor.prg.DataBaseForm.Form.Close()
     End Sub
 

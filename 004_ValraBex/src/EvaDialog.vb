@@ -307,8 +307,7 @@ Public Class cDataBaseDialog
     End Sub
 
     Public Sub ShowSqueeze(ByVal Title As String)
-        Dim d As New cSqueezeDialog(Title)
-        d.DataBase = Me
+        Dim d As New cSqueezeDialog(Title, Me)
         d.ShowDialog()
     End Sub
 
@@ -357,8 +356,9 @@ Public Class cSqueezeDialog
     Public Title As String
     Public DataBase As cDataBaseDialog
 
-    Public Sub New(ByVal Title As String)
+    Public Sub New(ByVal Title As String, ByVal DataBase As cDataBaseDialog)
         MyBase.New("SqueezeDialog", Title, 400, 300)
+        Me.DataBase = DataBase
 
         With Frame()
             With .FrameX(LineSize, 1)
