@@ -95,6 +95,15 @@ Public Class ValraBexMachineTests
         Dim Folder = Path.Combine(Path.GetTempPath(), "data_" & Guid.NewGuid.ToString("N"))
         Common.SetSystemValue("DataPath", Folder)
         Dim Frame = ValraBexMeasureTests.OpenFrame(Of cMeasureSCFrame)(GetType(cMeasureSC))
+        ' 開始を問う設定で「いいえ」: 何も測らず、装置は空き、開始がまた押せる
+        Dim Setting = Common.CustomPath("Program.ini")
+        Directory.CreateDirectory(Path.GetDirectoryName(Setting))
+        File.WriteAllText(Setting, "[Progress]" & vbCrLf & Frame.ControlDialog.Form.Name & ".AskStart=True" & vbCrLf)
+        Answer(DialogResult.No)
+        Frame.StartButton.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)
+        File.Delete(Setting)
+        Assert.False(cProgress.Use)
+        Assert.True(Frame.StartButton.Active)
         Frame.LogButton.Value = True
         Later(3000, Sub() Frame.StopButton.RaiseAction())
         Frame.StartButton.RaiseClick(MouseButtons.Left, Nothing, Nothing, Nothing)

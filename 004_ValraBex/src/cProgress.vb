@@ -154,27 +154,33 @@ Public Class cProgress
     Public ActiveStart As Boolean
     ''' <summary>
     ''' Use is shared, so only one progress can hold the machine at a time. The check and Use =
-    ''' True must stay before the prompts, and Dispose clears it.
+    ''' True must stay before the prompts, and Dispose clears it; a start that fails after Use is
+    ''' set disposes here, since the caller's Using never gets the object.
     ''' </summary>
     Public Overridable Sub Ready2()
         If Use Then Throw New Exception(Resource.msg.errUseMachine)
         Use = True
-        AskStart = Ralvinor.prg.GetLanguage("Progress." & Master.Form.Name & ".AskStart", AskStart, True)
-        AskStop = Ralvinor.prg.GetLanguage("Progress." & Master.Form.Name & ".AskStop", AskStop, True)
-        If Ralvinor.prg.DebugMode Then
-            AskStart = False
-            AskStop = False
-        End If
-        If AskStart Then
-            ' Declining the start prompt aborts construction with an empty message.
-            If Not Master.YesNoBox(Resource.msg.AskProcessStart) Then Throw New Exception("")
-        End If
-        ' Any running job is aborted and the monitor is waited on until idle before this
-        ' progress sends its own commands.
-        Command(New iCommand(iCommandEnum.Abort, Nothing))
-        WaitLoop()
-        Action(Nothing, True)
-        ActiveLock = True
+        Try
+            AskStart = Ralvinor.prg.GetLanguage("Progress." & Master.Form.Name & ".AskStart", AskStart, True)
+            AskStop = Ralvinor.prg.GetLanguage("Progress." & Master.Form.Name & ".AskStop", AskStop, True)
+            If Ralvinor.prg.DebugMode Then
+                AskStart = False
+                AskStop = False
+            End If
+            If AskStart Then
+                ' Declining the start prompt aborts construction with an empty message.
+                If Not Master.YesNoBox(Resource.msg.AskProcessStart) Then Throw New Exception("")
+            End If
+            ' Any running job is aborted and the monitor is waited on until idle before this
+            ' progress sends its own commands.
+            Command(New iCommand(iCommandEnum.Abort, Nothing))
+            WaitLoop()
+            Action(Nothing, True)
+            ActiveLock = True
+        Catch
+            Dispose()
+            Throw
+        End Try
     End Sub
     ''' <summary>
     ''' After this, Action sends Execute and waits, instead of sending Check only.
