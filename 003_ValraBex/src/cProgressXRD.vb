@@ -417,13 +417,18 @@ Public Class cProgressXRD
             'プロファイルを作成
             XRD.Graph.CalcProfile(Profile, Nothing, 1.2)
 
+            ' 各セットは Angle と Raw を作り直すので、測り終えたセットの分を集めて最後に戻す
+            Dim AllAngle As New List(Of Double), AllRaw As New List(Of Double)
             For Each m As cMeasureXRD In MeasureSet
                 If m.Move = MoveModeXRDEnum.Step Then
                     Me.MeasureStepXRD(XRD, m, Progress)
                 Else
                     Me.MeasureScanXRD(XRD, m, Progress)
                 End If
+                AllAngle.AddRange(.Angle) : AllRaw.AddRange(.Raw)
             Next
+            .Angle.Clear() : .Angle.AddRange(AllAngle)
+            .Raw.Clear() : .Raw.AddRange(AllRaw)
         End With
 
         Return True

@@ -100,6 +100,21 @@ Public Class Main3RDTests
             Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
             Form.StartButton.PerformClick()
             Assert.Equal(3, Form.DataSPC.Spectrum.XRD(0).Raw.Count)
+            ' 二つのセット（20〜20.4° と 30〜30.4°）のレシピ: 両方のセットの点が残る
+            Dim Sets As New cRecipeXRD
+            Sets.Spectrum.XRD(0).Measure.Add(New cMeasureXRD)
+            For Each Item In Sets.Spectrum.XRD(0).Measure
+                With Item
+                    .Start = "20" : .Stop = "20.4" : .Step = "0.2" : .Voltage = "20" : .Current = "2" : .Move = MoveModeXRDEnum.Step : .FixTime = "0.2" : .FixCount = "0"
+                End With
+            Next
+            Sets.Spectrum.XRD(0).Measure(1).Start = "30" : Sets.Spectrum.XRD(0).Measure(1).Stop = "30.4"
+            Sets.Save(Basic.RecipePath("T4" & cRecipeXRD.Extension))
+            Machine3RDTests.Type(Form, mSpectrum.spc.Recipe.Title & "|T4")
+            Machine3RDTests.Answer(DialogResult.Yes, DialogResult.Yes)
+            Form.StartButton.PerformClick()
+            Assert.Equal({20.0, 20.2, 20.4, 30.0, 30.2, 30.4}, Form.DataSPC.Spectrum.XRD(0).Angle.ToArray)
+            Assert.Equal(6, Form.DataSPC.Spectrum.XRD(0).Raw.Count)
             For Each Made In {({"T1", "21"}), ({"T3", "20.4"})}
                 Dim Recipe = CType(New cRecipeXRD().Load(Basic.RecipePath(Made(0) & cRecipeXRD.Extension)), cRecipeXRD)
                 Assert.Equal(CDbl(Made(1)), CDbl(Recipe.Spectrum.XRD(0).Measure(0).Stop))
