@@ -258,6 +258,31 @@ Public Class ValraBexXRFTests
         Assert.Equal(Data.XRF(0).Raw.ToArray, Frame.DataSPC.XRF(0).Raw.ToArray)
         Assert.Equal({"Ni", "Zn"}, Frame.DataSPC.Spectrum.Peak.Select(Function(p) p.Name).OrderBy(Function(n) n).ToArray())
         Assert.Equal(100.0, Frame.DataSPC.Spectrum.Peak.Sum(Function(p) Val(p.Value)), 2)
+        ' グラフのメニューの「XRFタブのセーブ」と「XRFタブのロード」: 読み込んだタブがスペクトルとグラフに入る
+        Dim Members As Func(Of cControl, IEnumerable(Of cControl)) = Function(c) c.Member.SelectMany(Function(m) {m}.Concat(Members(m)))
+        Dim FrameXRF = Members(Frame).OfType(Of cFrameXRF).Single
+        Dim Recipe = Common.RecipePath("NiZn.xrfRecipe")
+        FileBox(Recipe)
+        FrameXRF.SaveXRFButton.RaiseAction()
+        Dim Saved = FrameXRF.XRF
+        FileBox(Recipe)
+        FrameXRF.LoadXRFButton.RaiseAction()
+        Assert.NotSame(Saved, FrameXRF.XRF)
+        Assert.Equal(Saved.Raw.ToArray, FrameXRF.XRF.Raw.ToArray)
+        Assert.Same(FrameXRF.XRF, Frame.DataSPC.XRF(0))
+        Assert.Same(FrameXRF.XRF.Graph, FrameXRF.Profile.Graph)
+        File.Delete(Recipe)
         Frame.ControlForm.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Answers the next file box (mono's own): types Path as the file name and presses Save or Open.
+    ''' </summary>
+    Private Shared Sub FileBox(ByVal Path As String)
+        ValraBexMachineTests.Later(1000, Sub()
+                                             Dim Controls = ValraBexTests.Descendants(Application.OpenForms.Cast(Of Form).Last)
+                                             Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Path
+                                             Controls.OfType(Of Button).First(Function(b) b.Text = "Save" Or b.Text = "Open").PerformClick()
+                                         End Sub)
     End Sub
 End Class

@@ -187,9 +187,14 @@ Public Class cFrameXRF
         Dim Path As String = OpenDialog(RecipePath("*.xrfRecipe"), "LoadXRF")
         If Path <> "" Then
             ' XRF is declared WithEvents, so assigning the loaded object moves the BuildEvent and
-            ' UpdateEvent handlers to it. Build is called after the assignment so those handlers
-            ' run for the new data.
+            ' UpdateEvent handlers to it. The spectrum's list and the graph are pointed at it too,
+            ' and Build is called after that so those handlers run for the new data.
+            Dim Index As Integer = DataSPC.XRF.IndexOf(XRF)
             XRF = CType(XRF.Load(Path), cXRF)
+            DataSPC.XRF(Index) = XRF
+            With NewProfile()
+                Profile.Graph = .Graph : Profile.DataX = .DataX : Profile.DataY = .DataY
+            End With
             XRF.Build()
         End If
     End Sub
