@@ -144,8 +144,6 @@ Public Class TRDMain2
         Me.Graph.AddData(Me.AddData)
         Me.Graph.DataY2 = Nothing
 
-        Dim ColorList As String() = Nothing
-
         Dim Table As New cList
         With Table
             .AddX("Show")
@@ -157,7 +155,7 @@ Public Class TRDMain2
                 .AddY()
                 Dim Color As String = Me.Main.Item(i).Color
                 If Color = "" Then
-                    Color = ColorList(Math.Min(i, ColorList.Count - 1))
+                    Color = Program.GetColor(i)
                 End If
 
                 ' Code is recomputed from the Color string on every Build, so Color is the value
