@@ -354,7 +354,7 @@ Public Class cResult : Inherits cData
                     Dim CorrectLow As Double
                     Dim CorrectHigh As Double
 
-                    GetROI(CorrectLow, CorrectHigh, CurveItem.CorrectionROI2)
+                    GetROI(CorrectLow, CorrectHigh, CurveItem.CorrectionROI1)
                     Dim Correction As Double = XRFEngine.CalcNetROI(CorrectLow, CorrectHigh)
 
                     If CurveItem.CorrectionMode = GroupCorrectionMode.ROI12 Then
