@@ -40,6 +40,8 @@ Public Class cXRDGraph2
 		' The panels are added first so this layout call can size them at once.
 		pnlGraph_Resize(Nothing, Nothing)
 
+		Graph1 = New cXRDProfile3(Panel1, "")
+		Graph2 = New cProfile(New cGraphView(New cGraph, 1.0), Nothing)
 		Panel3.Graph = Graph1
 		Panel3.Graph0 = Me
 
