@@ -137,6 +137,8 @@ Public Class cFPAtom
         Dim Ka, Kb, Ll, Lg As Double
         Dim KaL, KbL, LlL, LgL As Double
         Dim KaN, KbN As Integer
+        Dim La, Lb, LaL, LbL As Double
+        Dim LaN, LbN As Integer
         Dim ka1 As String = ""
         Dim kb1 As String = ""
         With Me
@@ -154,6 +156,14 @@ Public Class cFPAtom
                         Kb = Kb + l1.Energy
                         KbL = KbL + l1.Ratio
                         KbN = KbN + 1
+                    Case ValraBex.Line.La1, ValraBex.Line.La2
+                        La = La + l1.Energy
+                        LaL = LaL + l1.Ratio
+                        LaN = LaN + 1
+                    Case ValraBex.Line.Lb1, ValraBex.Line.Lb2, ValraBex.Line.Lb3, ValraBex.Line.Lb4, ValraBex.Line.Lb5, ValraBex.Line.Lb6
+                        Lb = Lb + l1.Energy
+                        LbL = LbL + l1.Ratio
+                        LbN = LbN + 1
                     Case ValraBex.Line.Ll
                         Ll = Ll + l1.Energy
                         LlL = LlL + l1.Ratio
@@ -172,6 +182,11 @@ Public Class cFPAtom
                         kb1 = "Lb"
                 End Select
             Next
+            ' An element with L lines only shows its La and Lb groups in the first two places.
+            If KaN = 0 Then
+                Ka = La : KaL = LaL : KaN = LaN
+                Kb = Lb : KbL = LbL : KbN = LbN
+            End If
             Marker = Marker & Basic.CSV(ka1, Format(Ka / KaN, EnergyStyle), Format((.Height * KaL + .PeakBG) / cpsRate, IntensityStyle)) & ";"
             Marker = Marker & Basic.CSV(kb1, Format(Kb / KbN, EnergyStyle), Format((.Height * KbL + .PeakBG) / cpsRate, IntensityStyle))
             ' The Ll and Lg groups are added only for L-line labels.
