@@ -4,6 +4,7 @@ Public Class cPortCDC
     Inherits cPortZALDEFEN
 
     Public CR As Integer = 13
+    Private Const ReplyTimeout As Integer = 2000 ' ms to wait for a CR-terminated reply
     Public WithEvents Port As SerialPort ' 115200 9600 38400 19200
     Public Line As String
 
@@ -57,9 +58,14 @@ Public Class cPortCDC
             End While
             Try
                 Port.Write(Text & Chr(CR))
-                ' Polls until a CR-terminated reply arrives, with no timeout.
+                ' Polls until a CR-terminated reply arrives; a silent device fails after ReplyTimeout.
+                Dim Waited As Stopwatch = Stopwatch.StartNew()
                 Do
                     Text = Input()
+                    If IsNothing(Text) Then
+                        If Waited.ElapsedMilliseconds > ReplyTimeout Then Throw New TimeoutException()
+                        System.Threading.Thread.Sleep(1)
+                    End If
                 Loop While IsNothing(Text)
             Catch ex As Exception
                 ' After any write or read failure, later calls return "0" without touching the
