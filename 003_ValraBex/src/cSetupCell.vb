@@ -71,16 +71,20 @@ Public Class cSetupCell
         Case VariantType.Boolean
           Basic.SetMember(Data, Name, Value = "ON")
         Case VariantType.Integer
-          ' Stores the match's position among the type's public fields, skipping the first. For
-          ' fields {value__, A, B}, "B" stores 1. A name that matches nothing leaves the member
-          ' unchanged.
-          Dim Fields() As FieldInfo = Me.Value.GetType.GetFields
-          For i As Integer = 1 To Fields.Count - 1
-            If Fields(i).Name = Value Then
-              Basic.SetMember(Data, Name, i - 1)
-              Exit For
-            End If
-          Next
+          ' An enum stores the value of the field whose name matches, skipping the first of the
+          ' type's public fields (value__); a plain Integer stores the number. A name or text that
+          ' matches nothing leaves the member unchanged.
+          If Not Me.Value.GetType.IsEnum Then
+            If IsNumeric(Value) Then Basic.SetMember(Data, Name, CInt(Value))
+          Else
+            Dim Fields() As FieldInfo = Me.Value.GetType.GetFields
+            For i As Integer = 1 To Fields.Count - 1
+              If Fields(i).Name = Value Then
+                Basic.SetMember(Data, Name, Fields(i).GetValue(Nothing))
+                Exit For
+              End If
+            Next
+          End If
         Case Else
           ' An empty text clears the member to Nothing.
           If Value = "" Then
