@@ -41,12 +41,13 @@ Public Class cSetupPage
     End Function
 
     ''' <summary>
-    ''' Needs the outer tab control, so some page must have been created with a name. An unnamed
-    ''' page matches no tab and changes nothing.
+    ''' Without a named page there is no outer tab control and nothing changes. An unnamed page
+    ''' matches no tab and changes nothing.
     ''' </summary>
     Public Sub Notice()
         Dim i As Integer
 
+        If IsNothing(Setup.TabControl) Then Exit Sub
         For i = 0 To Setup.TabControl.TabPages.Count - 1
             If Setup.TabControl.TabPages(i) Is TabPage Then
                 Setup.TabControl.SelectedIndex = i
