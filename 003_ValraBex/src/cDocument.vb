@@ -206,8 +206,6 @@ Public Class cDocument
   ''' <param name="Data"></param>
   ''' <remarks></remarks>
   Public Sub WriteData(ByVal Data As cDocumentObject)
-    ' Only the class named cBitmap is written. All others return here.
-    If Data.Name <> "cBitmap" Then Return
     WriteLine("クラス定義", , , 1)
     WriteLine(Data.Name, True, 2, -1)
     WriteLine(" " & Data.Summary, , , -1)
