@@ -326,9 +326,9 @@ Public Class cGraph
     End Sub
     ''' <summary>　円　</summary>
     Sub DrawCircle(Canvas As cCanvas, PosX As Double, PosY As Double, Radius As Double, Optional Color As cColor = Nothing, Optional Fill As Boolean = Nothing)
-        ' The pixel radius is the X-pixel distance between Radius and PosX, with both mapped as X
-        ' data values.
-        Canvas.Circle(CalcX(Canvas, PosX), CalcY(Canvas, PosY), CalcX(Canvas, Radius) - CalcX(Canvas, PosX), Color, Fill)
+        ' The pixel radius is the X-pixel distance from PosX to PosX + Radius, with both mapped as
+        ' X data values.
+        Canvas.Circle(CalcX(Canvas, PosX), CalcY(Canvas, PosY), CalcX(Canvas, PosX + Radius) - CalcX(Canvas, PosX), Color, Fill)
     End Sub
 
     ''' <summary>　マーク描画　</summary>
