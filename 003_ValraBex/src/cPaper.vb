@@ -203,9 +203,11 @@ Public Class cPaper : Inherits cCanvas
                 DrawList(lx, ly, List, cellx, celly, rx, yc)
 
                 rx += cx
-                lx += (lx2 + 2)
+                ' lx is in layout units and lx2 in scaled ones, so the band's width is turned back
+                ' into layout units (rounded up) before it moves the next band along.
+                lx += CInt(Math.Ceiling((lx2 + 2) * LengthX / CalcScaleX(LengthX)))
 
-                nowrow = lx + lx2 >= CalcScaleX(LengthX)
+                nowrow = CalcScaleX(lx) + lx2 >= CalcScaleX(LengthX)
             Next
 
             yc += cy
