@@ -48,16 +48,13 @@ Partial Class cXRFElement
                     End Select
                     Select Case Line.Line
                         Case ValraBex.Line.a1, ValraBex.Line.a2
-                            ' Adding half of each of a1 and a2 gives their mean. If only one of
-                            ' them exists, the marker energy is half of that line's energy.
-                            KMarker.Energy += Line.Energy / 2
+                            ' The first of a1 and a2 sets the energy and the second makes it their
+                            ' mean, so an element with only one of them gets that line's energy.
+                            KMarker.Energy = IIf(KMarker.Energy = 0, Line.Energy, (KMarker.Energy + Line.Energy) / 2)
                             KMarker.Ratio += Line.Ratio
                         Case ValraBex.Line.a11, ValraBex.Line.a12
-                            LMarker.Energy += Line.Energy / 2
+                            LMarker.Energy = IIf(LMarker.Energy = 0, Line.Energy, (LMarker.Energy + Line.Energy) / 2)
                             LMarker.Ratio += Line.Ratio
-                            If Atom.Name = "Pm" Then
-                                LMarker.Energy *= 2
-                            End If
                     End Select
                 Next
                 If Not KMarker.Line.Count = 0 Then
@@ -458,7 +455,7 @@ Public Class cElementMarker
 
     End Sub
     Function MarkerEnergy() As Double
-        Dim x As Double
+        Dim x As Double, n As Integer
         For Each Line As cLine In Me.Line
             ' The series is chosen from the first line's edge. An empty list skips the loop and
             ' returns 0.
@@ -466,17 +463,17 @@ Public Class cElementMarker
                 Case ValraBex.Edge.K
                     Select Case Line.Line
                         Case ValraBex.Line.a1, ValraBex.Line.a2
-                            x += Line.Energy
+                            x += Line.Energy : n += 1
                     End Select
                 Case ValraBex.Edge.L1, ValraBex.Edge.L2, ValraBex.Edge.L3
                     Select Case Line.Line
                         Case ValraBex.Line.a11, ValraBex.Line.a12
-                            x += Line.Energy
+                            x += Line.Energy : n += 1
                     End Select
             End Select
         Next
-        ' The sum covers a1 and a2, so dividing by 2 gives their mean.
-        Return x / 2
+        ' The sum covers the alpha lines present, so dividing by their count gives their mean.
+        Return x / Math.Max(n, 1)
     End Function
     Sub New(ByVal Name As String, ByVal KLM As String)
         Me.Name = Name
