@@ -54,14 +54,14 @@ Partial Public Class cXRFElement
                 End Select
                 Select Case Element2.Line
                     Case Line.Ka1, Line.Ka2
-                        ' Each alpha line adds half its energy, so Ka1 8.05 and Ka2 8.03 give
-                        ' 8.04. Ratio sums the table ratios without the yield weighting.
-                        marker1.Energy += Element2.Energy / 2
+                        ' The first alpha line sets the energy and the second makes it their mean,
+                        ' so Ka1 8.05 and Ka2 8.03 give 8.04, and a single line keeps its own.
+                        ' Ratio sums the table ratios without the yield weighting.
+                        marker1.Energy = IIf(marker1.Energy = 0, Element2.Energy, (marker1.Energy + Element2.Energy) / 2)
                         marker1.Ratio += Element2.Ratio
                     Case Line.La1, Line.La2
-                        marker2.Energy += Element2.Energy / 2
+                        marker2.Energy = IIf(marker2.Energy = 0, Element2.Energy, (marker2.Energy + Element2.Energy) / 2)
                         marker2.Ratio += Element2.Ratio
-                        If Element1.Name = "Pm" Then marker2.Energy *= 2
                 End Select
             Next
             If marker1.Line.Count <> 0 Then
@@ -462,25 +462,25 @@ Public Class cElementMarker
 
     End Sub
     Public Function MarkerEnergy() As Double
-        Dim ans As Double
+        Dim ans As Double, n As Integer
         For Each Line1 As cLine In Me.Line
-            ' The first line's edge picks the family, and the Ka or La pair is averaged by halving
-            ' the sum. An empty list returns 0.
+            ' The first line's edge picks the family, and the Ka or La lines present are averaged.
+            ' An empty list returns 0.
             Select Case Me.Line(0).Edge
 
                 Case ValraBex.Edge.K
                     Select Case Line1.Line
                         Case ValraBex.Line.Ka1, ValraBex.Line.Ka2
-                            ans += Line1.Energy
+                            ans += Line1.Energy : n += 1
                     End Select
                 Case ValraBex.Edge.L1, ValraBex.Edge.L2, ValraBex.Edge.L3
                     Select Case Line1.Line
                         Case ValraBex.Line.La1, ValraBex.Line.La2
-                            ans += Line1.Energy
+                            ans += Line1.Energy : n += 1
                     End Select
             End Select
         Next
-        Return ans / 2
+        Return ans / Math.Max(n, 1)
     End Function
     Public Sub New(ByVal Name As String, ByVal KLM As String)
         Me.Line = New List(Of cLine)
